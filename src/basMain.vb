@@ -575,6 +575,17 @@ Module basMain
     Friend Const HH_TP_HELP_WM_HELP As Integer = &H11
     Friend Const MAX_PATH As Integer = 260
     Friend Const vbSrcCopy As Integer = 13369376
+    Friend Const ERROR_FILE_NOT_FOUND As Integer = 2
+    Friend Const ERROR_PATH_NOT_FOUND As Integer = 3
+    Friend Const ERROR_BAD_FORMAT As Integer = 11
+    Friend Const SE_ERR_ACCESSDENIED As Integer = 5
+    Friend Const SE_ERR_OOM As Integer = 8
+    Friend Const SE_ERR_SHARE As Integer = 26
+    Friend Const SE_ERR_DDETIMEOUT As Integer = 28
+    Friend Const SE_ERR_DDEFAIL As Integer = 29
+    Friend Const SE_ERR_DDEBUSY As Integer = 30
+    Friend Const SE_ERR_NOASSOC As Integer = 31
+    Friend Const SE_ERR_DLLNOTFOUND As Integer = 32
 
 #End Region
 
@@ -650,7 +661,7 @@ Module basMain
     '*************************************************************
     'Sorts the items in a collection by a property value
     '*************************************************************
-    Public Sub SortCollection(ByVal col As Microsoft.VisualBasic.Collection, ByVal psSortPropertyName As String, ByVal pbAscending As Boolean, Optional ByVal psKeyPropertyName As String = "")
+    Public Sub SortCollection(ByVal col As Microsoft.VisualBasic.Collection, ByVal psSortPropertyName As String, Optional ByVal pbAscending As Boolean = True, Optional ByVal psKeyPropertyName As String = "")
         Dim sKey As String
         Dim lKeyIndex As Integer
         Dim lStartIndex As Integer
@@ -1302,7 +1313,7 @@ Quick_exit:
 #End Region
 
 #Region " Drop Down Menu Items "
-    Friend Sub ShowError(ByVal e As Exception, ByVal stage As String)
+    Friend Sub ShowError(ByVal e As Exception, Optional ByVal stage As String = Nothing)
         'Create class to handle errors
         Dim err As New frmError()
         Dim szStage As String = stage

@@ -872,7 +872,7 @@ Module basOutputCommon
     ''' DoEvents lets the preview form repaint and process pending messages during long output, so
     ''' event handlers can run in the middle of printing.
     ''' </summary>
-    Friend Sub DisplayStatus(ByVal Msg As String)
+    Friend Sub DisplayStatus(Optional ByVal Msg As String = "")
         If Not g_frmPreview Is Nothing Then
             g_frmPreview.UpdateProgress(Msg)
             DoEvents()
@@ -1933,7 +1933,7 @@ Module basOutputCommon
     ''' Applies a font to the printer; monochrome output forces black whatever fntColor is.
     ''' </summary>
     Friend Sub SetFont(ByVal fntName As String, ByVal fntSize As Integer, ByVal fntColor As Color,
-                        ByVal fntBold As Boolean, ByVal fntItalic As Boolean, ByVal fntUnderline As Boolean)
+                        Optional ByVal fntBold As Boolean = False, Optional ByVal fntItalic As Boolean = False, Optional ByVal fntUnderline As Boolean = False)
         Dim lResult As String = ""
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "SetFont", "")

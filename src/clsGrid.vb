@@ -270,7 +270,7 @@ Class clsGrid
 
     End Sub
 
-    Public Sub OutputBody(ByVal FontsFor As enFONTS, Optional ByVal BodyShade As Integer = -1)
+    Public Sub OutputBody(Optional ByVal FontsFor As enFONTS = enFONTS.FONT_TEXT, Optional ByVal BodyShade As Integer = -1)
         '---------------------------------------------------------
         ' Purpose:
         ' Start by splitting the string by Row

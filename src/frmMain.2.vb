@@ -268,7 +268,7 @@ Partial Public Class frmMain
     End Sub
 
     '/// ------------------------------------------------------
-    Private Sub m_frmConnect_CloseSplash()
+    Private Sub m_frmConnect_CloseSplash() Handles m_frmConnect.CloseSplash
         m_frmSplash.Close()
     End Sub
 
@@ -313,7 +313,7 @@ Partial Public Class frmMain
         doConnect()
     End Sub
 
-    Private Sub mnuDisconnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuDisconnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDisconnect.Click
         doDisConnect()
     End Sub
 

@@ -33,7 +33,7 @@ Partial Public Class frmMain
         Dim objDatabaseTrigger As DatabaseDdlTrigger
         Dim objSqlAssembly As SqlAssembly
         Dim objUserDefinedType As UserDefinedDataType
-        Dim objRule As Rule
+        Dim objRule As Microsoft.SqlServer.Management.Smo.Rule
         Dim objDefault As [Default]
         Dim objFullTextCatalog As FullTextCatalog
         Dim objPartitionScheme As PartitionScheme
