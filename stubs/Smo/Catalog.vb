@@ -101,16 +101,16 @@ Namespace Microsoft.SqlServer.Management.Smo
         End Function
 
         Friend Function UrnValue() As String
-            Dim filter = "@Name='" & Name.Replace("'", "''") & "'"
-            If Attr("Schema") IsNot Nothing Then filter &= " and @Schema='" & Attr("Schema").Replace("'", "''") & "'"
-            Return If(Parent Is Nothing, "", Parent.UrnValue() & "/") & Kind & "[" & filter & "]"
+            Dim segment = Kind
+            If Name IsNot Nothing Then segment &= "[@Name='" & Name.Replace("'", "''") & "'" & If(Attr("Schema") Is Nothing, "", " and @Schema='" & Attr("Schema").Replace("'", "''") & "'") & "]"
+            Return If(Parent Is Nothing, "", Parent.UrnValue() & "/") & segment
         End Function
 
         ''' <summary>The one SMO object that stands for this element; parameters of functions are UserDefinedFunctionParameter.</summary>
         Friend Function Wrap() As SqlSmoObject
             If Wrapper Is Nothing Then
                 Dim typeName = If(Kind = "Parameter", "UserDefinedFunctionParameter", Kind)
-                SqlSmoObject.PendingNode = Me
+                SqlSmoObject.HandOver(Me)
                 Activator.CreateInstance(GetType(CatalogNode).Assembly.GetType("Microsoft.SqlServer.Management.Smo." & typeName, True))
             End If
             Return Wrapper

@@ -12,22 +12,11 @@ Namespace Microsoft.SqlServer.Management.Common
         Public Property LoginSecure As Boolean = True
         Public Property Login As String = ""
         Public Property Password As String = ""
-        Public ReadOnly Property IsOpen As Boolean
-
-        Public Sub New()
-        End Sub
-
-        Public Sub New(serverInstance As String)
-            Me.ServerInstance = serverInstance
-        End Sub
+        Private IsOpen As Boolean
 
         Public Sub Connect()
             Catalog.Open(ServerInstance, LoginSecure, Login, Password)
-            _IsOpen = True
-        End Sub
-
-        Public Sub Disconnect()
-            _IsOpen = False
+            IsOpen = True
         End Sub
 
         Friend Function Connected() As ServerConnection
@@ -68,12 +57,11 @@ Namespace Microsoft.SqlServer.Management.Smo.RegisteredServers
 
     Public Class RegisteredServer
         Public Property Name As String
-        Public Property ServerInstance As String
     End Class
 
     Public Class SqlServerRegistrations
         Public Function EnumRegisteredServers() As RegisteredServer()
-            Return SmoApplication.EnumAvailableSqlServers(True).Rows.Cast(Of DataRow)().Select(Function(r) New RegisteredServer With {.Name = r("Name"), .ServerInstance = r("Name")}).ToArray()
+            Return SmoApplication.EnumAvailableSqlServers(True).Rows.Cast(Of DataRow)().Select(Function(r) New RegisteredServer With {.Name = r("Name")}).ToArray()
         End Function
     End Class
 
@@ -83,10 +71,6 @@ Namespace Microsoft.SqlServer.MessageBox
 
     Public Class ExceptionMessageBox
         Public Property Message As Exception
-        Public Property Caption As String = "SQL Server"
-
-        Public Sub New()
-        End Sub
 
         Public Sub New(exception As Exception)
             Message = exception
@@ -100,7 +84,7 @@ Namespace Microsoft.SqlServer.MessageBox
                 text &= vbCrLf & vbCrLf & "Additional information:" & vbCrLf & inner.Message
                 inner = inner.InnerException
             Loop
-            Return System.Windows.Forms.MessageBox.Show(owner, text, Caption, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return System.Windows.Forms.MessageBox.Show(owner, text, "SQL Server", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Function
     End Class
 

@@ -35,7 +35,7 @@ Namespace Microsoft.SqlServer.Management.Smo
         End Function
 
         Friend Shared Function Quote(name As String) As String
-            Return "[" & name.Replace("]", "]]") & "]"
+            Return "[" & If(name, "").Replace("]", "]]") & "]"
         End Function
 
         Friend Function Collect(Of T)(kind As String) As SmoCollection(Of T)
@@ -116,12 +116,6 @@ Namespace Microsoft.SqlServer.Management.Smo
             End Get
         End Property
 
-        Public ReadOnly Property IsNull As Boolean
-            Get
-                Return Value Is Nothing
-            End Get
-        End Property
-
         Public Overrides Function ToString() As String
             Return String.Format(CultureInfo.InvariantCulture, "Name={0}/Type={1}/Writable={2}/Value={3}", Name, Type, Writable, If(Value, "null"))
         End Function
@@ -179,9 +173,6 @@ Namespace Microsoft.SqlServer.Management.Smo
             End Get
         End Property
 
-        Public Function Contains(name As String) As Boolean
-            Return Items.Exists(Function(p) String.Equals(p.Name, name, StringComparison.OrdinalIgnoreCase))
-        End Function
     End Class
 
     ''' <summary>The objects of one kind under a catalog element: by ID for columns and parameters, otherwise by schema and name.</summary>
@@ -200,11 +191,10 @@ Namespace Microsoft.SqlServer.Management.Smo
             Return nodes.OrderBy(Function(n) If(n.Attr("Schema"), ""), StringComparer.InvariantCultureIgnoreCase).ThenBy(Function(n) If(n.Name, ""), StringComparer.InvariantCultureIgnoreCase)
         End Function
 
-        ''' <summary>The object with this name (and schema), or Nothing when there is none.</summary>
-        Default Public Overloads ReadOnly Property Item(name As String, Optional schema As String = Nothing) As T
+        ''' <summary>The object with this name, or Nothing when there is none.</summary>
+        Default Public Overloads ReadOnly Property Item(name As String) As T
             Get
-                Return Items.FirstOrDefault(Function(o) String.Equals(CType(CObj(o), SqlSmoObject).Node.Name, name, StringComparison.OrdinalIgnoreCase) AndAlso
-                    (schema Is Nothing OrElse String.Equals(CType(CObj(o), SqlSmoObject).Node.Attr("Schema"), schema, StringComparison.OrdinalIgnoreCase)))
+                Return Items.FirstOrDefault(Function(o) String.Equals(CType(CObj(o), SqlSmoObject).Node.Name, name, StringComparison.OrdinalIgnoreCase))
             End Get
         End Property
 
@@ -214,10 +204,6 @@ Namespace Microsoft.SqlServer.Management.Smo
                 Return Item(CInt(key))
             End Get
         End Property
-
-        Public Function Contains(name As String) As Boolean
-            Return Item(name) IsNot Nothing
-        End Function
     End Class
 
     Public Class ExtendedPropertyCollection
@@ -264,26 +250,18 @@ Namespace Microsoft.SqlServer.Management.Smo
         Public Overrides Function ToString() As String
             Return Value
         End Function
-
-        Public Shared Widening Operator CType(value As String) As Urn
-            Return New Urn(value)
-        End Operator
     End Class
 
     Public Class SmoException
         Inherits Exception
 
-        Public Sub New(message As String, Optional innerException As Exception = Nothing)
-            MyBase.New(message, innerException)
+        Public Sub New(message As String)
+            MyBase.New(message)
         End Sub
     End Class
 
     Public Enum SqlSmoState
-        Pending
-        Creating
-        Existing
-        ToBeDropped
-        Dropped
+        Existing = 2
     End Enum
 
     Public Enum SqlDataType
@@ -358,7 +336,6 @@ Namespace Microsoft.SqlServer.Management.Smo
         UserDefinedFunction = 4194304
         View = 16777216
         SymmetricKey = 67108864
-        All = &H7FFFFFFF
     End Enum
 
 End Namespace

@@ -28,12 +28,6 @@ Namespace Microsoft.SqlServer.Management.Smo
             End Get
         End Property
 
-        Public ReadOnly Property HasChildNodes As Boolean
-            Get
-                Return Kids.Count > 0
-            End Get
-        End Property
-
         Friend Sub AddChild(child As DependencyTreeNode)
             If Kids.Count > 0 Then Kids.Last().Sibling = child
             Kids.Add(child)
@@ -54,17 +48,11 @@ Namespace Microsoft.SqlServer.Management.Smo
     Public Class DependencyCollection
     End Class
 
-    Public Class DependencyWalker
-    End Class
-
     Public Class ScriptingOptions
     End Class
 
     Public Class Scripter
-        Public Property Server As Server
-
-        Public Sub New()
-        End Sub
+        Private ReadOnly Server As Server
 
         Public Sub New(svr As Server)
             Server = svr

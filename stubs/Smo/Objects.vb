@@ -6,7 +6,6 @@ Namespace Microsoft.SqlServer.Management.Smo
 
     Public Class Server
         Inherits NamedSmoObject
-        Public ReadOnly Property ConnectionContext As ServerConnection
         Public Shadows ReadOnly Property Properties As New PropertyCollection(Node.Bag.Concat(Node.Children.Where(Function(c) c.Kind = "Information" OrElse c.Kind = "Settings").SelectMany(Function(c) c.Bag)))
         Public ReadOnly Property Information As Information = Node.One("Information")?.Wrap()
         Public ReadOnly Property Settings As Settings = Node.One("Settings")?.Wrap()
@@ -22,11 +21,6 @@ Namespace Microsoft.SqlServer.Management.Smo
 
         Public Sub New(serverConnection As ServerConnection)
             Me.New(HandOver(Catalog.Load(serverConnection.Connected().ServerInstance)))
-            ConnectionContext = serverConnection
-        End Sub
-
-        Public Sub New(name As String)
-            Me.New(New ServerConnection(name))
         End Sub
 
         Private Sub New(root As CatalogNode)
@@ -116,20 +110,14 @@ Namespace Microsoft.SqlServer.Management.Smo
         End Function
 
         ''' <summary>One row (DatabaseObjectTypes, Schema, Name, Urn) per object of the given kinds.</summary>
-        Public Function EnumObjects(Optional types As DatabaseObjectTypes = DatabaseObjectTypes.All, Optional order As SortOrder = SortOrder.Type) As DataTable
+        Public Function EnumObjects(types As DatabaseObjectTypes, order As SortOrder) As DataTable
             Dim result As New DataTable("EnumObjects")
             For Each column In {"DatabaseObjectTypes", "Schema", "Name", "Urn"}
                 result.Columns.Add(column)
             Next
             Dim kind As DatabaseObjectTypes
-            Dim nodes = Node.Children.Where(Function(n) [Enum].TryParse(n.Kind, kind) AndAlso kind <> DatabaseObjectTypes.All AndAlso (types And kind) = kind)
-            Select Case order
-                Case SortOrder.Name : nodes = nodes.OrderBy(Function(n) n.Name, StringComparer.InvariantCultureIgnoreCase)
-                Case SortOrder.Schema : nodes = nodes.OrderBy(Function(n) If(n.Attr("Schema"), ""), StringComparer.InvariantCultureIgnoreCase)
-                Case SortOrder.Type : nodes = nodes.OrderBy(Function(n) n.Kind)
-                Case SortOrder.Urn : nodes = nodes.OrderBy(Function(n) n.UrnValue(), StringComparer.InvariantCultureIgnoreCase)
-            End Select
-            For Each n In nodes
+            Dim nodes = Node.Children.Where(Function(n) [Enum].TryParse(n.Kind, kind) AndAlso (types And kind) = kind)
+            For Each n In nodes.OrderBy(Function(o) If(order = SortOrder.Name, o.Name, o.Kind), StringComparer.InvariantCultureIgnoreCase)
                 result.Rows.Add(n.Kind, If(n.Attr("Schema"), ""), n.Name, n.UrnValue())
             Next
             Return result
@@ -168,7 +156,6 @@ Namespace Microsoft.SqlServer.Management.Smo
 
     Public Class DatabaseFile
         Inherits NamedSmoObject
-        Public ReadOnly Property FileName As String = Node.Str("FileName")
         Public ReadOnly Property Size As Double = CDbl(If(Node.Value("Size"), 0))
         Public ReadOnly Property Growth As Double = CDbl(If(Node.Value("Growth"), 0))
         Public ReadOnly Property GrowthType As FileGrowthType = [Enum].Parse(GetType(FileGrowthType), If(Node.Str("GrowthType"), "None"), True)
@@ -244,7 +231,6 @@ Namespace Microsoft.SqlServer.Management.Smo
     Public Class Index
         Inherits NamedSmoObject
         Public ReadOnly Property IsClustered As Boolean = Node.Bool("IsClustered")
-        Public ReadOnly Property IsUnique As Boolean = Node.Bool("IsUnique")
         Public ReadOnly Property FillFactor As Integer = Node.Int("FillFactor")
         Public ReadOnly Property IndexKeyType As IndexKeyType = [Enum].Parse(GetType(IndexKeyType), If(Node.Str("IndexKeyType"), "None"), True)
         Public ReadOnly Property IndexedColumns As SmoCollection(Of IndexedColumn) = Collect(Of IndexedColumn)("IndexedColumn")
@@ -252,14 +238,11 @@ Namespace Microsoft.SqlServer.Management.Smo
 
     Public Class IndexedColumn
         Inherits NamedSmoObject
-        Public ReadOnly Property Descending As Boolean = Node.Bool("Descending")
     End Class
 
     Public Class ForeignKey
         Inherits NamedSmoObject
         Public ReadOnly Property Columns As SmoCollection(Of ForeignKeyColumn) = Collect(Of ForeignKeyColumn)("ForeignKeyColumn")
-        Public ReadOnly Property ReferencedTable As String = Node.Str("ReferencedTable")
-        Public ReadOnly Property ReferencedTableSchema As String = Node.Str("ReferencedTableSchema")
         Public ReadOnly Property IsChecked As Boolean = Node.Bool("IsChecked")
         Public ReadOnly Property IsEnabled As Boolean = Node.Bool("IsEnabled")
         Public ReadOnly Property NotForReplication As Boolean = Node.Bool("NotForReplication")
@@ -267,13 +250,12 @@ Namespace Microsoft.SqlServer.Management.Smo
 
     Public Class ForeignKeyColumn
         Inherits NamedSmoObject
-        Public ReadOnly Property ReferencedColumn As String = Node.Str("ReferencedColumn")
     End Class
 
     Public Class Check
         Inherits NamedSmoObject
-        Public ReadOnly Property CreateDate As Object = Node.Value("CreateDate")
-        Public ReadOnly Property DateLastModified As Object = Node.Value("DateLastModified")
+        Public ReadOnly Property CreateDate As DateTime = CDate(Node.Value("CreateDate"))
+        Public ReadOnly Property DateLastModified As DateTime = CDate(Node.Value("DateLastModified"))
         Public ReadOnly Property IsEnabled As Boolean = Node.Bool("IsEnabled")
         Public ReadOnly Property IsChecked As Boolean = Node.Bool("IsChecked")
         Public ReadOnly Property Text As String = Node.Str("Text")
@@ -291,9 +273,6 @@ Namespace Microsoft.SqlServer.Management.Smo
 
     Public Class DatabaseDdlTrigger
         Inherits NamedSmoObject
-        Public ReadOnly Property IsEnabled As Boolean = Node.Bool("IsEnabled")
-        Public ReadOnly Property TextHeader As String = TextPart("TextHeader")
-        Public ReadOnly Property TextBody As String = TextPart("TextBody")
     End Class
 
     Public Class StoredProcedure
@@ -356,7 +335,6 @@ Namespace Microsoft.SqlServer.Management.Smo
     Public Class User
         Inherits NamedSmoObject
         Public ReadOnly Property DefaultSchema As String = Node.Str("DefaultSchema")
-        Public ReadOnly Property Login As String = Node.Str("Login")
 
         Public Function EnumRoles() As StringCollection
             Return Strings(Node.Parent.Kids("DatabaseRole").Where(Function(r) r.Kids("Member").Any(Function(m) String.Equals(m.Name, Name, StringComparison.OrdinalIgnoreCase))).Select(Function(r) r.Name))
@@ -379,18 +357,16 @@ Namespace Microsoft.SqlServer.Management.Smo
         Public Function EnumDatabaseMappings() As DatabaseMapping()
             Dim mappings = (From database In Node.Parent.Kids("Database") From user In database.Kids("User")
                             Where String.Equals(user.Str("Login"), Name, StringComparison.OrdinalIgnoreCase)
-                            Select New DatabaseMapping(Name, database.Name, user.Name)).ToArray()
+                            Select New DatabaseMapping(database.Name, user.Name)).ToArray()
             Return If(mappings.Length = 0, Nothing, mappings)
         End Function
     End Class
 
     Public Class DatabaseMapping
-        Public ReadOnly Property LoginName As String
         Public ReadOnly Property DBName As String
         Public ReadOnly Property UserName As String
 
-        Public Sub New(loginName As String, dbName As String, userName As String)
-            Me.LoginName = loginName
+        Friend Sub New(dbName As String, userName As String)
             Me.DBName = dbName
             Me.UserName = userName
         End Sub
@@ -406,7 +382,6 @@ Namespace Microsoft.SqlServer.Management.Smo
 
     Public Class ApplicationRole
         Inherits NamedSmoObject
-        Public ReadOnly Property DefaultSchema As String = Node.Str("DefaultSchema")
     End Class
 
     Public Class ServerRole

@@ -12,14 +12,11 @@ Namespace Microsoft.SqlServer.Management.Smo
     End Enum
 
     Public Enum PrincipalType
-        None
         Login
         ServerRole
         User
         DatabaseRole
         ApplicationRole
-        Certificate
-        AsymmetricKey
     End Enum
 
     ''' <summary>One permission of one catalog Permission entry (Grantee, GranteeType, Grantor, State, Permission="A,B").</summary>
@@ -27,19 +24,13 @@ Namespace Microsoft.SqlServer.Management.Smo
         Public ReadOnly Property Grantee As String
         Public ReadOnly Property GranteeType As PrincipalType
         Public ReadOnly Property Grantor As String
-        Public ReadOnly Property GrantorType As PrincipalType
         Public ReadOnly Property PermissionState As PermissionState
-        Public ReadOnly Property ObjectName As String
-        Public ReadOnly Property ObjectSchema As String
 
         Friend Sub New(entry As CatalogNode)
             Grantee = entry.Attr("Grantee")
             GranteeType = [Enum].Parse(GetType(PrincipalType), entry.Attr("GranteeType"), True)
             Grantor = entry.Attr("Grantor")
-            GrantorType = [Enum].Parse(GetType(PrincipalType), If(entry.Attr("GrantorType"), "None"), True)
             PermissionState = [Enum].Parse(GetType(PermissionState), entry.Attr("State"), True)
-            ObjectName = entry.Parent.Name
-            ObjectSchema = entry.Parent.Attr("Schema")
         End Sub
 
         Friend Shared Function Read(Of T)(owner As CatalogNode, create As Func(Of CatalogNode, String, T)) As T()

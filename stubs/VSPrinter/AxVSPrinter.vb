@@ -357,7 +357,7 @@ Namespace AxVSPrinter7Lib
             End Get
             Set(ByVal value As Integer)
                 Dim s As SizeF = CellSize()
-                AutoScrollPosition = New Point(-AutoScrollPosition.X, CInt((Math.Max(value, 1) - 1) \ Across() * s.Height))
+                AutoScrollPosition = New Point(-AutoScrollPosition.X, CInt(((Math.Max(value, 1) - 1) \ Across()) * s.Height))
                 Invalidate()
             End Set
         End Property

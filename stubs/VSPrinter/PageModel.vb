@@ -71,14 +71,21 @@ Friend Module PageStore
         Return f
     End Function
 
+    ' Measured on a 1000-pixel font: small sizes come back rounded to whole units.
     Friend Function TextWidth(ByVal s As String, ByVal f As Font) As Double
         If s = "" Then Return 0
         If m_Measure Is Nothing Then
             m_Measure = Graphics.FromImage(New Bitmap(1, 1))
-            m_Measure.PageUnit = GraphicsUnit.Point
+            m_Measure.PageUnit = GraphicsUnit.Pixel
             m_Measure.TextRenderingHint = TextRenderingHint.AntiAlias
         End If
-        Return m_Measure.MeasureString(s, f, New PointF(0, 0), Typographic).Width * 20
+        Dim key As String = "1000px|" & f.FontFamily.Name & "|" & CInt(f.Style)
+        Dim big As Font = Nothing
+        If Not m_Fonts.TryGetValue(key, big) Then
+            big = New Font(f.FontFamily, 1000, f.Style, GraphicsUnit.Pixel)
+            m_Fonts(key) = big
+        End If
+        Return m_Measure.MeasureString(s, big, New PointF(0, 0), Typographic).Width / 1000 * f.SizeInPoints * 20
     End Function
 
     Friend Function LineHeight(ByVal f As Font) As Double
@@ -93,9 +100,8 @@ Friend Module PageStore
     Friend Sub RenderPage(ByVal g As Graphics, ByVal p As DocPage, ByVal k As Double, ByVal ox As Single, ByVal oy As Single, ByVal minPen As Single)
         If g.PageUnit = GraphicsUnit.Display Or g.PageUnit = GraphicsUnit.World Then g.PageUnit = GraphicsUnit.Pixel
         g.TextRenderingHint = TextRenderingHint.AntiAlias
-        g.SmoothingMode = SmoothingMode.None
+        g.SmoothingMode = SmoothingMode.AntiAlias
         g.FillRectangle(Brushes.White, ox, oy, CSng(p.Width * k), CSng(p.Height * k))
-        Dim fonts As New Dictionary(Of String, Font)
         For Each it As PageItem In p.Items
             Dim x As Single = CSng(ox + it.X * k), y As Single = CSng(oy + it.Y * k)
             Select Case it.Kind
@@ -109,19 +115,15 @@ Friend Module PageStore
                     End Using
                 Case "T"c
                     If it.Text.Trim = "" Then Continue For
-                    Dim key As String = it.Font & "|" & it.Size & "|" & it.Style
-                    Dim f As Font = Nothing
-                    If Not fonts.TryGetValue(key, f) Then
-                        f = New Font(GetFont(it.Font, it.Size, it.Style).FontFamily, Math.Max(CSng(it.Size * 20 * k), 0.5F), CType(it.Style, FontStyle), g.PageUnit)
-                        fonts(key) = f
-                    End If
-                    Using br As New SolidBrush(Color.FromArgb(it.Color))
-                        g.DrawString(it.Text, f, br, x, y, Typographic)
+                    ' Outlines made at 1000 pixels and scaled down: small hinted glyphs are wider than the layout's.
+                    Dim f As Font = GetFont(it.Font, it.Size, it.Style), scale As Single = CSng(it.Size * 20 * k / 1000)
+                    Using path As New GraphicsPath, br As New SolidBrush(Color.FromArgb(it.Color))
+                        path.AddString(it.Text, f.FontFamily, it.Style And 3, 1000, New PointF(0, 0), Typographic)
+                        path.Transform(New Matrix(scale, 0, 0, scale, x, y))
+                        g.FillPath(br, path)
+                        If (it.Style And 4) <> 0 Then g.FillRectangle(br, x, CSng(y + (it.B + it.Size) * k), CSng(it.W * k), CSng(Math.Max(it.Size * k, minPen)))
                     End Using
             End Select
-        Next
-        For Each f As Font In fonts.Values
-            f.Dispose()
         Next
     End Sub
 

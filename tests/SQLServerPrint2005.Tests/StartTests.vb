@@ -15,6 +15,7 @@ Public Class StartTests
             Assert.Equal(g_objOptions.MainWindow.Width, main.Width)
             Assert.NotNull(g_objOptions.Fonts.Font(enFONTS.FONT_TEXT))
             Assert.Equal(enApplicationStates.STATE_DISCONNECTED, g_objOptions.Connection.State)
+            Assert.Empty(Errors)
         End Using
     End Sub
 End Class
