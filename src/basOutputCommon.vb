@@ -171,7 +171,7 @@ Module basOutputCommon
             If g_objOptions.General.PrintTOC Then
                 oTOC.KindName = TypeName(smoObject)
                 oTOC.Name = smoObject.name
-                oTOC.ServerName = g_objServer.Name
+                oTOC.ServerName = If(g_objServer Is Nothing, "", g_objServer.Name)
                 oTOC.DatabaseName = If(g_CurrentDatabase Is Nothing, "", g_CurrentDatabase.Name)
 
                 szPath = oTOC.ServerName & "." & oTOC.DatabaseName & "." & oTOC.KindName & "." & oTOC.Name
@@ -1875,6 +1875,7 @@ Module basOutputCommon
         While lFindPos > 0
             lFindPos = ctrl.Find(FindString, RichTextBoxFinds.None)
             If (lFindPos >= 0) Then
+                ctrl.Select(lFindPos, FindString.Length)
                 ctrl.SelectedText = ReplaceString
             End If
         End While

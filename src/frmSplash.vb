@@ -5,7 +5,7 @@ Friend Class frmSplash
     Inherits System.Windows.Forms.Form
 
     Public Sub New()
-        Dim lblProduct As New Label With {.Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleCenter, .Font = New Font("Microsoft Sans Serif", 16.0!, FontStyle.Bold)}
+        Dim lblProduct As New Label With {.Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleCenter, .Font = New Font("Microsoft Sans Serif", 14.0!, FontStyle.Bold)}
 
         lblProduct.Text = g_ProductDisplayName
         Me.Controls.Add(lblProduct)
@@ -13,7 +13,7 @@ Friend Class frmSplash
         Me.ControlBox = False
         Me.ShowInTaskbar = False
         Me.StartPosition = FormStartPosition.CenterScreen
-        Me.Size = New Size(420, 200)
+        Me.Size = New Size(520, 200)
         Me.TopMost = True
     End Sub
 End Class

@@ -18,8 +18,6 @@ Namespace AxVSPrinter7Lib
         Private m_Ready As ReadyStateSettings = ReadyStateSettings.vsPRNotOpen
         Private m_Device As String = ""
         Private m_Settings As PrinterSettings
-        Private m_PaperSize As PaperSizeSettings = PaperSizeSettings.pprLetter
-        Private m_Orientation As OrientationSettings
         Private m_Zoom As Double = 100
         Private m_ZoomMode As ZoomModeSettings = ZoomModeSettings.zmWholePage
         Private m_NavBar(1) As String
@@ -189,35 +187,24 @@ Namespace AxVSPrinter7Lib
             End Get
         End Property
 
+        Private Shared m_PaperTable As Dictionary(Of Integer, Double())
+
         ''' <summary>Width (or height) in twips of a Windows paper size code; 0 if unknown.</summary>
         Private Function PaperTwips(ByVal code As Integer, ByVal height As Boolean) As Double
-            For Each e As String In PAPER.Split(","c)
-                Dim kv() As String = e.Split("="c)
-                If CInt(kv(0)) = code Then
-                    Dim unit As String = kv(1).Substring(kv(1).Length - 2)
-                    Return ToTwips(kv(1).Substring(0, kv(1).Length - 2).Split("x"c)(If(height, 1, 0)) & unit)
-                End If
-            Next
-            Return 0
+            If m_PaperTable Is Nothing Then
+                m_PaperTable = New Dictionary(Of Integer, Double())
+                For Each e As String In PAPER.Split(","c)
+                    Dim kv() As String = e.Split("="c), unit As String = kv(1).Substring(kv(1).Length - 2)
+                    Dim wh() As String = kv(1).Substring(0, kv(1).Length - 2).Split("x"c)
+                    m_PaperTable(CInt(kv(0))) = {ToTwips(wh(0) & unit), ToTwips(wh(1) & unit)}
+                Next
+            End If
+            Return If(m_PaperTable.ContainsKey(code), m_PaperTable(code)(If(height, 1, 0)), 0)
         End Function
 
-        Public Property PaperSize() As PaperSizeSettings
-            Get
-                Return m_PaperSize
-            End Get
-            Set(ByVal value As PaperSizeSettings)
-                m_PaperSize = value
-            End Set
-        End Property
+        Public Property PaperSize() As PaperSizeSettings = PaperSizeSettings.pprLetter
         Public Property PaperBin() As PaperBinSettings = PaperBinSettings.binAuto
         Public Property Orientation() As OrientationSettings
-            Get
-                Return m_Orientation
-            End Get
-            Set(ByVal value As OrientationSettings)
-                m_Orientation = value
-            End Set
-        End Property
         Public Property Duplex() As DuplexSettings = DuplexSettings.dpSimplex
         Public Property PrintQuality() As PrintQualitySettings = PrintQualitySettings.pqHigh
         Public Property ScaleOutput() As Integer = 100
@@ -226,12 +213,12 @@ Namespace AxVSPrinter7Lib
 
         Public ReadOnly Property PageWidth() As Double
             Get
-                Return PaperTwips(If(PaperTwips(m_PaperSize, False) > 0, m_PaperSize, 1), m_Orientation = OrientationSettings.orLandscape)
+                Return PaperTwips(If(PaperTwips(PaperSize, False) > 0, PaperSize, 1), Orientation = OrientationSettings.orLandscape)
             End Get
         End Property
         Public ReadOnly Property PageHeight() As Double
             Get
-                Return PaperTwips(If(PaperTwips(m_PaperSize, False) > 0, m_PaperSize, 1), m_Orientation <> OrientationSettings.orLandscape)
+                Return PaperTwips(If(PaperTwips(PaperSize, False) > 0, PaperSize, 1), Orientation <> OrientationSettings.orLandscape)
             End Get
         End Property
 #End Region
@@ -270,9 +257,9 @@ Namespace AxVSPrinter7Lib
                 pd.DocumentName = If(Application.ProductName, "Document")
                 pd.PrintController = New StandardPrintController
                 With pd.DefaultPageSettings
-                    .Landscape = m_Orientation = OrientationSettings.orLandscape
+                    .Landscape = Orientation = OrientationSettings.orLandscape
                     For Each s As PaperSize In ps.PaperSizes
-                        If s.RawKind = m_PaperSize Then .PaperSize = s : Exit For
+                        If s.RawKind = PaperSize Then .PaperSize = s : Exit For
                     Next
                     For Each s As PaperSource In ps.PaperSources
                         If s.RawKind = PaperBin Then .PaperSource = s : Exit For
@@ -353,7 +340,7 @@ Namespace AxVSPrinter7Lib
         Public Property PreviewPage() As Integer
             Get
                 Dim s As SizeF = CellSize()
-                Return Math.Min(CInt(Math.Floor(-AutoScrollPosition.Y / s.Height)) * Across() + 1, Math.Max(m_Pages.Count, 1))
+                Return Math.Min(CInt(Math.Floor((1 - AutoScrollPosition.Y) / s.Height)) * Across() + 1, Math.Max(m_Pages.Count, 1))
             End Get
             Set(ByVal value As Integer)
                 Dim s As SizeF = CellSize()

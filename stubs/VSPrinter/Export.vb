@@ -16,14 +16,14 @@ Friend Module Exporter
     ''' NavBar(0) above and NavBar(1) below each page when NavBar is given.</summary>
     Friend Sub WriteHtml(ByVal pages As List(Of DocPage), ByVal file As String, ByVal paged As Boolean, ByVal navBar() As String)
         If Not paged Then
-            IO.File.WriteAllText(file, HtmlFile(String.Concat(pages.Select(AddressOf PageHtml))), Encoding.UTF8)
+            IO.File.WriteAllText(file, HtmlFile(String.Concat(pages.Select(AddressOf PageHtml))), New UTF8Encoding(False))
             Return
         End If
         Dim folder As String = Path.GetDirectoryName(Path.GetFullPath(file)), name As String = Path.GetFileNameWithoutExtension(file), ext As String = Path.GetExtension(file)
         For i As Integer = 0 To pages.Count - 1
             Dim body As String = PageHtml(pages(i))
             If navBar IsNot Nothing Then body = Nav(navBar(0), i + 1, pages.Count, name, ext) & body & Nav(navBar(1), i + 1, pages.Count, name, ext)
-            IO.File.WriteAllText(Path.Combine(folder, name & (i + 1) & ext), HtmlFile(body), Encoding.UTF8)
+            IO.File.WriteAllText(Path.Combine(folder, name & (i + 1) & ext), HtmlFile(body), New UTF8Encoding(False))
         Next
     End Sub
 

@@ -7,7 +7,7 @@ Namespace AxVSPrinter7Lib
 
     Partial Public Class AxVSPrinter
 
-        Private Const GUTTER As Double = 360, PADX As Double = 60, PADY As Double = 30
+        Private Const GUTTER As Double = 360, PADX As Double = 60, PADY As Double = 30, FIT As Double = 30
 
         Private m_Page As DocPage
         Private m_X, m_Y, m_LineTop, m_LineH, m_TextHei, m_TextWid As Double
@@ -251,9 +251,9 @@ Namespace AxVSPrinter7Lib
                 If align = 3 AndAlso Not ends(i) AndAlso lines(i).Trim.Contains(" ") Then
                     Dim words() As String = lines(i).Split(" "c)
                     Dim extra As Double = (right - x0 - w) / (words.Length - 1), x As Double = x0
-                    For Each word As String In words
-                        If word <> "" Then PlaceRun(word, x, f)
-                        x += PageStore.TextWidth(word & " ", f) + extra
+                    For j As Integer = 0 To words.Length - 1
+                        If words(j) <> "" Then PlaceRun(words(j) & If(j < words.Length - 1, " ", ""), x, f)
+                        x += PageStore.TextWidth(words(j) & " ", f) + extra
                     Next
                 ElseIf lines(i) <> "" Then
                     PlaceRun(lines(i), Math.Max(x0, x0 + If(align = 1, right - x0 - w, If(align = 2, (right - x0 - w) / 2, 0))), f)
@@ -273,7 +273,7 @@ Namespace AxVSPrinter7Lib
                     Dim tok As String = m.Value
                     Do
                         Dim avail As Double = If(lines.Count = 0, firstWidth, width)
-                        If PageStore.TextWidth((cur & tok).TrimEnd, f) <= avail Then cur &= tok : Exit Do
+                        If PageStore.TextWidth((cur & tok).TrimEnd, f) <= avail + FIT Then cur &= tok : Exit Do
                         If cur.Trim <> "" OrElse (lines.Count = 0 AndAlso firstWidth < width) Then
                             lines.Add(cur.TrimEnd)
                             cur = ""
@@ -591,8 +591,8 @@ Namespace AxVSPrinter7Lib
                 TableLine(t, left, m_Y, 0, h)
                 TableLine(t, left + total, m_Y, 0, h)
             End If
-            t.Bottom = Nothing
-            If HasBorder(t.Border, "1,3,4,6,7,8,9") OrElse (r.IsHeader And t.Border = 10) Then t.Bottom = TableLine(t, left, m_Y + h, total, 0)
+            t.Bottom = If(HasBorder(t.Border, "1,3,4,6,7,8,9"), TableLine(t, left, m_Y + h, total, 0), Nothing)
+            If r.IsHeader And t.Border = 10 Then TableLine(t, left, m_Y + h, total, 0)
             m_Y += h
             m_Line += 1
             t.RowsOnPage += 1

@@ -35,7 +35,7 @@ Friend Module PageStore
 
     ''' <summary>Reads a length: a number in twips, or with a unit (in, cm, mm, pt, px/pix, twip).</summary>
     Friend Function ToTwips(ByVal v As Object) As Double
-        If v Is Nothing OrElse IsDBNull(v) Then Return 0
+        If v Is Nothing OrElse IsDBNull(v) OrElse CStr(v).Trim = "" Then Return 0
         If Not TypeOf v Is String Then Return CDbl(v)
         Dim m As Match = Regex.Match(CStr(v).Trim.ToLowerInvariant.Replace(","c, "."c), "^([-+]?[0-9]*\.?[0-9]+)\s*([a-z%]*)$")
         If Not m.Success Then Throw New ArgumentException("Invalid measurement: " & CStr(v))
@@ -118,9 +118,14 @@ Friend Module PageStore
                     ' Outlines made at 1000 pixels and scaled down: small hinted glyphs are wider than the layout's.
                     Dim f As Font = GetFont(it.Font, it.Size, it.Style), scale As Single = CSng(it.Size * 20 * k / 1000)
                     Using path As New GraphicsPath, br As New SolidBrush(Color.FromArgb(it.Color))
-                        path.AddString(it.Text, f.FontFamily, it.Style And 3, 1000, New PointF(0, 0), Typographic)
-                        path.Transform(New Matrix(scale, 0, 0, scale, x, y))
-                        g.FillPath(br, path)
+                        If g.PageUnit = GraphicsUnit.Point Then
+                            ' Printing: drawn as text in points, so the printed file keeps it as text.
+                            g.DrawString(it.Text, GetFont(it.Font, scale * 1000, it.Style And 3), br, x, y, Typographic)
+                        Else
+                            path.AddString(it.Text, f.FontFamily, it.Style And 3, 1000, New PointF(0, 0), Typographic)
+                            path.Transform(New Matrix(scale, 0, 0, scale, x, y))
+                            g.FillPath(br, path)
+                        End If
                         If (it.Style And 4) <> 0 Then g.FillRectangle(br, x, CSng(y + (it.B + it.Size) * k), CSng(it.W * k), CSng(Math.Max(it.Size * k, minPen)))
                     End Using
             End Select
