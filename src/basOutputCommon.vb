@@ -450,14 +450,14 @@ Module basOutputCommon
                 Dim tnChild As DependencyTreeNode
                 strRootName = ""
                 tnChild = root.FirstChild()
+                ' "Name.Type" of the first root uses the same key format that
+                ' OutputDependencyTreeNode builds, so the object itself is left out of its own
+                ' grid. The two formats must stay identical.
+                strRootName = tnChild.Urn.GetAttribute("Name") & "." & tnChild.Urn.Type
                 ' ------   We Need 3 columns for depends dependencies 
                 If root.Count = 1 Then
                     OutputNone()
                 Else
-                    ' "Name.Type" of the first root uses the same key format that
-                    ' OutputDependencyTreeNode builds, so the object itself is left out of its own
-                    ' grid. The two formats must stay identical.
-                    strRootName = tnChild.Urn.GetAttribute("Name") & "." & tnChild.Urn.Type
                     With GrantorGrid
                         .Initialise(g_vsPrinter)
                         .ColumnSeparator = vbTab
@@ -1654,7 +1654,7 @@ Module basOutputCommon
             m_PrintingCodeLine = True
             g_CurrentIndentLevel = 1
             OutputLineNumber()
-            Do While szSource <> ""
+            Do While szSource <> "" Or Current <> vbCr
                 DoEvents()
                 If g_OperationCancelled Then
                     Exit Do

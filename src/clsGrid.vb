@@ -208,8 +208,8 @@ Class clsGrid
 
 
     ''' <summary>
-    ''' The header row is added with no body text. With the default size of 8 the control's current
-    ''' font size is kept. Any other size stays set after the call.
+    ''' The header row is added with no body text. A size of 8 or less (the default, or the
+    ''' alignment value some callers pass) keeps the control's font size; a larger one stays set.
     ''' </summary>
     Public Sub OutputHeader(Optional ByVal FontSize As Integer = 8)
         '---------------------------------------------------------
@@ -220,7 +220,7 @@ Class clsGrid
             g_objTrace.SetContext(COMPONENT_NAME, "OutputHeader", "")
             With m_vsprinter
                 .TableBorder = TableBorder
-                If FontSize <> 8 Then .FontSize = FontSize
+                If FontSize > 8 Then .FontSize = FontSize
                 .AddTable(m_fmt, m_hdr, "", HeaderShade, Nothing, False)
 
             End With

@@ -218,7 +218,7 @@ Friend Class frmExport
         ' a time. Finally clears it on every exit.
         Static bLoading As Boolean
 
-        If bLoading Then Exit Sub
+        If bLoading Or m_Loading Then Exit Sub
 
         bLoading = True
 
@@ -243,6 +243,7 @@ Friend Class frmExport
             ' GetFullPath throws on an empty or malformed name. The empty Catch swallows that
             ' exception and Finally still clears the flag.
             sPath = System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(txtFilename.Text))
+            sFileName = System.IO.Path.ChangeExtension(txtFilename.Text, GetFileExt())
 
             If Not System.IO.Directory.Exists(sPath) Then
                 MsgBox("Path '" & sPath & "' does not exist. Please select a valid path", MsgBoxStyle.Information)

@@ -365,6 +365,7 @@ Partial Public Class frmMain
         ' Only top-level nodes are set here; each change raises AfterCheck, which carries the
         ' unchecked state down to the children.
         For i = 0 To objectTreeView.Nodes.Count - 1
+            CheckChildren(objectTreeView.Nodes(i), False)
             objectTreeView.Nodes(i).Checked = False
         Next
     End Sub

@@ -185,6 +185,7 @@ Partial Public Class frmMain
 
                     '' Show the form
                     frmX.ShowDialog()
+                    frmX.Dispose()
 
                     '' If the ExportFile is blank it must have been cancelled, so silently exit
                     If g_ExportFile = "" Then

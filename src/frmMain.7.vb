@@ -368,6 +368,7 @@ Partial Public Class frmMain
         Dim iCount As Integer
         ' Only root-level nodes are unchecked here.
         For iCount = 0 To Me.objectTreeView.Nodes().Count - 1
+            CheckChildren(Me.objectTreeView.Nodes(iCount), False)
             Me.objectTreeView.Nodes(iCount).Checked = False
         Next
     End Sub

@@ -116,11 +116,11 @@ Partial Public Class frmMain
     End Sub
 
     Private Function CreateNode(ByVal Item As Object) As TreeNode
-        Return New TreeNode(CStr(Item.ToString)) With {.Tag = Item}
+        Return New TreeNode(Item.ToString) With {.Tag = Item}
     End Function
 
     Private Function CreateNode(ByVal Name As String, ByVal Value As Object) As TreeNode
-        Return New TreeNode(Name & ": " & CStr(Value)) With {.Tag = Value}
+        Return New TreeNode(Name & ": " & Convert.ToString(Value)) With {.Tag = Value}
     End Function
 
     Private Function IsExpandableProperty(ByVal Prop As System.ComponentModel.PropertyDescriptor) As Boolean

@@ -1,23 +1,28 @@
 ''' <summary>
 ''' The preview window of an output run: the document control, progress of the run, and the
-''' button that cancels a running output and closes the window afterwards.
+''' button that cancels a running output and closes the window afterwards. Its place and size are
+''' kept in the Preview options.
 ''' </summary>
 Friend Class frmPreview
     Inherits System.Windows.Forms.Form
 
     Friend WithEvents vsPrinter As New AxVSPrinter7Lib.AxVSPrinter With {.Dock = DockStyle.Fill}
     Friend vsPDF As New VSPDFLib.VSPDF
-    Friend pnlProgress As New Panel With {.Dock = DockStyle.Top, .Height = 64}
-    Friend prgOverall As New ProgressBar With {.Location = New Point(8, 6), .Size = New Size(400, 16)}
-    Friend txtCurrentObjectActivity As New TextBox With {.Location = New Point(8, 30), .Size = New Size(400, 20), .ReadOnly = True}
-    Friend WithEvents cmdClose As New Button With {.Text = "&Cancel", .Location = New Point(420, 6)}
+    Friend pnlProgress As New Panel With {.Dock = DockStyle.Top, .Height = 52, .Padding = New Padding(6)}
+    Friend prgOverall As New ProgressBar With {.Dock = DockStyle.Top, .Height = 16}
+    Friend txtCurrentObjectActivity As New TextBox With {.Dock = DockStyle.Bottom, .ReadOnly = True}
+    Friend pnlButtons As New Panel With {.Dock = DockStyle.Bottom, .Height = 36, .Padding = New Padding(6)}
+    Friend WithEvents cmdClose As New Button With {.Text = "&Cancel", .Dock = DockStyle.Right, .Width = 90}
     Friend tvwDependencies As New TreeView With {.Visible = False}
 
     Public Sub New()
-        pnlProgress.Controls.AddRange(New Control() {prgOverall, txtCurrentObjectActivity, cmdClose})
-        Me.Controls.AddRange(New Control() {vsPrinter, pnlProgress, tvwDependencies})
+        pnlProgress.Controls.AddRange(New Control() {prgOverall, txtCurrentObjectActivity})
+        pnlButtons.Controls.Add(cmdClose)
+        Me.Controls.AddRange(New Control() {vsPrinter, pnlProgress, pnlButtons, tvwDependencies})
         Me.Text = g_ProductDisplayName
-        Me.Size = New Size(900, 700)
+        Dim bounds() As String = g_objOptions.Preview.WindowCoordinates.Split(","c)
+        Me.StartPosition = FormStartPosition.Manual
+        Me.SetBounds(bounds(0), bounds(1), bounds(2), bounds(3))
         g_ClosePreview = False
     End Sub
 
@@ -44,5 +49,9 @@ Friend Class frmPreview
         Else
             Me.Close()
         End If
+    End Sub
+
+    Private Sub frmPreview_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        If Me.WindowState = FormWindowState.Normal Then g_objOptions.Preview.WindowCoordinates = String.Join(",", Left, Top, Width, Height)
     End Sub
 End Class

@@ -212,6 +212,7 @@ Namespace OutputDatabaseObjects
                 ' only if the option asks for it.
                 If m_FirstTime = True Then
                     basOutputCommon.PrepareNewPage()
+                    m_FirstTime = False
                 Else
                     If ObjectOption.isRequired(basMain.enDetailLevel.dlPrintOnNewPage) Then basOutputCommon.PrepareNewPage()
                 End If

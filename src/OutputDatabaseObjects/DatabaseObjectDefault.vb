@@ -213,6 +213,7 @@ Module DatabaseObjectDefault
             ' only when the per-type option asks for it.
             If m_FirstTime Then
                 PrepareNewPage()
+                m_FirstTime = False
             Else
                 If CBool(objOptions.isRequired(enDetailLevel.dlPrintOnNewPage)) Then PrepareNewPage()
             End If

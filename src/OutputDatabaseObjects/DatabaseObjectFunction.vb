@@ -246,6 +246,7 @@ Module DatabaseObjectFunction
             ' do so only when the object options ask for it.
             If m_FirstTime Then
                 PrepareNewPage()
+                m_FirstTime = False
             Else
                 If oOption.isRequired(enDetailLevel.dlPrintOnNewPage) Then
                     PrepareNewPage()

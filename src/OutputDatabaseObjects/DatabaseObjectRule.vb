@@ -239,6 +239,7 @@ Namespace OutputDatabaseObjects
                 ' rule options ask for a new page per object.
                 If m_FirstTime Then
                     PrepareNewPage()
+                    m_FirstTime = False
                 Else
                     If objectOptions.isRequired(enDetailLevel.dlPrintOnNewPage) Then
                         PrepareNewPage()

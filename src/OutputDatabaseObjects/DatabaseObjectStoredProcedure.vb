@@ -243,6 +243,7 @@ Module DatabaseObjectStoredProcedure
                 ' A new page is prepared while m_FirstTime is set, or whenever the options ask for
                 ' each procedure on its own page.
                 PrepareNewPage()
+                m_FirstTime = False
             ElseIf CBool(oDetails.isRequired(enDetailLevel.dlPrintOnNewPage)) Then
                 PrepareNewPage()
             End If

@@ -268,6 +268,7 @@ Friend Module DatabaseObjectTrigger
             ' otherwise only when the print-on-new-page option is set.
             If m_FirstTime Then
                 PrepareNewPage()
+                m_FirstTime = False
             Else
                 'Always a new line for new objects when the option is set
                 If g_objCurrentObjectOptions.isRequired(enDetailLevel.dlPrintOnNewPage) Then

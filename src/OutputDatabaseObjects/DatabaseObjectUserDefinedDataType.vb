@@ -177,6 +177,7 @@ Friend Module DatabaseObjectUserDefinedDataType
             ' is started only when the object options ask for it.
             If m_FirstTime Then
                 PrepareNewPage()
+                m_FirstTime = False
             Else
                 If CBool(stOptions.isRequired(enDetailLevel.dlPrintOnNewPage)) Then PrepareNewPage()
             End If

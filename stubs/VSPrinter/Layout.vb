@@ -512,6 +512,8 @@ Namespace AxVSPrinter7Lib
                 c.Width = If(spec.Substring(i).Trim = "", 1440, ToTwips(spec.Substring(i).Trim))
                 cols.Add(c)
             Next
+            ' An indent set by TableCell belongs to its deferred table, not to rows appended after it.
+            If Append AndAlso Not m_Deferred AndAlso m_Table IsNot Nothing Then m_Table.Indent = 0
             If Not Append OrElse m_Table Is Nothing Then
                 m_Table = New TableState
                 If If(Header, "").TrimEnd(rs) <> "" Then

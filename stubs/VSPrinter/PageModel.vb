@@ -119,8 +119,12 @@ Friend Module PageStore
                     Dim f As Font = GetFont(it.Font, it.Size, it.Style), scale As Single = CSng(it.Size * 20 * k / 1000)
                     Using path As New GraphicsPath, br As New SolidBrush(Color.FromArgb(it.Color))
                         If g.PageUnit = GraphicsUnit.Point Then
-                            ' Printing: drawn as text in points, so the printed file keeps it as text.
-                            g.DrawString(it.Text, GetFont(it.Font, scale * 1000, it.Style And 3), br, x, y, Typographic)
+                            ' Printing: text in a 1000-unit world font scaled down, so the printed file keeps it as text.
+                            Using wf As New Font(f.FontFamily, 1000, CType(it.Style And 3, FontStyle), GraphicsUnit.World)
+                                g.Transform = New Matrix(scale, 0, 0, scale, x, y)
+                                g.DrawString(it.Text, wf, br, 0, 0, Typographic)
+                                g.ResetTransform()
+                            End Using
                         Else
                             path.AddString(it.Text, f.FontFamily, it.Style And 3, 1000, New PointF(0, 0), Typographic)
                             path.Transform(New Matrix(scale, 0, 0, scale, x, y))

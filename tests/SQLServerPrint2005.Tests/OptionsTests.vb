@@ -39,6 +39,8 @@ Public Class OptionsTests
         m_Watch.Stop()
         If m_Form IsNot Nothing Then m_Form.Dispose()
         File.WriteAllBytes(OptionsFile, m_Shipped)
+        ' The shipped options go back in memory too, for the tests that run after this one.
+        LoadAsProgramStarts()
     End Sub
 
     ''' <summary>frmMain_Load's steps, then frmMain_Shown's options form, opened as doOptions does.</summary>

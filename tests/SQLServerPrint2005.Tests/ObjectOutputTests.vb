@@ -1,0 +1,68 @@
+Imports SQLServerPrint2005
+
+''' <summary>
+''' Tables, views and programmable objects of the example catalog's Sales database, ticked in the
+''' tree and exported to HTML by a trial copy; each object's sections are read back from the file.
+''' </summary>
+Public Class ObjectOutputTests
+    Private Shared Function Exported(ByVal ParamArray captions() As String) As String
+        Errors.Clear()
+        Dim html As String = Net.WebUtility.HtmlDecode(Export({"Databases", "Sales"}.Concat(captions).ToArray))
+        Assert.Empty(Errors)
+        Assert.Contains("Table of Contents", html)
+        Return html
+    End Function
+
+    <Theory>
+    <InlineData("Tables|Sales.Customers", "[Table] in database Sales|Customers who place orders.|Columns|Surrogate key of the customer.|name@domain|Primary Keys|PK_Customers|Foreign Keys|Triggers|trgCustomers_Audit|Script|Indexes|UQ_Customers_Email|Check Constraints|CK_Customers_Email|Dependencies|Objects that depend on Customers|Explicit Permissions|SalesReader [DatabaseRole]|Properties|184 KB")>
+    <InlineData("Views|Sales.vCustomerOrders", "[View] in database Sales|Orders with their customer's name.|Columns|Customer name, from Sales.Customers.|GBP|Script|Triggers|trgCustomerOrders_Insert|Indexes|Dependencies|usp_GetCustomerOrders|Explicit Permissions|ReportingApp [ApplicationRole]|Properties|Returns View Metadata")>
+    <InlineData("Stored Procedures|Sales.usp_GetCustomerOrders", "[StoredProcedure] in database Sales|Lists one customer's orders.|Script|Sales.vCustomerOrders|Properties|Recompile|Extended Properties|J. Smith|Explicit Permissions|EXECUTE|Dependencies|vCustomerOrders")>
+    <InlineData("Functions|dbo.fn_OrderTotal", "[UserDefinedFunction] in database Sales|Order total after discount.|Properties|Function Type|Script|ISNULL|Explicit Permissions|VIEW DEFINITION|Dependencies|usp_AddOrder")>
+    <InlineData("Functions|System Functions|sys.fn_varbintohexstr", "Properties|Script|Parameters|@prefix|nvarchar(2)|N'0x'|(no default)")>
+    <InlineData("Assemblies|SalesClr", "[SqlAssembly] in database Sales|Properties|Assembly Security Level|Extended Properties|SalesClr release 1.2|Explicit Permissions|CONTROL|Dependencies|RegexUtilities")>
+    <InlineData("User Defined Types|Amount", "[UserDefinedDataType] in database Sales|Money amounts in pounds and pence.|Properties|PositiveRule|Bound Columns|Balance|[Sales].[Customers]|Explicit Permissions|REFERENCES")>
+    <InlineData("Rules|PositiveRule", "[Rule] in database Sales|Amounts may not be negative.|Script|@value|>0<|Dependencies|Objects that depend on PositiveRule|Properties|Owner")>
+    <InlineData("Defaults|ZeroDefault", "[Default] in database Sales|Properties|Extended Properties|Release 1.0|Bound Columns|Balance|Bound Data Types|Amount|Script|dbo.ZeroDefault")>
+    Public Sub Object_PrintsItsSections(ByVal captions As String, ByVal expected As String)
+        Dim html As String = Exported(captions.Split("|"c))
+        For Each text As String In expected.Split("|"c)
+            Assert.Contains(text, html)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub SectionOptions_LeaveOutAndSort()
+        Dim tableOption As stObjectOption = g_objOptions.ObjectOptions("Table")
+        tableOption(enDetailLevel.dlPrintKeys) = False
+        tableOption(enDetailLevel.dlSortFields) = True
+        Try
+            Dim html As String = Exported("Tables", "dbo.AuditLog")
+            Assert.DoesNotContain("Primary Keys", html)
+            Assert.Contains("Indexes", html)
+            Assert.True(html.IndexOf(">Action<") < html.IndexOf(">AuditID<"))
+            Assert.DoesNotContain("Extended Properties", Exported("Stored Procedures", "Sales.usp_AddOrder"))
+        Finally
+            tableOption(enDetailLevel.dlPrintKeys) = True
+            tableOption(enDetailLevel.dlSortFields) = False
+            g_objOptions.SaveOptions()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UnexpandedFolder_PrintsEachObject_OnNewPagesWhenAsked()
+        Dim triggerOption As stObjectOption = g_objOptions.ObjectOptions("DatabaseDdlTrigger")
+        Dim pages As Func(Of String, Integer) = Function(html) html.Split({"<div class=""page"""}, StringSplitOptions.None).Count(Function(page) page.Contains("[DatabaseDdlTrigger] in database Sales"))
+        Dim together As String = Exported("Database Triggers")
+        Assert.Contains("[trgPreventDropTable]", together)
+        Assert.Contains("[trgLogSchemaChanges]", together)
+        Assert.Contains("CHG-1042", together)
+        Assert.Equal(1, pages(together))
+        triggerOption(enDetailLevel.dlPrintOnNewPage) = True
+        Try
+            Assert.Equal(2, pages(Exported("Database Triggers")))
+        Finally
+            triggerOption(enDetailLevel.dlPrintOnNewPage) = False
+            g_objOptions.SaveOptions()
+        End Try
+    End Sub
+End Class
