@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports SQLServerPrint2005
 
 ''' <summary>
@@ -56,15 +55,6 @@ Public Class ConnectionTests
         File.WriteAllBytes(OptionsFile, m_Shipped)
         g_objOptions = m_Globals(0) : g_xmlOptions = m_Globals(1) : g_objMessages = m_Globals(2) : g_objServer = m_Globals(3)
     End Sub
-
-    ''' <summary>A Mono WinForms field that has no public way in (message box text, file dialog parts).</summary>
-    Private Shared Function Hidden(ByVal owner As Object, ByVal name As String) As Object
-        Dim type As Type = owner.GetType
-        Do Until type.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance) IsNot Nothing
-            type = type.BaseType
-        Loop
-        Return type.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(owner)
-    End Function
 
     ''' <summary>Picks the server (listing it first if the list lacks it), the authentication and sign-in, and clicks Connect.</summary>
     Private Shared Function Connect(ByVal server As String, Optional ByVal login As String = Nothing, Optional ByVal password As String = "") As Action(Of frmConnect)

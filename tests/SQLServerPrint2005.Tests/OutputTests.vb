@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports SQLServerPrint2005
 
 ''' <summary>
@@ -43,10 +42,6 @@ Public Class OutputTests
         File.WriteAllBytes(OptionsFile, m_Shipped)
         Directory.Delete(m_Folder, True)
     End Sub
-
-    Private Shared Function Hidden(ByVal owner As Object, ByVal name As String) As Object
-        Return owner.GetType.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(owner)
-    End Function
 
     ''' <summary>Unticks all (as the menu does) and ticks the nodes at the given caption paths below the server.</summary>
     Private Sub Tick(ByVal ParamArray paths() As String)

@@ -42,4 +42,13 @@ Friend Module UI
             Threading.Thread.Sleep(10)
         Loop
     End Sub
+
+    ''' <summary>A Mono WinForms field that has no public way in (message box text, file dialog parts).</summary>
+    Friend Function Hidden(ByVal owner As Object, ByVal name As String) As Object
+        Dim type As Type = owner.GetType
+        Do Until type.GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) IsNot Nothing
+            type = type.BaseType
+        Loop
+        Return type.GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(owner)
+    End Function
 End Module
