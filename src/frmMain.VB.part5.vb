@@ -244,6 +244,7 @@ Partial Public Class frmMain
             g_objTrace.SetTrace = g_objOptions.Trace
 
             'set up positioning of form
+            Me.StartPosition = FormStartPosition.Manual
             Me.Top = g_objOptions.MainWindow.Top
             Me.Left = g_objOptions.MainWindow.Left
             Me.Height = g_objOptions.MainWindow.Height

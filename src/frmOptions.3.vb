@@ -88,7 +88,7 @@ Partial Public Class frmOptions
 
             ' If saving throws, the form stays visible with its edits intact.
             g_objOptions.SaveOptions()
-            Me.Visible = False
+            Me.Close()
 
         Catch ex As Exception
             ShowError(ex, strBeforeState)
@@ -254,12 +254,13 @@ Partial Public Class frmOptions
     Private Sub frmOptions_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         ' The dialog is hidden rather than disposed, so the same instance and its filled lists are
-        ' reused on the next show, and Load does not run again.
-        Me.Hide()
+        ' reused on the next show. A modal dialog is only hidden by its close, so it is left to close:
+        ' hiding it here or cancelling its close would leave its owner disabled.
+        If Not Me.Modal Then Me.Hide()
         m_LoadingFonts = False
         ' Cancelling the close keeps the form alive. Edits were already written to g_objOptions as
         ' they happened, so closing does not undo them; only cmdOK persists them.
-        e.Cancel = True
+        e.Cancel = Not Me.Modal
 
     End Sub
 

@@ -227,11 +227,13 @@ Public Class ConnectionTests
         Assert.Equal(0, main.objectTreeView.Nodes.Count)
         Assert.Equal(enApplicationStates.STATE_DISCONNECTED, g_objOptions.Connection.State)
 
-        main.Width = 950
+        main.SetBounds(120, 80, 950, main.Height)
         main.mnuExit.PerformClick()
         Assert.True(main.IsDisposed)
         saved.Load(OptionsFile)
         Assert.Equal("950", saved.SelectSingleNode("/Options/MainWindow/@Width").Value)
+        main = Start(Connect("DEVSERVER"))
+        Assert.Equal(New Rectangle(120, 80, 950, main.Height), main.Bounds)
         Assert.Empty(Errors)
     End Sub
 End Class

@@ -235,6 +235,22 @@ Public Class OptionsTests
     End Sub
 
     <Fact>
+    Public Sub Job1_FromTheMainWindow_OKAndCancelLeaveItEnabled_AndTheListsStayFilled()
+        Dim main As frmMain = Session.Main()
+        Dim objects As New List(Of Integer)
+        For Each button As Func(Of frmOptions, Button) In {Function(f As frmOptions) f.cmdOK, Function(f As frmOptions) f.cmdCancel, Function(f As frmOptions) f.cmdOK}
+            WhenShown(Of frmOptions)(Sub(f)
+                                         objects.Add(f.lvwObjects.Items.Count)
+                                         button(f).PerformClick()
+                                     End Sub)
+            main.mnuOptions.PerformClick()
+            Assert.True(main.Enabled)
+        Next
+        Assert.DoesNotContain(0, objects)
+        Assert.Empty(m_Popups)
+    End Sub
+
+    <Fact>
     Public Sub Job5_CancelClosesWithoutSaving()
         Dim f As frmOptions = OpenOptions()
         f.txtColumns.Value = 4
