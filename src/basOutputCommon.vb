@@ -1646,9 +1646,9 @@ Module basOutputCommon
             If ResetLineNumber Then
                 g_LineNumber = 1
             End If
-            ' CRLF becomes a single CR, which the vbCr branch treats as the line break; a lone LF
-            ' is not a break.
-            szSource = Replace(szSQL, vbCrLf, vbCr)
+            ' CRLF and a lone LF each become a single CR, which the vbCr branch treats as the line
+            ' break.
+            szSource = Replace(Replace(szSQL, vbCrLf, vbCr), vbLf, vbCr)
             Current = GetNextChar(szSource)
             ' Set before the first gutter, so wraps inside code get the continuation mark.
             m_PrintingCodeLine = True
@@ -1678,15 +1678,6 @@ Module basOutputCommon
 
                             Do While szSource <> ""
                                 Current = GetNextChar(szSource)
-                                If StartsWith(szSource, "*/") Then ' Check for end of comment
-
-                                    DrawText("*/")
-                                    Current = GetNextChar(szSource)
-                                    Current = GetNextChar(szSource)
-                                    Current = GetNextChar(szSource)
-                                    Exit Do
-
-                                End If
                                 ' Line breaks inside a block comment still end the line and print
                                 ' a gutter. The comment font is set again because the gutter
                                 ' changes the font.
@@ -1696,6 +1687,15 @@ Module basOutputCommon
                                     SetFonts(enFONTS.FONT_COMMENT, False)
                                 Else
                                     DrawText(Current)
+                                End If
+                                If StartsWith(szSource, "*/") Then ' Check for end of comment
+
+                                    DrawText("*/")
+                                    Current = GetNextChar(szSource)
+                                    Current = GetNextChar(szSource)
+                                    Current = GetNextChar(szSource)
+                                    Exit Do
+
                                 End If
                             Loop
                         Else

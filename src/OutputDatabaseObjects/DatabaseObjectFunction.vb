@@ -264,10 +264,10 @@ Module DatabaseObjectFunction
             End If
 
 
-            ' Only the fourth '/'-separated block of the Text property is passed to OutputScript.
-            ' If the text has fewer than four blocks, no Script section is printed.
+            ' The Text property's string form is Name=/Type=/Writable=/Value=. It is split at its
+            ' first three "/" only, so the fourth block holds the whole script, "/" included.
             If oFunction.Properties("Text").ToString <> "" Then
-                strTextBlocks = oFunction.Properties("Text").ToString.Split("/")
+                strTextBlocks = oFunction.Properties("Text").ToString.Split("/".ToCharArray, 4)
                 If strTextBlocks.Length >= 4 Then
                     OutputScript(After(strTextBlocks(3), "Value="))
                 End If

@@ -117,6 +117,12 @@ Public Class OutputTests
         g_frmPreview.cmdClose.PerformClick()
         Assert.True(g_frmPreview.IsDisposed)
 
+        Clipboard.SetText("SELECT 1" & vbLf & "/* over three years */" & vbLf)
+        m_Main.OutputObjects(enOutputType.PREVIEW, True)
+        Dim lines = PreviewItems().Where(Function(f) f(0) = "T").GroupBy(Function(f) f(10)).Select(Function(line) String.Concat(line.Select(Function(f) f(11))))
+        Assert.Equal({"00001 SELECT 1", "00002 /* over three years */"}, lines)
+        g_frmPreview.cmdClose.PerformClick()
+
         Clipboard.Clear()
         m_Main.OutputObjects(enOutputType.PREVIEW, True)
         Assert.Equal("00001", Pages(PreviewItems()).Single.Trim)
