@@ -486,6 +486,7 @@ Module basOutputCommon
                 tnCurrent = g_frmPreview.tvwDependencies.Nodes(0)
                 ourUrn(0) = tnCurrent.Tag
                 g_frmPreview.tvwDependencies.Nodes.Clear()
+                tnCurrent.Nodes.Clear()
                 g_frmPreview.tvwDependencies.Nodes.Add(tnCurrent)
                 root = scr.DiscoverDependencies(ourUrn, CType(0, DependencyType))
 

@@ -928,6 +928,7 @@ Friend Module DatabaseObjectTable
                             oTable.ExtendedProperties(0).Name = "MS_Description" Then
                     Else
                         If oOption.isRequired(enDetailLevel.dlPrintExtendedProperties) And Not g_OperationCancelled Then
+                            OutputExtendedProperties(oTable)
                         End If
                     End If
                 End If

@@ -470,6 +470,11 @@ Namespace OutputDatabaseObjects
         If oObjectOption.isRequired(enDetailLevel.dlPrintProperties) Then
           OutputProperties(oView)
         End If
+        If oView.ExtendedProperties.Count > 0 Then
+          If Not (oView.ExtendedProperties.Count = 1 And oView.ExtendedProperties(0).Name = "MS_Description") Then
+            If oObjectOption.isRequired(enDetailLevel.dlPrintExtendedProperties) And Not g_OperationCancelled Then OutputExtendedProperties(oView)
+          End If
+        End If
 
         DisplayStatus("")
         DoEvents()

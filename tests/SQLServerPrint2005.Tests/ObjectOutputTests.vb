@@ -14,8 +14,8 @@ Public Class ObjectOutputTests
     End Function
 
     <Theory>
-    <InlineData("Tables|Sales.Customers", "[Table] in database Sales|Customers who place orders.|Columns|Surrogate key of the customer.|name@domain|Primary Keys|PK_Customers|Foreign Keys|Triggers|trgCustomers_Audit|Script|Indexes|UQ_Customers_Email|Check Constraints|CK_Customers_Email|Dependencies|Objects that depend on Customers|Explicit Permissions|SalesReader [DatabaseRole]|Properties|184 KB")>
-    <InlineData("Views|Sales.vCustomerOrders", "[View] in database Sales|Orders with their customer's name.|Columns|Customer name, from Sales.Customers.|GBP|Script|Triggers|trgCustomerOrders_Insert|Indexes|Dependencies|usp_GetCustomerOrders|Explicit Permissions|ReportingApp [ApplicationRole]|Properties|Returns View Metadata")>
+    <InlineData("Tables|Sales.Customers", "[Table] in database Sales|Customers who place orders.|Columns|Surrogate key of the customer.|name@domain|Primary Keys|PK_Customers|Foreign Keys|Triggers|trgCustomers_Audit|Script|Indexes|UQ_Customers_Email|Check Constraints|CK_Customers_Email|Dependencies|Objects that depend on Customers|Explicit Permissions|SalesReader [DatabaseRole]|Properties|184 KB|Extended Properties|DataOwner", "", "PhoneNumber")>
+    <InlineData("Views|Sales.vCustomerOrders", "[View] in database Sales|Orders with their customer's name.|Columns|Customer name, from Sales.Customers.|GBP|Script|Triggers|trgCustomerOrders_Insert|Indexes|Dependencies|usp_GetCustomerOrders|Explicit Permissions|ReportingApp [ApplicationRole]|Properties|Returns View Metadata|Extended Properties|Audience")>
     <InlineData("Stored Procedures|Sales.usp_GetCustomerOrders", "[StoredProcedure] in database Sales|Lists one customer's orders.|Script|Sales.vCustomerOrders|Properties|Recompile|Extended Properties|J. Smith|Explicit Permissions|EXECUTE|Dependencies|vCustomerOrders")>
     <InlineData("Functions|dbo.fn_OrderTotal", "[UserDefinedFunction] in database Sales|Order total after discount.|Properties|Function Type|Script|ISNULL|Explicit Permissions|VIEW DEFINITION|Dependencies|usp_AddOrder", "years */|/ 100 FROM|00007 END")>
     <InlineData("Functions|System Functions|sys.fn_varbintohexstr", "Properties|Script|Parameters|@prefix|nvarchar(2)|N'0x'|(no default)")>
@@ -23,7 +23,7 @@ Public Class ObjectOutputTests
     <InlineData("User Defined Types|Amount", "[UserDefinedDataType] in database Sales|Money amounts in pounds and pence.|Properties|PositiveRule|Bound Columns|Balance|[Sales].[Customers]|Explicit Permissions|REFERENCES")>
     <InlineData("Rules|PositiveRule", "[Rule] in database Sales|Amounts may not be negative.|Script|@value|>0<|Dependencies|Objects that depend on PositiveRule|Properties|Owner")>
     <InlineData("Defaults|ZeroDefault", "[Default] in database Sales|Properties|Extended Properties|Release 1.0|Bound Columns|Balance|Bound Data Types|Amount|Script|dbo.ZeroDefault")>
-    Public Sub Object_PrintsItsSections(ByVal captions As String, ByVal expected As String, Optional ByVal script As String = "")
+    Public Sub Object_PrintsItsSections(ByVal captions As String, ByVal expected As String, Optional ByVal script As String = "", Optional ByVal notDependant As String = "")
         Dim html As String = Exported(captions.Split("|"c))
         For Each text As String In expected.Split("|"c)
             Assert.Contains(text, html)
@@ -33,6 +33,7 @@ Public Class ObjectOutputTests
         For Each text As String In script.Split("|"c)
             Assert.Contains(text, printed)
         Next
+        If notDependant <> "" Then Assert.DoesNotContain(notDependant, html.Substring(html.IndexOf("Objects that depend on")))
     End Sub
 
     <Fact>
