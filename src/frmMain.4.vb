@@ -30,6 +30,7 @@ Partial Public Class frmMain
             Dim objSelectedDatabase As Database
             Dim objSelectedTable As Table
             Dim objSelectedView As View
+            Dim objSelectedStoredProcedure As StoredProcedure
             Dim objSelectedUserDefinedFunction As UserDefinedFunction
             Dim objSelectedTrigger As DatabaseDdlTrigger
             Dim objSelectedAssembly As SqlAssembly
@@ -109,6 +110,13 @@ Partial Public Class frmMain
                             Else
                                 intNodeCount = intNodeCount + objSelectedDatabase.Views.Count
                             End If
+
+                        Case "StoredProcedures"
+
+                            objTagParent = getParentTreeNode(objNode, "Database").Tag
+                            objSelectedServerTag = objTagParent
+                            objSelectedDatabase = objSelectedServerTag.DatabaseObject
+                            intNodeCount = intNodeCount + objSelectedDatabase.StoredProcedures.Count
 
 
                         Case "Functions"
@@ -603,6 +611,27 @@ Partial Public Class frmMain
 
                                 End If
 
+                                objNode.Tag = objSelectedServerTag
+                                OutputNode(objNode, intNodeCount)
+
+                                objNode = Nothing
+                                DoEvents()
+                                If g_OperationCancelled Then Exit For
+
+                            Next
+
+                        Case "StoredProcedures"
+
+                            objTagParent = getParentTreeNode(objNode, "Database").Tag
+                            objSelectedServerTag = objTagParent
+                            objSelectedDatabase = objSelectedServerTag.DatabaseObject
+
+                            For Each objSelectedStoredProcedure In objSelectedDatabase.StoredProcedures
+
+                                objSelectedServerTag.DatabaseObject = objSelectedStoredProcedure
+                                objSelectedServerTag.PopulateOnExpand = False
+
+                                objNode = New TreeNode(objSelectedStoredProcedure.Schema.ToString & "." & objSelectedStoredProcedure.Name)
                                 objNode.Tag = objSelectedServerTag
                                 OutputNode(objNode, intNodeCount)
 

@@ -70,5 +70,10 @@ Public Class ObjectOutputTests
             triggerOption(enDetailLevel.dlPrintOnNewPage) = False
             g_objOptions.SaveOptions()
         End Try
+        ' A tree refreshed as a user would has its Stored Procedures folder unexpanded again.
+        Session.Main.mnuRefresh.PerformClick()
+        Dim procedures As String = Exported("Stored Procedures")
+        Assert.Contains("[usp_GetCustomerOrders]", procedures)
+        Assert.Contains("[usp_AddOrder]", procedures)
     End Sub
 End Class
