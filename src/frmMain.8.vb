@@ -150,7 +150,10 @@ Partial Public Class frmMain
                 Case "Print" : doPrint()
                 Case "Preview" : doPreview()
                 Case "Export" : doExport()
-                Case "ConfigureObjectOptions", "Options" : doOptions()
+                ' The page is chosen once the dialog is up: under Mono, a page chosen while the dialog
+                ' is hidden stays covered by the page shown before.
+                Case "ConfigureObjectOptions" : BeginInvoke(New MethodInvoker(Sub() m_frmOptions.OptionsNodeSelected(m_frmOptions.trwOptions.Nodes(enOptionsTabs.TBMAIN_OBJECT_OUTPUT_OPTIONS.ToString)))) : doOptions()
+                Case "Options" : doOptions()
                 Case "About" : doAbout()
             End Select
         Catch ex As Exception

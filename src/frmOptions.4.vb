@@ -50,7 +50,7 @@ Partial Public Class frmOptions
         End If
     End Sub
 
-    Private Sub OptionsNodeSelected(ByVal thisNode As System.Windows.Forms.TreeNode)
+    Friend Sub OptionsNodeSelected(ByVal thisNode As System.Windows.Forms.TreeNode)
         ' Tag holds an enOptionsTabs value. The outer tab control is switched to its first page
         ' before the inner page is chosen.
         Dim iIndex As Integer = CInt(thisNode.Tag)
