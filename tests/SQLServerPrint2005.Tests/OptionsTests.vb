@@ -235,7 +235,7 @@ Public Class OptionsTests
     End Sub
 
     <Fact>
-    Public Sub Job1_FromTheMainWindow_OKAndCancelLeaveItEnabled_AndTheListsStayFilled()
+    Public Sub Job1_FromTheMainWindow_OKAndCancelLeaveItEnabled_ListsStayFilled_ObjectOptionsOpenOnTheirPage()
         Dim main As frmMain = Session.Main()
         Dim objects As New List(Of Integer)
         For Each button As Func(Of frmOptions, Button) In {Function(f As frmOptions) f.cmdOK, Function(f As frmOptions) f.cmdCancel, Function(f As frmOptions) f.cmdOK}
@@ -247,6 +247,14 @@ Public Class OptionsTests
             Assert.True(main.Enabled)
         Next
         Assert.DoesNotContain(0, objects)
+
+        Dim options As frmOptions = Nothing
+        WhenShown(Of frmOptions)(Sub(f)
+                                     options = f
+                                     f.cmdCancel.PerformClick()
+                                 End Sub)
+        main.ContextMenuStrip.Items("ConfigureObjectOptions").PerformClick()
+        Assert.Same(options.tbMain_ObjectsOutputOptions, options.tbMain.SelectedTab)
         Assert.Empty(m_Popups)
     End Sub
 
