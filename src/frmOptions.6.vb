@@ -76,6 +76,7 @@ Partial Public Class frmOptions
             AddHandler lvwObjects.Resize, AddressOf lvwObjectsResize
             AddHandler lvwObjectOptions.ItemChecked, AddressOf lvwObjectOptionsItemChecked
             AddHandler lvwObjectOptions.Resize, AddressOf lvwObjectOptionsResize
+            AddHandler vsPrinter.StartDocEvent, AddressOf VsPrinterStartDocEvent
 
             AddHandler lstFontFor.SelectedIndexChanged, AddressOf lstFontForSelectedIndexChanged
             AddHandler cboFontName.SelectedIndexChanged, AddressOf cboFontNameSelectedIndexChanged

@@ -51,6 +51,25 @@ Friend Class frmPreview
         End If
     End Sub
 
+    ''' <summary>
+    ''' Each page takes the header and footer of its own page number; a contents page counts its
+    ''' Roman page number up and sets its own. Cover-sheet pages keep none.
+    ''' </summary>
+    Private Sub vsPrinter_NewPageEvent(ByVal sender As Object, ByVal e As EventArgs) Handles vsPrinter.NewPageEvent
+        If g_CurrentPrintingMode = enPrinting.PRINTING_TOC Then
+            g_TocPageNumber += 1
+            OutputPageHeaderFooter(PAGE_EVENTS.PAGE_EVENT_NEW_PAGE)
+        End If
+        SetHeaderFooter(PAGE_EVENTS.PAGE_EVENT_NEW_PAGE)
+    End Sub
+
+    ''' <summary>
+    ''' The page's footer goes into an RTF export before the page is finished.
+    ''' </summary>
+    Private Sub vsPrinter_EndPage(ByVal sender As Object, ByVal e As EventArgs) Handles vsPrinter.EndPage
+        ExportFooter()
+    End Sub
+
     Private Sub frmPreview_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
         If Me.WindowState = FormWindowState.Normal Then g_objOptions.Preview.WindowCoordinates = String.Join(",", Left, Top, Width, Height)
     End Sub

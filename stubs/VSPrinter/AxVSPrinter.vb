@@ -38,12 +38,21 @@ Namespace AxVSPrinter7Lib
 #End Region
 
 #Region "Document"
+        ''' <summary>Raised by StartDoc once the first page is open, before its NewPageEvent.</summary>
+        Public Event StartDocEvent As EventHandler
+        ''' <summary>Raised each time a page starts: at StartDoc, NewPage and automatic page breaks.</summary>
+        Public Event NewPageEvent As EventHandler
+        ''' <summary>Raised before a page is finished with its header, footer and border.</summary>
+        Public Event EndPage As EventHandler
+
         Public Sub StartDoc()
             m_Pages.Clear()
             m_Open = True
             m_Ready = ReadyStateSettings.vsPRBusy
             ResetLayout()
             OpenPage()
+            RaiseEvent StartDocEvent(Me, EventArgs.Empty)
+            RaiseEvent NewPageEvent(Me, EventArgs.Empty)
             UpdateView()
         End Sub
 
@@ -70,6 +79,7 @@ Namespace AxVSPrinter7Lib
             If Not m_Open Then StartDoc() : Return
             ClosePage()
             OpenPage()
+            RaiseEvent NewPageEvent(Me, EventArgs.Empty)
             If m_Pages.Count Mod 5 = 0 Then UpdateView()
         End Sub
 

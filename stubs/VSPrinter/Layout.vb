@@ -408,6 +408,7 @@ Namespace AxVSPrinter7Lib
         Private Sub ClosePage()
             If m_Page Is Nothing Then Return
             FinishLine()
+            RaiseEvent EndPage(Me, EventArgs.Empty)
             Dim p As DocPage = m_Page
             Dim style As Integer = FontStyleBits(HdrFontBold, HdrFontItalic, HdrFontUnderline)
             Dim f As Font = GetFont(HdrFontName, HdrFontSize, style)
