@@ -194,8 +194,18 @@ Public Class OutputTests
         Export("HTMLPaged", "paged.html")
         Assert.Contains("Page 1 of", File.ReadAllText(Path.Combine(m_Folder, "paged1.html")))
         Assert.Contains("Customers who place orders.", String.Concat(Directory.GetFiles(m_Folder, "paged*.html").Select(AddressOf File.ReadAllText)))
-        Assert.Contains("Customers who place orders.", File.ReadAllText(Export("Rtf", "doc.rtf")))
-        Assert.Contains("Customers who place orders.", Run("pdftotext", """" & Export("PDF", "doc.pdf") & """ -"))
+        Dim rtf As String = File.ReadAllText(Export("Rtf", "doc.rtf"))
+        Assert.Contains("Customers who place orders.", rtf)
+        Dim pdf As String = Run("pdftotext", """" & Export("PDF", "doc.pdf") & """ -")
+        Assert.Contains("Customers who place orders.", pdf)
+        ' The shipped footer is "Page {Page Number}|{Object Name}|{Datetime}": the pages the table runs
+        ' onto are numbered one after another, and the RTF export holds each page's footer.
+        Dim numbers As List(Of String) = Regex.Matches(pdf, "Page \d+").Cast(Of Match).Select(Function(m) m.Value).ToList
+        Assert.True(numbers.Count > 1)
+        Assert.Equal(Enumerable.Range(1, numbers.Count).Select(Function(n) "Page " & n), numbers)
+        For Each number As String In numbers
+            Assert.Contains(number & " \tab [Sales].[Customers] \tab ", rtf)
+        Next
         Assert.Null(g_frmPreview)
         Assert.Empty(Errors)
 
