@@ -209,6 +209,7 @@ Public Class OutputTests
         Dim numbers As List(Of String) = Regex.Matches(pdf, "Page \d+").Cast(Of Match).Select(Function(m) m.Value).ToList
         Assert.True(numbers.Count > 1)
         Assert.Equal(Enumerable.Range(1, numbers.Count).Select(Function(n) "Page " & n), numbers)
+        Assert.Matches("Page i\s", pdf)
         For Each number As String In numbers
             Assert.Contains(number & " \tab [Sales].[Customers] \tab ", rtf)
         Next
