@@ -29,7 +29,7 @@ Public Class ObjectOutputTests
             Assert.Contains(text, html)
         Next
         ' A script is printed a character at a time; its runs are read back joined.
-        Dim printed As String = System.Text.RegularExpressions.Regex.Replace(html, "<[^>]*>|\r?\n", "")
+        Dim printed As String = Regex.Replace(html, "<[^>]*>|\r?\n", "")
         For Each text As String In script.Split("|"c)
             Assert.Contains(text, printed)
         Next
