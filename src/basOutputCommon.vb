@@ -1984,7 +1984,7 @@ Module basOutputCommon
 
     ''' <summary>
     ''' Refreshes header and footer only in object-details mode, so cover-sheet and contents pages
-    ''' keep what they set.
+    ''' keep what they set. A new page's header also goes into an RTF export.
     ''' </summary>
     Friend Sub SetHeaderFooter(ByVal PageEvent As PAGE_EVENTS)
         Dim lResult As String = ""
@@ -1996,6 +1996,7 @@ Module basOutputCommon
                 With g_vsPrinter
                     .Header = GetHeaderText()
                     .Footer = GetFooterText()
+                    If PageEvent = PAGE_EVENTS.PAGE_EVENT_NEW_PAGE Then ExportHeader()
 
                 End With
             End If

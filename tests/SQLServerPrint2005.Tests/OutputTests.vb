@@ -205,13 +205,17 @@ Public Class OutputTests
         Dim pdf As String = Run("pdftotext", """" & Export("PDF", "doc.pdf") & """ -")
         Assert.Contains("Customers who place orders.", pdf)
         ' The shipped footer is "Page {Page Number}|{Object Name}|{Datetime}": the pages the table runs
-        ' onto are numbered one after another, and the RTF export holds each page's footer.
+        ' onto are numbered one after another, and the RTF export holds each page's footer, and
+        ' the shipped header "{Server Name}|{Database Name}" once on each page.
         Dim numbers As List(Of String) = Regex.Matches(pdf, "Page \d+").Cast(Of Match).Select(Function(m) m.Value).ToList
         Assert.True(numbers.Count > 1)
         Assert.Equal(Enumerable.Range(1, numbers.Count).Select(Function(n) "Page " & n), numbers)
         Assert.Matches("Page i\s", pdf)
         For Each number As String In numbers
             Assert.Contains(number & " \tab [Sales].[Customers] \tab ", rtf)
+        Next
+        For Each page As String In rtf.Split({"\page"}, StringSplitOptions.None)
+            Assert.Equal(1, Regex.Matches(page, Regex.Escape(" \tab DEVSERVER \tab Sales\par ")).Count)
         Next
         Assert.Null(g_frmPreview)
         Assert.Empty(Errors)
