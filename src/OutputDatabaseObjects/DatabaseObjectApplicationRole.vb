@@ -111,6 +111,7 @@ Friend Module DatabaseObjectApplicationRole
 			' later roles do so only when the dlPrintOnNewPage option is set.
 			If m_FirstTime = True Then
 				basOutputCommon.PrepareNewPage()
+				m_FirstTime = False
 			ElseIf oObjectOption.isRequired(enDetailLevel.dlPrintOnNewPage) Then
 				basOutputCommon.PrepareNewPage()
 			End If

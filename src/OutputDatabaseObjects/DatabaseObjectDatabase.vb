@@ -456,6 +456,7 @@ Module DatabaseObjectDatabase
             ' Otherwise a page break happens only when the object options ask for one.
             If m_FirstTime Then
                 Call PrepareNewPage()
+                m_FirstTime = False
             Else
                 If oOptions.isRequired(enDetailLevel.dlPrintOnNewPage) Then
                     PrepareNewPage()

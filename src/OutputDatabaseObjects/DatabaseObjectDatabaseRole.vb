@@ -136,6 +136,7 @@ Namespace OutputDatabaseObjects
                 ' only when the print-on-new-page option is set.
                 If m_FirstTime Then
                     PrepareNewPage()
+                    m_FirstTime = False
                 Else
                     If CBool(oObjectOptions.isRequired(enDetailLevel.dlPrintOnNewPage)) Then
                         PrepareNewPage()

@@ -317,6 +317,7 @@ Friend Module DatabaseObjectLogin
             ' page is started only when the login options ask for one.
             If m_FirstTime = True Then
                 PrepareNewPage()
+                m_FirstTime = False
             Else
                 If oOptions.isRequired(enDetailLevel.dlPrintOnNewPage) = True Then
                     PrepareNewPage()

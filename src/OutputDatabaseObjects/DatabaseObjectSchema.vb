@@ -266,6 +266,7 @@ Namespace OutputDatabaseObjects
 				' says.
 				If m_FirstTime Then
 					PrepareNewPage()
+					m_FirstTime = False
 				Else
 					If CBool(objectOption.isRequired(enDetailLevel.dlPrintOnNewPage)) Then
 						PrepareNewPage()

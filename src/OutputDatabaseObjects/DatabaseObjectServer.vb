@@ -677,6 +677,7 @@ Friend Module DatabaseObjectServer
             ' new page is started only when the print-on-new-page option is set.
             If m_FirstTime Then
                 PrepareNewPage()
+                m_FirstTime = False
             ElseIf oOptions.isRequired(enDetailLevel.dlPrintOnNewPage) Then
                 PrepareNewPage()
             End If

@@ -113,6 +113,7 @@ Module DatabaseObjectServerRole
             ' each role on its own page.
             If m_FirstTime Then
                 PrepareNewPage()
+                m_FirstTime = False
             ElseIf CBool(oDetails.isRequired(enDetailLevel.dlPrintOnNewPage)) Then
                 PrepareNewPage()
             End If

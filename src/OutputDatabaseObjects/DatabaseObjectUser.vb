@@ -286,6 +286,7 @@ Module DatabaseObjectUser
 			g_CurrentObject = oUser
 			If m_FirstTime Then
 				PrepareNewPage() 'Always start new page if this is first object to print
+				m_FirstTime = False
 			ElseIf CBool(objOption.isRequired(enDetailLevel.dlPrintOnNewPage)) Then
 				PrepareNewPage()
 			End If

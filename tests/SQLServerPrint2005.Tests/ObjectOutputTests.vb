@@ -75,5 +75,11 @@ Public Class ObjectOutputTests
         Dim procedures As String = Exported("Stored Procedures")
         Assert.Contains("[usp_GetCustomerOrders]", procedures)
         Assert.Contains("[usp_AddOrder]", procedures)
+        ' With the new-page option off, as given for these kinds, after the first object each follows
+        ' on the page in hand: some page holds two of the kind's headings.
+        For Each row As String() In From kind In {"SqlAssembly|Databases|Sales|Assemblies", "Default|Databases|Sales|Defaults", "Rule|Databases|Sales|Rules",
+                                                    "User|Databases|Sales|Users", "ApplicationRole|Databases|Sales|Application Roles", "DatabaseRole|Databases|Sales|Database Roles", "ServerRole|Server Roles"} Select kind.Split("|"c)
+            Assert.True(Export(row.Skip(1).ToArray).Split({"<div class=""page"""}, StringSplitOptions.None).Any(Function(page) page.Split({">[" & row(0) & "]"}, StringSplitOptions.None).Length > 2), row(0))
+        Next
     End Sub
 End Class
