@@ -248,9 +248,10 @@ Module DatabaseObjectDefault
 
             If objOptions.isRequired(enDetailLevel.dlPrintScript) And Not g_OperationCancelled Then
                 ' The script is taken from the fourth '/'-separated piece of Text, after "Value=".
-                ' With fewer than four pieces no Script section is printed.
+                ' Text is split at its first three '/' only, so that piece holds the whole script,
+                ' '/' included. With fewer than four pieces no Script section is printed.
                 If oDefault.Properties("Text").ToString <> "" Then
-                    sScript = oDefault.Properties("Text").ToString.Split("/"c)
+                    sScript = oDefault.Properties("Text").ToString.Split("/".ToCharArray, 4)
                     If sScript.Length >= 4 Then
                         OutputScript(basMain.After(sScript(3), "Value="))
                     End If

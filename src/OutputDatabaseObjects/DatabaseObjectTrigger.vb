@@ -188,7 +188,7 @@ Friend Module DatabaseObjectTrigger
                 For i = 0 To OrderedProperties.Count - 1
                     oProperty = OrderedProperties.GetByIndex(i)
 
-                    sVal = oProperty.Value.ToString
+                    sVal = Convert.ToString(oProperty.Value)
 
                     Select Case oProperty.Name
                         ' Text is left out because the script section already prints it.
@@ -284,10 +284,10 @@ Friend Module DatabaseObjectTrigger
             ' The script is skipped once the user has cancelled, even when the option asks for it.
             If g_objCurrentObjectOptions.isRequired(enDetailLevel.dlPrintScript) And (Not g_OperationCancelled) Then
                 If oTrigger.Properties("Text").ToString <> "" Then
-                    ' The script is taken from the Text property's string: it is split on '/' and
-                    ' the fourth piece is used from "Value=" on. With fewer than four pieces no
-                    ' script section is printed.
-                    Dim lines() As String = oTrigger.Properties("Text").ToString.Split("/"c)
+                    ' The script is taken from the Text property's string: it is split at its first
+                    ' three '/' and the fourth piece, the whole script, is used from "Value=" on.
+                    ' With fewer than four pieces no script section is printed.
+                    Dim lines() As String = oTrigger.Properties("Text").ToString.Split("/".ToCharArray, 4)
                     If lines.Length >= 4 Then
                         OutputScript(After(lines(3), "Value="))
                     End If

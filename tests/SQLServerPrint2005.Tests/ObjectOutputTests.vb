@@ -22,7 +22,8 @@ Public Class ObjectOutputTests
     <InlineData("Assemblies|SalesClr", "[SqlAssembly] in database Sales|Properties|Assembly Security Level|Extended Properties|SalesClr release 1.2|Explicit Permissions|CONTROL|Dependencies|RegexUtilities")>
     <InlineData("User Defined Types|Amount", "[UserDefinedDataType] in database Sales|Money amounts in pounds and pence.|Properties|PositiveRule|Bound Columns|Balance|[Sales].[Customers]|Explicit Permissions|REFERENCES")>
     <InlineData("Rules|PositiveRule", "[Rule] in database Sales|Amounts may not be negative.|Script|@value|>0<|Dependencies|Objects that depend on PositiveRule|Properties|Owner")>
-    <InlineData("Defaults|ZeroDefault", "[Default] in database Sales|Properties|Extended Properties|Release 1.0|Bound Columns|Balance|Bound Data Types|Amount|Script|dbo.ZeroDefault")>
+    <InlineData("Defaults|ZeroDefault", "[Default] in database Sales|Properties|Extended Properties|Release 1.0|Bound Columns|Balance|Bound Data Types|Amount|Script|dbo.ZeroDefault", "AS 0 /* no amount yet */")>
+    <InlineData("Database Triggers|.trgPreventDropTable", "[DatabaseDdlTrigger] in database Sales|Script|Properties|Extended Properties|CHG-1042", "scripts only */|ROLLBACK")>
     Public Sub Object_PrintsItsSections(ByVal captions As String, ByVal expected As String, Optional ByVal script As String = "", Optional ByVal notDependant As String = "")
         Dim html As String = Exported(captions.Split("|"c))
         For Each text As String In expected.Split("|"c)
@@ -34,6 +35,17 @@ Public Class ObjectOutputTests
             Assert.Contains(text, printed)
         Next
         If notDependant <> "" Then Assert.DoesNotContain(notDependant, html.Substring(html.IndexOf("Objects that depend on")))
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseTrigger_PropertyWithoutValue_PrintsTheOthers()
+        Dim context = g_objServer.Databases("Sales").Triggers("trgPreventDropTable").Properties("ExecutionContext")
+        context.Value = Nothing
+        Try
+            Assert.Contains("Quoted Identifier Status", Exported("Database Triggers", ".trgPreventDropTable"))
+        Finally
+            context.Value = "Caller"
+        End Try
     End Sub
 
     <Fact>
