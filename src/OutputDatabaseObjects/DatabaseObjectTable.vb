@@ -226,8 +226,9 @@ Friend Module DatabaseObjectTable
 
                         .OutputHeader()
 
-                        ' getDescription is called only when the check has extended properties.
-                        If oCheck.ExtendedProperties.Count > 0 Then pstrProperties = getDescription(oCheck.ExtendedProperties)
+                        ' getDescription is called only when the check has extended properties;
+                        ' a check without them has no description.
+                        If oCheck.ExtendedProperties.Count > 0 Then pstrProperties = getDescription(oCheck.ExtendedProperties) Else pstrProperties = ""
 
                         .AddColumns(oCheck.Name)
                         .AddColumns(pstrProperties)
@@ -472,9 +473,7 @@ Friend Module DatabaseObjectTable
                     End If
 
                     .AddColumns(IIf(oIndex.IsClustered, "X", " "))
-                    ' Only DriUniqueKey sets the unique mark, so a primary key index leaves this
-                    ' cell blank.
-                    .AddColumns(IIf(oIndex.IndexKeyType = IndexKeyType.DriUniqueKey, "X", " "))
+                    .AddColumns(IIf(oIndex.IsUnique, "X", " "))
                     .AddColumns(oIndex.FillFactor)
 
                     ' the index field in the constraint table is not script index.
@@ -585,7 +584,7 @@ Friend Module DatabaseObjectTable
                         End If
 
                         .AddColumns(IIf(oIndex.IsClustered, "X", " "))
-                        .AddColumns(IIf(oIndex.IndexKeyType = IndexKeyType.DriUniqueKey, "X", " "))
+                        .AddColumns(IIf(oIndex.IsUnique, "X", " "))
 
                         .AddColumns(oIndex.FillFactor)
 
@@ -991,7 +990,7 @@ Friend Module DatabaseObjectTable
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont(oFont.Name, oFont.Size + 1, oFont.Foreground, True, oFont.Italic, False)
 
-                If oTrigger.ExtendedProperties.Count > 0 Then pstrProperties = getDescription(oTrigger.ExtendedProperties)
+                If oTrigger.ExtendedProperties.Count > 0 Then pstrProperties = getDescription(oTrigger.ExtendedProperties) Else pstrProperties = ""
 
                 With g_objTableGrid
                     .Initialise(g_vsPrinter)

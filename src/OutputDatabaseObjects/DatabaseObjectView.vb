@@ -141,10 +141,9 @@ Namespace OutputDatabaseObjects
               .AddColumns("")
             End If
 
-            ' "X" marks a true flag and a blank marks false. Only a unique-key index
-            ' (DriUniqueKey) is flagged as unique.
+            ' "X" marks a true flag and a blank marks false.
             .AddColumns(IIf(oIndex.IsClustered, "X", " "))
-            .AddColumns(IIf(oIndex.IndexKeyType = IndexKeyType.DriUniqueKey, "X", " "))
+            .AddColumns(IIf(oIndex.IsUnique, "X", " "))
             .AddColumns(oIndex.FillFactor)
 
             ' The first indexed column already shares the index's row. Each further column gets a

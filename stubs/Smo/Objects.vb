@@ -231,6 +231,7 @@ Namespace Microsoft.SqlServer.Management.Smo
     Public Class Index
         Inherits NamedSmoObject
         Public ReadOnly Property IsClustered As Boolean = Node.Bool("IsClustered")
+        Public ReadOnly Property IsUnique As Boolean = Node.Bool("IsUnique")
         Public ReadOnly Property FillFactor As Integer = Node.Int("FillFactor")
         Public ReadOnly Property IndexKeyType As IndexKeyType = [Enum].Parse(GetType(IndexKeyType), If(Node.Str("IndexKeyType"), "None"), True)
         Public ReadOnly Property IndexedColumns As SmoCollection(Of IndexedColumn) = Collect(Of IndexedColumn)("IndexedColumn")

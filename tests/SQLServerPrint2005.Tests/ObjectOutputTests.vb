@@ -14,8 +14,9 @@ Public Class ObjectOutputTests
     End Function
 
     <Theory>
-    <InlineData("Tables|Sales.Customers", "[Table] in database Sales|Customers who place orders.|Columns|Surrogate key of the customer.|name@domain|Primary Keys|PK_Customers|Foreign Keys|Triggers|trgCustomers_Audit|Script|Indexes|UQ_Customers_Email|Check Constraints|CK_Customers_Email|Dependencies|Objects that depend on Customers|Explicit Permissions|SalesReader [DatabaseRole]|Properties|184 KB|Extended Properties|DataOwner", "", "PhoneNumber")>
+    <InlineData("Tables|Sales.Customers", "[Table] in database Sales|Customers who place orders.|Columns|Surrogate key of the customer.|name@domain|Primary Keys|PK_Customers|Foreign Keys|Triggers|trgCustomers_Audit|Script|Indexes|UQ_Customers_Email|Check Constraints|CK_Customers_Email|Dependencies|Objects that depend on Customers|Explicit Permissions|SalesReader [DatabaseRole]|Properties|184 KB|Extended Properties|DataOwner", "CK_Customers_NameCreated|trgCustomers_NoDeleteExisting", "PhoneNumber")>
     <InlineData("Views|Sales.vCustomerOrders", "[View] in database Sales|Orders with their customer's name.|Columns|Customer name, from Sales.Customers.|GBP|Script|Triggers|trgCustomerOrders_Insert|Indexes|Dependencies|usp_GetCustomerOrders|Explicit Permissions|ReportingApp [ApplicationRole]|Properties|Returns View Metadata|Extended Properties|Audience")>
+    <InlineData("Views|Reporting.vOrderTotals", "[View] in database Sales|Indexes|IX_vOrderTotals", "IX_vOrderTotalsCustomerIDXX0")>
     <InlineData("Stored Procedures|Sales.usp_GetCustomerOrders", "[StoredProcedure] in database Sales|Lists one customer's orders.|Script|Sales.vCustomerOrders|Properties|Recompile|Extended Properties|J. Smith|Explicit Permissions|EXECUTE|Dependencies|vCustomerOrders")>
     <InlineData("Functions|dbo.fn_OrderTotal", "[UserDefinedFunction] in database Sales|Order total after discount.|Properties|Function Type|Script|ISNULL|Explicit Permissions|VIEW DEFINITION|Dependencies|usp_AddOrder", "years */|/ 100 FROM|00007 END")>
     <InlineData("Functions|System Functions|sys.fn_varbintohexstr", "Properties|Script|Parameters|@prefix|nvarchar(2)|N'0x'|(no default)")>
