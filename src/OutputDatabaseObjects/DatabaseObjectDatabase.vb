@@ -952,10 +952,9 @@ Module DatabaseObjectDatabase
                     End Select
                 Next
                 ' Both loops add to the same SortedList, and SortedList.Add throws on a duplicate
-                ' key. A name present in both collections therefore ends the method in the Catch,
-                ' and the grid body is not printed.
+                ' key, so a name already listed among the options above is not added again.
                 For Each oProperty In oDatabase.Properties
-                    If oOptions.isPropertyToOutput(oProperty.Name) Then
+                    If oOptions.isPropertyToOutput(oProperty.Name) And Not oSortedList.ContainsKey(oProperty.Name) Then
                         oSortedList.Add(oProperty.Name, oProperty)
                     End If
                 Next

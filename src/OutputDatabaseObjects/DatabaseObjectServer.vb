@@ -917,6 +917,8 @@ Friend Module DatabaseObjectServer
         Try
             g_objTrace.SetContext(COMPONENT_NAME, ME_NAME)
 
+            If g_OperationCancelled Then Exit Sub
+
             OutputHeading(0, CStr(getControlMessageText("OutputLayout", "ExplicitPermissions")))
 
             If oPIS.Length = 0 Then

@@ -28,6 +28,14 @@ Public Class SecurityOutputTests
         AssertHas(Export("Databases", "Sales", "Sales details"), "General", "Miscellaneous", "Files", "File Groups", "Options",
                   "Explicit Permissions", "Mirroring", "Sales_Archive1", "ARCHIVE", "Recovery Model", "ReportUser [User]",
                   "Showplan", "Backup database", "Mirroring Timeout")
+        ' A property asked for that is also a database option is printed once in the Options grid.
+        Dim properties As Hashtable = g_objOptions.ObjectOptions("Database").Properties
+        properties("RecoveryModel") = New stProperty With {.Name = "RecoveryModel", .Output = True}
+        Try
+            AssertHas(Export("Databases", "Sales", "Sales details"), "Options", "Page Verify", "Recovery Model")
+        Finally
+            properties.Remove("RecoveryModel")
+        End Try
     End Sub
 
     <Fact>
