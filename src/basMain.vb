@@ -7,14 +7,14 @@ Module basMain
 
     Declare Function HTMLHelp_ContextId Lib "hhctrl.ocx" Alias "HtmlHelpA" (ByVal hWnd As IntPtr, ByVal lpHelpFile As String, ByVal wCommand As Integer, ByVal dwData As Integer) As Integer
     Friend Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hwnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
-    Friend Declare Function GetDesktopWindow Lib "user32" () As Long
-    Friend Declare Function HtmlHelp Lib "hhctrl.ocx" Alias "HtmlHelpA" (ByVal hwndCaller As Long, ByVal pszFile As String, ByVal uCommand As Long, ByVal dwData As Long) As Long
-    Declare Function GetDC Lib "user32" (ByVal hwnd As Long) As Long
-    Declare Function ReleaseDC Lib "user32" (ByVal hwnd As Long, ByVal hdc As Long) As Long
-    Declare Function BitBlt Lib "gdi32" (ByVal hDestDC As Long, ByVal X As Long, ByVal Y As Long, ByVal nWidth As Long, ByVal nHeight As Long, ByVal hSrcDC As Long, ByVal xSrc As Long, ByVal ySrc As Long, ByVal dwRop As Long) As Long
-    Declare Function CreateCompatibleDC Lib "gdi32" (ByVal hdc As Long) As Long
-    Declare Function DeleteDC Lib "gdi32" (ByVal hdc As Long) As Long
-    Declare Function SelectObject Lib "gdi32" (ByVal hdc As Long, ByVal hObject As Long) As Long
+    Friend Declare Function GetDesktopWindow Lib "user32" () As IntPtr
+    Friend Declare Function HtmlHelp Lib "hhctrl.ocx" Alias "HtmlHelpA" (ByVal hwndCaller As IntPtr, ByVal pszFile As String, ByVal uCommand As Integer, ByVal dwData As Integer) As IntPtr
+    Declare Function GetDC Lib "user32" (ByVal hwnd As IntPtr) As IntPtr
+    Declare Function ReleaseDC Lib "user32" (ByVal hwnd As IntPtr, ByVal hdc As IntPtr) As Integer
+    Declare Function BitBlt Lib "gdi32" (ByVal hDestDC As IntPtr, ByVal X As Integer, ByVal Y As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal hSrcDC As IntPtr, ByVal xSrc As Integer, ByVal ySrc As Integer, ByVal dwRop As Integer) As Integer
+    Declare Function CreateCompatibleDC Lib "gdi32" (ByVal hdc As IntPtr) As IntPtr
+    Declare Function DeleteDC Lib "gdi32" (ByVal hdc As IntPtr) As Integer
+    Declare Function SelectObject Lib "gdi32" (ByVal hdc As IntPtr, ByVal hObject As IntPtr) As IntPtr
     Public Structure BITMAPINFOHEADER
         Public biSize As Long
         Public biWidth As Long
@@ -1038,7 +1038,7 @@ Quick_exit:
             szElement = szElement.Replace(sHeaderTextID, "")
             Return szElement
         Catch ex As Exception
-
+            ShowError(ex, szMacrovalue)
         End Try
         Return szMacrovalue
 
@@ -1138,14 +1138,14 @@ Quick_exit:
         ' There are 1440 twips per inch, so twips per pixel depends on the screen resolution
         '************************************************************************************************
         '  VB .NET Class
-        Dim c As New System.Windows.Forms.Control
-        Dim g As System.Drawing.Graphics = c.CreateGraphics()
-        Dim f As PointF = New PointF()
-        If Direction = 0 Then
-            Return (1440 / g.DpiX) * p
-        Else
-            Return (1440 / g.DpiY) * p
-        End If
+        Using c As New System.Windows.Forms.Control, g As System.Drawing.Graphics = c.CreateGraphics()
+            Dim f As PointF = New PointF()
+            If Direction = 0 Then
+                Return (1440 / g.DpiX) * p
+            Else
+                Return (1440 / g.DpiY) * p
+            End If
+        End Using
 
     End Function
 
@@ -1163,13 +1163,14 @@ Quick_exit:
         Dim EnvironmentVariableValue As String = ""
         Dim szTemp As String = ""
         Dim blnLoop As Boolean
+        Dim nStartPos As Integer = 1
 
         '******************************************
         'If no % sign do nothing just exit
         '******************************************
         blnLoop = True
         Do While blnLoop = True
-            nFirstCharacterPos = InStr(InputString, "%")
+            nFirstCharacterPos = InStr(nStartPos, InputString, "%")
             If nFirstCharacterPos = 0 Then
                 blnLoop = False
             Else
@@ -1184,9 +1185,10 @@ Quick_exit:
                         InputString = szTemp
                     Else
                         ' This is to handle the possibility tht there is a second pair of adjacent %
-                        ' characters
-                        If (nNextCharacterPos + 2) > Len(szTemp) Then
-                            szTemp = Mid(InputString, CInt("%%"))
+                        ' characters: the pair is kept and the search goes on after it
+                        If nNextCharacterPos < Len(InputString) Then
+                            szTemp = Mid(InputString, nNextCharacterPos + 1)
+                            nStartPos = nNextCharacterPos + 1
                             If szTemp = "" Then
                                 blnLoop = False
                             Else
@@ -1222,6 +1224,7 @@ Quick_exit:
         f.X = t.X / 1440 * g.DpiX
         f.Y = t.Y / 1440 * g.DpiY
         g.Dispose()
+        c.Dispose()
         Return f
     End Function
 
