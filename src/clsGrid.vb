@@ -126,7 +126,7 @@ Class clsGrid
             If g_objOptions.Printer.ColorMode Then
                 HeaderShade = m_HeaderShade
             Else
-                HeaderShade = Color.White.ToArgb
+                HeaderShade = RGB(255, 255, 255)
             End If
 
         End Get
@@ -355,7 +355,7 @@ Class clsGrid
             With m_vsprinter
                 ' cmTableTotal = Sum of the widths defined in the parameters
                 For i = LBound(fmt) To UBound(fmt) Step 1
-                    cmTableTotal = cmTableTotal + CLng(fmt(i))
+                    cmTableTotal = cmTableTotal + CDbl(fmt(i))
                 Next
 
                 .GetMargins()
@@ -545,7 +545,7 @@ Class clsGrid
             Buffer = ""
 
             For Each tmp In colHeaders
-                Buffer = Buffer + tmp + ColumnSeparator
+                Buffer = Buffer & tmp & ColumnSeparator
             Next
 
             m_hdr = FinaliseRow(Buffer)
@@ -570,8 +570,8 @@ Class clsGrid
     ''' <summary>
     ''' Values flow across rows: a row closes after m_Columns + 1 values. With three columns,
     ''' AddColumns("a","b","c","d") leaves one finished row and "d" starting the next. Nothing
-    ''' becomes an empty cell so later values keep their columns. Column separators are removed from
-    ''' each value so it cannot shift cells.
+    ''' becomes an empty cell so later values keep their columns. Column and row separators are
+    ''' removed from each value so it cannot shift cells.
     ''' </summary>
     Public Sub AddColumns(ByVal ParamArray Columns() As Object)
         '---------------------------------------------------------
@@ -590,7 +590,7 @@ Class clsGrid
                 If Col Is Nothing Then
                     Buffer = ""
                 Else
-                    Buffer = Col.ToString.Replace(ColumnSeparator, "")
+                    Buffer = Col.ToString.Replace(ColumnSeparator, "").Replace(RowSeparator, "")
                 End If
 
                 If m_CurrentColumn = 0 Then
@@ -635,7 +635,7 @@ Class clsGrid
 
             ' And add to the string of all the table data.
             For Each Col In tmp
-                Buffer = Col.ToString.Replace(ColumnSeparator, "")
+                Buffer = Col.ToString.Replace(ColumnSeparator, "").Replace(RowSeparator, "")
 
                 If m_CurrentColumn = 0 Then
                     ' First in the row....do not leave an extra space in front of the text in the first column
@@ -660,8 +660,8 @@ Class clsGrid
 
     ''' <summary>
     ''' Drops the last character, taken to be the trailing column separator, and appends
-    ''' RowSeparator. A buffer of two characters or fewer becomes just RowSeparator; one one-letter
-    ''' header followed by a tab is an example.
+    ''' RowSeparator. A buffer of one character or none, such as a lone tab, becomes just
+    ''' RowSeparator.
     ''' </summary>
     Private Function FinaliseRow(ByVal szBuffer As String) As String
         '---------------------------------------------------------
@@ -676,7 +676,7 @@ Class clsGrid
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "FinaliseRow", "")
 
-            If Len(szBuffer) > 2 Then
+            If Len(szBuffer) > 1 Then
                 tmp = Mid(szBuffer, 1, Len(szBuffer) - 1) & RowSeparator
             Else
                 tmp = RowSeparator

@@ -82,7 +82,10 @@ Friend Module Exporter
                     If line >= 0 Then body.AppendLine("\par")
                     line = -1
                     If it.Kind = "X"c Then body.AppendLine(it.Text) : Continue For
-                    Dim parts() As String = it.Text.Split(ControlChars.Lf), cells() As String = parts(0).Split(ControlChars.Tab)
+                    ' A cell may hold line feeds, so the widths and the shade are the last two parts.
+                    Dim parts() As String = it.Text.Split(ControlChars.Lf)
+                    parts = {String.Join(vbLf, parts, 0, parts.Length - 2), parts(parts.Length - 2), parts(parts.Length - 1)}
+                    Dim cells() As String = parts(0).Split(ControlChars.Tab)
                     Dim x As Double = it.X - p.MarginLeft, back As Integer = CInt(parts(2))
                     body.Append("\trowd\trgaph60\trleft" & CInt(x))
                     For Each w As String In parts(1).Split(ControlChars.Tab)

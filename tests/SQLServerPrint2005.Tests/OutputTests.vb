@@ -202,6 +202,8 @@ Public Class OutputTests
         Assert.Contains("Customers who place orders.", String.Concat(Directory.GetFiles(m_Folder, "paged*.html").Select(AddressOf File.ReadAllText)))
         Dim rtf As String = File.ReadAllText(Export("Rtf", "doc.rtf"))
         Assert.Contains("Customers who place orders.", rtf)
+        ' The two-line extended property Retention stays in its one value cell.
+        Assert.Contains("Seven years.\line Then archived.}\cell", rtf)
         Dim pdf As String = Run("pdftotext", """" & Export("PDF", "doc.pdf") & """ -")
         Assert.Contains("Customers who place orders.", pdf)
         ' The shipped footer is "Page {Page Number}|{Object Name}|{Datetime}": the pages the table runs
