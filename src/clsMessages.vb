@@ -71,7 +71,7 @@ Class clsMessages
         Dim strMessage As String = ""
         Try
             If Contains(ID.Trim) Then
-                stMsg = Dictionary(ID)
+                stMsg = Dictionary(ID.Trim)
                 If CultureName.IndexOf("-") > 0 Then
                     CultureName = CultureName.Substring(0, 2) 'remove dialect for message lookup convenience
                 End If
@@ -80,7 +80,7 @@ Class clsMessages
                         strMessage = stMsg.French
                     Case "en"
                         strMessage = stMsg.English
-                    Case "gr"
+                    Case "de"
                         strMessage = stMsg.German
                     Case "it"
                         strMessage = stMsg.Italian
@@ -91,7 +91,7 @@ Class clsMessages
             End If
             strMessage = TranslateIndirectMessage(strMessage)
         Catch ex As Exception
-            Debugger.Break()
+            ShowError(ex, ID)
         End Try
         Return strMessage
     End Function
@@ -153,7 +153,7 @@ CheckIfContainer:
                     End If
                     Try
                         g_objTrace.LogTrace(Name & "." & objControl.Name & "=" & strMsg)
-                        objControl.Text = strMsg
+                        If Not blnFound Then objControl.Text = strMsg
                     Catch ex As Exception
                     End Try
                     If objControl.Controls.Count > 0 Then
@@ -274,7 +274,7 @@ CheckIfContainer:
         Do While item.MoveNext
             Console.WriteLine(item.Key & " English[" & getMessage(item.Key, "en") & "]  " & _
              "French[" & getMessage(item.Key, "fr") & "]  " & _
-             "German[" & getMessage(item.Key, "gr") & "]  " & _
+             "German[" & getMessage(item.Key, "de") & "]  " & _
              "Italian[" & getMessage(item.Key, "it") & "]  ")
         Loop
     End Sub
