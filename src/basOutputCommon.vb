@@ -338,9 +338,9 @@ Module basOutputCommon
                             FileClose(1)
                             Dim strFontFace As String = ""
 
-                            If g_objOptions.General.CoverSheetFileName.EndsWith(".txt") Then
+                            If g_objOptions.General.CoverSheetFileName.EndsWith(".txt", StringComparison.OrdinalIgnoreCase) Then
                                 oRCT.LoadFile(g_objOptions.General.CoverSheetFileName, RichTextBoxStreamType.PlainText)
-                            ElseIf g_objOptions.General.CoverSheetFileName.EndsWith(".rtf") Then
+                            ElseIf g_objOptions.General.CoverSheetFileName.EndsWith(".rtf", StringComparison.OrdinalIgnoreCase) Then
                                 oRCT.LoadFile(g_objOptions.General.CoverSheetFileName, RichTextBoxStreamType.RichText)
 
                             Else
@@ -377,6 +377,7 @@ Module basOutputCommon
                             g_CurrentPrintingMode = enPrinting.PRINTING_OBJECT_DETAILS
                             EndPage = .CurrentPage
                         Catch ex As Exception
+                            FileClose(1)
                             MsgBox("Failure to render the Coversheet. " & ControlChars.NewLine + ControlChars.NewLine + "File '" + g_objOptions.General.CoverSheetFileName + "' does not exist.", MsgBoxStyle.Critical + MsgBoxStyle.MsgBoxSetForeground + MsgBoxStyle.Question)
                             StartPage = -1
                         End Try
@@ -1279,7 +1280,7 @@ Module basOutputCommon
                 .MarginRight = CStr(g_objOptions.PageLayout.Margins.Right) & Measure
 
                 'FIX FOR USERS WHO HAVE SET MARGINS GREATER THAN PAPER SIZE
-                If .MarginTop > .PageWidth Then .MarginTop = "1cm"
+                If .MarginTop > .PageHeight Then .MarginTop = "1cm"
                 ' Bottom, left and right margins larger than the page fall back to 1 of the
                 ' configured unit.
                 If .MarginBottom > .PageHeight Then .MarginBottom = "1" & Measure
@@ -1873,7 +1874,7 @@ Module basOutputCommon
         Dim lResult As String = ""
         ' Starts above 0 only to enter the loop; Find returns -1 when nothing is left.
         lFindPos = 1
-        While lFindPos > 0
+        While lFindPos >= 0
             lFindPos = ctrl.Find(FindString, RichTextBoxFinds.None)
             If (lFindPos >= 0) Then
                 ctrl.Select(lFindPos, FindString.Length)
@@ -1897,7 +1898,7 @@ Module basOutputCommon
 
         sVariable = ""
         bContinue = True
-        lStart = 1
+        lStart = 0
         While (bContinue = True)
             lStart = ctrl.Find("<", lStart, RichTextBoxFinds.None)
             If lStart >= 0 Then
@@ -2231,7 +2232,7 @@ Module basOutputCommon
 
                         For xCnt = cnt To s.Length - 1
                             .TextAlign = TextAlignSettings.taLeftBottom
-                            DrawText(Space(cnt * 3) & s(xCnt))
+                            DrawText(Space(xCnt * 3) & s(xCnt))
                             .TextAlign = TextAlignSettings.taCenterBottom
                             szPageNumber = toc.PageNumber
                             .GetMargins()
