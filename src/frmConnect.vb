@@ -230,13 +230,19 @@ Friend Class frmConnect
             End With
             g_objSQLDMOServer.LoginTimeout = CInt(Me.txtConnectionTimeout.Text)
             g_objSQLDMOServer.ODBCPrefix = False
-            If cboAuthentication.Text = "Windows Authentication" Then
-                g_objSQLDMOServer.LoginSecure = True
-                g_objSQLDMOServer.Connect(Me.cboServerNames.Text)
-            Else
-                g_objSQLDMOServer.LoginSecure = False
-                g_objSQLDMOServer.Connect(Me.cboServerNames.Text, Me.txtUsername.Text, Me.txtPassword.Text)
-            End If
+            Try
+                If cboAuthentication.Text = "Windows Authentication" Then
+                    g_objSQLDMOServer.LoginSecure = True
+                    g_objSQLDMOServer.Connect(Me.cboServerNames.Text)
+                Else
+                    g_objSQLDMOServer.LoginSecure = False
+                    g_objSQLDMOServer.Connect(Me.cboServerNames.Text, Me.txtUsername.Text, Me.txtPassword.Text)
+                End If
+            Catch oDMO As Exception ' a refused second connection leaves the application not connected
+                Dim dlgBox As New Microsoft.SqlServer.MessageBox.ExceptionMessageBox(oDMO)
+                dlgBox.Show(Me)
+                g_objOptions.Connection.State = enApplicationStates.STATE_DISCONNECTED
+            End Try
             ' Closing raises FormClosing, which saves the options gathered here.
             Me.Close()
         End If
@@ -379,8 +385,9 @@ Friend Class frmConnect
                         ' Maps a registered name that refers to this machine onto the real machine
                         ' name, so ".\SQLEXPRESS" on a machine called PC01 is listed as
                         ' "PC01\SQLEXPRESS" and can match the saved name or
-                        ' Environment.MachineName below.
-                        Dim RegisteredServerName As String = server.Name.Replace(".", MachineName).Replace("(local)", MachineName).Replace("localhost", MachineName)
+                        ' Environment.MachineName below. Only a leading "." standing for the machine
+                        ' is replaced; the dots of a host name or IP address stay.
+                        Dim RegisteredServerName As String = System.Text.RegularExpressions.Regex.Replace(server.Name, "^\.(?=\\|$)", MachineName).Replace("(local)", MachineName).Replace("localhost", MachineName)
                         ' Two registrations can map to the same name after the replacement, so
                         ' each name is added only once.
                         If Not Me.cboServerNames.Items.Contains(RegisteredServerName) Then

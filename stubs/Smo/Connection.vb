@@ -97,8 +97,12 @@ Namespace SQLDMO
         Public Property ODBCPrefix As Boolean
         Public Property LoginSecure As Boolean
 
+        ''' <summary>Signs in as SMO does; like SQL-DMO, refuses a server newer than SQL Server 2008 (version 10).</summary>
         Public Sub Connect(Optional ServerName As Object = Nothing, Optional Login As Object = Nothing, Optional Password As Object = Nothing)
             Catalog.Open(CStr(If(ServerName, "(local)")), LoginSecure, CStr(If(Login, "")), CStr(If(Password, "")))
+            If CInt(Catalog.Load(CStr(If(ServerName, "(local)"))).One("Information").Attr("VersionString").Split("."c)(0)) > 10 Then
+                Throw New Microsoft.SqlServer.Management.Common.ConnectionFailureException("[SQL-DMO]To connect to this server you must use SQL Server Management Studio or SQL Server Management Objects (SMO).")
+            End If
         End Sub
     End Class
 

@@ -53,6 +53,7 @@ Public Class ConnectionTests
         m_Watch.Stop()
         If m_Main IsNot Nothing AndAlso Not m_Main.IsDisposed Then m_Main.Close()
         File.WriteAllBytes(OptionsFile, m_Shipped)
+        File.Delete(Path.Combine(Folder, "catalog", "sql.example.com.xml"))
         g_objOptions = m_Globals(0) : g_xmlOptions = m_Globals(1) : g_objMessages = m_Globals(2) : g_objServer = m_Globals(3)
     End Sub
 
@@ -98,6 +99,8 @@ Public Class ConnectionTests
     <Fact>
     Public Sub Connect_ListsServers_SignsIn_ReportsErrorsAndRetries()
         Dim lists As New List(Of String)
+        ' A server registered by its host name, newer than SQL-DMO signs in to.
+        File.WriteAllText(Path.Combine(Folder, "catalog", "sql.example.com.xml"), File.ReadAllText(Path.Combine(Folder, "catalog", "DEVSERVER.xml")).Replace("VersionString=""9.", "VersionString=""11."))
         Dim main As frmMain = Start(Sub(f)
                                         For i As Integer = 0 To 2
                                             f.cboServerTypes.SelectedIndex = i
@@ -107,13 +110,15 @@ Public Class ConnectionTests
                                     End Sub,
                                     Connect("DEVSERVER", "sa", "wrong"),
                                     Connect("NOSERVER"),
+                                    Connect("sql.example.com"),
                                     Connect("DEVSERVER", "sa", "Secret1!"))
 
-        Assert.Equal({"DEVSERVER", "DEVSERVER", "DEVSERVER"}, lists)
-        Assert.Equal(3, m_Boxes.Count)
+        Assert.Equal({"DEVSERVER,sql.example.com", "DEVSERVER,sql.example.com", "DEVSERVER,sql.example.com"}, lists)
+        Assert.Equal(4, m_Boxes.Count)
         Assert.Equal(g_objMessages.getMessageForControl("frmConnect", "SelectServer"), m_Boxes(0))
         Assert.Contains("Login failed for user 'sa'.", m_Boxes(1))
         Assert.Contains("The server was not found", m_Boxes(2))
+        Assert.Contains("[SQL-DMO]", m_Boxes(3))
         Assert.Equal(enApplicationStates.STATE_CONNECTED, g_objOptions.Connection.State)
         Assert.Equal("DEVSERVER", main.objectTreeView.Nodes(0).Text)
 
