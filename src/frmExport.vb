@@ -42,7 +42,8 @@ Friend Class frmExport
                 sPath = g_objOptions.Export.Path
                 txtFilename.Text = System.IO.Path.Combine(sPath, g_objServer.Name.ToLower & sExt)
             Else
-                sPath = System.IO.Path.Combine(CStr(Environment.SpecialFolder.Personal), g_objServer.Name.ToLower & sExt)
+                sPath = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
+                txtFilename.Text = System.IO.Path.Combine(sPath, g_objServer.Name.ToLower & sExt)
             End If
 
             rbtnHTMLPlain.Checked = (g_objOptions.Export.Format = ExportFormatSettings.vpxDHTML)
@@ -172,7 +173,7 @@ Friend Class frmExport
         With dlgOpenFile
 
             If System.IO.Directory.Exists(g_objOptions.Export.Path) Then
-                .InitialDirectory = System.IO.Path.GetDirectoryName(g_objOptions.Export.Path)
+                .InitialDirectory = g_objOptions.Export.Path
             Else
                 .InitialDirectory = My.Computer.FileSystem.SpecialDirectories.MyDocuments
             End If

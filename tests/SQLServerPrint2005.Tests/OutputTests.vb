@@ -229,14 +229,18 @@ Public Class OutputTests
 
     <Fact>
     Public Sub Export_WithoutFileNameSaysSo_NothingTickedGivesM106()
+        Dim offered As String = Nothing
         Tick()
         WhenShown(Of frmExport)(Sub(f)
+                                    offered = f.txtFilename.Text
                                     f.txtFilename.Text = ""
                                     f.btnExport.PerformClick()
                                     f.btnCancel.PerformClick()
                                 End Sub)
         m_Main.OutputObjects(enOutputType.Export)
         Assert.Equal({"Please specify a valid export filename"}, m_Boxes)
+        ' With no saved export folder, the server's file in Documents is offered.
+        Assert.Equal(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "devserver.html"), offered)
 
         m_Main.OutputObjects(enOutputType.PREVIEW)
         Assert.Equal(getCommonMessageText("M106", getCommonMessageText("Preview")), m_Boxes.Last)
