@@ -306,6 +306,7 @@ Friend Class clsOptions
 				
 				' Margin settings: measuring system and values
 				szSystemRoot = "Options/PageLayout/Margins"
+				PageLayout.Margins.MeasuringSystem = LoadOption(szSystemRoot, "MeasuringSystem", "in")
 				If PageLayout.Margins.MeasuringSystem = "cm" Then
 					dMinLength = 1
 					dLength = 5
@@ -313,7 +314,6 @@ Friend Class clsOptions
 					dMinLength = 0.5
 					dLength = 3
 				End If
-				PageLayout.Margins.MeasuringSystem = LoadOption(szSystemRoot, "MeasuringSystem", "in")
 				PageLayout.Margins.Bottom = Convert.ToDecimal(LoadOption(szSystemRoot, "Bottom", dMinLength, dLength))
 				PageLayout.Margins.Left = Convert.ToDecimal(LoadOption(szSystemRoot, "Left", dMinLength, dLength))
 				PageLayout.Margins.Right = Convert.ToDecimal(LoadOption(szSystemRoot, "Right", dMinLength, dLength))
@@ -871,7 +871,7 @@ Friend Class clsOptions
 					iRetryCount = 1
 					bRetry = True
 					' Up to 10 attempts with no delay between them. If the last attempt fails,
-					' nothing is reported.
+					' its error is reported.
 					Do While bRetry And iRetryCount <= 10
 						iRetryCount = iRetryCount + 1
 						bRetry = False
@@ -880,6 +880,7 @@ Friend Class clsOptions
 							g_xmlOptions.Save(szPath)
 						Catch ex As Exception
 							bRetry = True
+							If iRetryCount > 10 Then Throw
 						End Try
 					Loop
 				End If

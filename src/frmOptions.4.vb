@@ -161,13 +161,6 @@ Partial Public Class frmOptions
 
         Select Case OldMeasuringSystem
             Case "in"
-                ' Maximum is set before each value so the converted value is checked against the
-                ' new unit's range. 5 in and 12.7 cm are the same limit, since 5 × 2.54 = 12.7.
-                txtTopMargin.Maximum = CDec(5)
-                txtBottomMargin.Maximum = CDec(5)
-                txtLeftMargin.Maximum = CDec(5)
-                txtRightMargin.Maximum = CDec(5)
-
                 Try
                     ' Centimetres to inches: 2.54 cm × 0.394 = 1.00076 in. A result outside
                     ' Minimum..Maximum makes the Value setter throw, and the box then falls back
@@ -196,6 +189,14 @@ Partial Public Class frmOptions
                 Catch ex As Exception
                     txtRightMargin.Value = txtRightMargin.Minimum
                 End Try
+
+                ' Maximum is lowered only after the conversion, so a centimetre value above 5 is
+                ' not clamped before it is converted. 5 in and 12.7 cm are the same limit, since
+                ' 5 × 2.54 = 12.7.
+                txtTopMargin.Maximum = CDec(5)
+                txtBottomMargin.Maximum = CDec(5)
+                txtLeftMargin.Maximum = CDec(5)
+                txtRightMargin.Maximum = CDec(5)
             Case "cm"
                 txtTopMargin.Maximum = CDec(12.7)
                 txtBottomMargin.Maximum = CDec(12.7)

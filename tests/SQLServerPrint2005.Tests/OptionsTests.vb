@@ -214,6 +214,15 @@ Public Class OptionsTests
         LoadAsProgramStarts()
         Assert.False(g_objOptions.ObjectOptions.Item("Table").isRequired(enDetailLevel.dlPrintIndices))
         Assert.True(g_objOptions.ObjectOptions.Item("Table").isRequired(enDetailLevel.dlPrintKeys))
+
+        ' An options file that cannot be written is reported, not taken as saved.
+        f.Dispose()
+        f = OpenOptions()
+        File.Delete(OptionsFile) : Directory.CreateDirectory(OptionsFile)
+        f.cmdOK.PerformClick()
+        Directory.Delete(OptionsFile) : File.WriteAllBytes(OptionsFile, m_Shipped)
+        ' The report is closed by this class's watch or by the one of UI, whichever comes first.
+        Assert.Contains(m_Popups.Concat(Errors), Function(p) p.Contains("Message: Access to the path") AndAlso p.Contains("options.xml"))
     End Sub
 
     <Fact>
@@ -289,6 +298,10 @@ Public Class OptionsTests
         Assert.Equal(5D, g_objOptions.PageLayout.Margins.Left)
         Assert.Equal(5, g_objOptions.PageLayout.Columns)
         Assert.Equal(100, g_objOptions.Printer.ScaleOutput)
+        f.cboMeasuringSystem.SelectedIndex = f.cboMeasuringSystem.FindStringExact("Centimetres")
+        f.txtTopMargin.Value = 6D
+        f.cboMeasuringSystem.SelectedIndex = f.cboMeasuringSystem.FindStringExact("Inches")
+        Assert.Equal(2.364D, g_objOptions.PageLayout.Margins.Top)
 
         f.txtLineNumberStep.Value = 50
         f.txtLineNumberStep.Value = 500
