@@ -25,6 +25,8 @@ Friend Class frmError
 			strReturn = "mailto:" & Encode(txtTo.Text) & "?subject=" & Encode(txtSubject.Text) & "&body=Technical Support,%0A%0AI would like to submit the following error for your attention:%0A%0A" & Encode(txtBody.Text)
 			
 			intReturn = ShellExecute(Me.Handle.ToInt32, "Open", strReturn, vbNullString, "c:\", SW_SHOWNORMAL)
+			' ShellExecute reports failure with values of 32 or less.
+			If intReturn <= 32 Then MsgBox("Unable to send email. Error = " & intReturn)
 		Catch ex As Exception
 			MsgBox("Unable to send email. Error = " & ex.Message)
 		End Try

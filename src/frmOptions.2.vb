@@ -79,7 +79,7 @@ Partial Public Class frmOptions
             Try
                 .Font = New System.Drawing.Font(objFont.Name, objFont.Size, Style, System.Drawing.GraphicsUnit.Point)
             Catch ex As Exception
-                .Font = New System.Drawing.Font("Ariel", objFont.Size, Style, System.Drawing.GraphicsUnit.Point)
+                .Font = New System.Drawing.Font("Arial", objFont.Size, Style, System.Drawing.GraphicsUnit.Point)
             End Try
             ' The caption shows the stored name even when the fallback font is drawn.
             .Text = objFont.Name
@@ -89,7 +89,7 @@ Partial Public Class frmOptions
 
     Private Sub cboFontSizeSelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         Const THIS_PROC As String = "cboFontSize_SelectedIndexChanged"
-        Dim strProcName As String = ""
+        Dim strProcName As String = THIS_PROC
         Dim objDE As System.Collections.IDictionaryEnumerator
         Dim objFont As clsFont
 

@@ -178,6 +178,8 @@ Partial Public Class frmOptions
             ' A failure partway through still ends the document, so the printer is not left with a
             ' document open.
             vsPrinter.EndDoc()
+            Me.Cursor = Cursors.Default
+            ShowError(ex)
         End Try
     End Sub
 
@@ -289,6 +291,7 @@ Partial Public Class frmOptions
             m_loadingObjectOptions = False
 
         Catch ex As System.Exception
+            m_loadingObjectOptions = False
             ShowError(ex, sKey)
         End Try
 
