@@ -101,7 +101,7 @@ Namespace SQLDMO
         Public Sub Connect(Optional ServerName As Object = Nothing, Optional Login As Object = Nothing, Optional Password As Object = Nothing)
             Catalog.Open(CStr(If(ServerName, "(local)")), LoginSecure, CStr(If(Login, "")), CStr(If(Password, "")))
             If CInt(Catalog.Load(CStr(If(ServerName, "(local)"))).One("Information").Attr("VersionString").Split("."c)(0)) > 10 Then
-                Throw New Microsoft.SqlServer.Management.Common.ConnectionFailureException("[SQL-DMO]To connect to this server you must use SQL Server Management Studio or SQL Server Management Objects (SMO).")
+                Throw New Microsoft.SqlServer.Management.Common.ConnectionFailureException("SQL-DMO signs in to servers up to version 10 only; this server is newer.")
             End If
         End Sub
     End Class

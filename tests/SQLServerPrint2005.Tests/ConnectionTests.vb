@@ -118,7 +118,7 @@ Public Class ConnectionTests
         Assert.Equal(g_objMessages.getMessageForControl("frmConnect", "SelectServer"), m_Boxes(0))
         Assert.Contains("Login failed for user 'sa'.", m_Boxes(1))
         Assert.Contains("The server was not found", m_Boxes(2))
-        Assert.Contains("[SQL-DMO]", m_Boxes(3))
+        Assert.Contains("SQL-DMO", m_Boxes(3))
         Assert.Equal(enApplicationStates.STATE_CONNECTED, g_objOptions.Connection.State)
         Assert.Equal("DEVSERVER", main.objectTreeView.Nodes(0).Text)
 
