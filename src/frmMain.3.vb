@@ -25,7 +25,8 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Runs one print, preview or export of the selected objects, or of the T-SQL in the clipboard
     ''' when PreviewClipboard is set. The Finally block always resets the shared operation globals,
-    ''' so every exit path leaves the next call free to start.
+    ''' so every exit path leaves the next call free to start. A call refused because another is in
+    ''' progress leaves before any of them is reset, so the running operation keeps its state.
     ''' </summary>
     Friend Sub OutputObjects(ByVal OutputType As enOutputType, Optional ByVal PreviewClipboard As Boolean = False)
 
@@ -34,6 +35,39 @@ Partial Public Class frmMain
         Try
 
             g_objTrace.SetContext(COMPONENT_NAME, "OutputObjects", "")
+
+            g_objTrace.LogTrace("g_CurrentOperation=" & g_CurrentOperation.ToString())
+
+
+            '' Check that another operation is not in progress. If it is then defer and warn, otherwise
+            '' continue with the new operation.
+            If g_CurrentOperation <> enOperations.NO_OPERATION Then
+
+                Dim strOperation As String = ""
+                Dim strMessage2 As String = ""
+
+                Select Case g_CurrentOperation
+
+                    Case enOperations.EXPORT_OPERATION
+
+                        strOperation = "Exporting "
+
+                    Case enOperations.PREVIEW_OPERATION
+
+                        strOperation = "Previewing "
+
+                    Case enOperations.PRINT_OPERATION
+
+                        strOperation = "Printing "
+
+                End Select
+
+                strMessage2 = strOperation & " is in progress progress"
+
+                MsgBox(strMessage2, MsgBoxStyle.Exclamation)
+                Exit Sub
+
+            End If
 
             g_SomeOutputGenerated = False
 
@@ -74,39 +108,6 @@ Partial Public Class frmMain
                     Me.Cursor = System.Windows.Forms.Cursors.Default
                     ' The Finally block still runs here and clears g_OperationCancelled, so one
                     ' cancel affects only this call.
-                    Exit Sub
-
-                End If
-
-                g_objTrace.LogTrace("g_CurrentOperation=" & g_CurrentOperation.ToString())
-
-
-                '' Check that another operation is not in progress. If it is then defer and warn, otherwise
-                '' continue with the new operation.
-                If g_CurrentOperation <> enOperations.NO_OPERATION Then
-
-                    Dim strOperation As String = ""
-                    Dim strMessage2 As String = ""
-
-                    Select Case g_CurrentOperation
-
-                        Case enOperations.EXPORT_OPERATION
-
-                            strOperation = "Exporting "
-
-                        Case enOperations.PREVIEW_OPERATION
-
-                            strOperation = "Previewing "
-
-                        Case enOperations.PRINT_OPERATION
-
-                            strOperation = "Printing "
-
-                    End Select
-
-                    strMessage2 = strOperation & " is in progress progress"
-
-                    MsgBox(strMessage2, MsgBoxStyle.Exclamation)
                     Exit Sub
 
                 End If

@@ -151,8 +151,13 @@ Public Class OutputTests
     <Fact>
     Public Sub PreviewTicked_CloseButtonCancelsTheRunThenClosesTheWindow()
         Tick("Databases/Sales/Tables")
-        WhenShown(Of frmPreview)(Sub(f) f.cmdClose.PerformClick())
+        ' A second preview asked for while this one runs is refused, and this run goes on.
+        WhenShown(Of frmPreview)(Sub(f)
+                                     m_Main.OutputObjects(enOutputType.PREVIEW)
+                                     f.cmdClose.PerformClick()
+                                 End Sub)
         m_Main.OutputObjects(enOutputType.PREVIEW)
+        Assert.StartsWith("Previewing", m_Boxes.Single)
 
         Dim text As String = String.Join(" ", Pages(PreviewItems()))
         Assert.InRange(Split(text, "in database Sales").Length - 1, 0, 3)
