@@ -415,6 +415,7 @@ Partial Public Class frmMain
                             '' selected g_Exportfile
                             g_objTrace.LogTrace("Convert to PDF")
                             g_frmPreview.vsPDF.ConvertFile(Tempfilename, g_ExportFile)
+                            File.Delete(Tempfilename)
 
                         Catch Err As Exception
 
