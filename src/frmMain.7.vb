@@ -171,12 +171,14 @@ Partial Public Class frmMain
                     ' Need to check all of the matching nodes
                     CheckNodes(Me.objectTreeView.Nodes.Item(0), htKeys)
                 End If
-
-                FileClose(filenum)
             End If
 
         Catch ex
             ShowError(ex, strWhere)
+        Finally
+            ' Closed here so that an error after opening does not leave the file open; 0 would
+            ' close every open file, and means none was opened.
+            If filenum <> 0 Then FileClose(filenum)
         End Try
     End Sub
 
@@ -240,10 +242,12 @@ Partial Public Class frmMain
                 ' OpenMode.Output replaces any previous contents of the file.
                 FileOpen(filenum, Filename, OpenMode.Output)
                 SaveNode(Me.objectTreeView.Nodes.Item(0), filenum)
-                FileClose(filenum)
             End If
             Catch ex
                 ShowError(ex, strWhere)
+            Finally
+                ' As in RestoreSelection, an empty tree still leaves the file closed.
+                If filenum <> 0 Then FileClose(filenum)
             End Try
     End Sub
 
