@@ -148,11 +148,11 @@ Partial Public Class frmMain
                                 Do Until checkitem Is Nothing
                                     g_objTrace.LogTrace("thisnode.fullpath = " & checkitem.FullPath)
 
-                                    ' A child whose full path is a prefix of the saved line is
-                                    ' expanded, and the search moves into its children. If no
+                                    ' A child whose full path and separator begin the saved line
+                                    ' is expanded, and the search moves into its children. If no
                                     ' child matches, checkitem becomes Nothing and the remaining
                                     ' levels do nothing.
-                                    If item.StartsWith(checkitem.FullPath) Then
+                                    If item.StartsWith(checkitem.FullPath & "\") Then
                                         g_objTrace.LogTrace("Expand: " & checkitem.FullPath)
                                         checkitem.Expand()
 

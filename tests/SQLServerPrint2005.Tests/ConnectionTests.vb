@@ -139,7 +139,7 @@ Public Class ConnectionTests
                        ("Backup Devices", "../BackupDevice", 16), ("Server Triggers", "../Trigger", 19)}
 
         catalog.Load(Path.Combine(Folder, "catalog", "DEVSERVER.xml"))
-        Assert.Equal({"System Databases", "Sales"}, databases.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        Assert.Equal({"System Databases", "Sales", "SalesArchive"}, databases.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
         Assert.Equal({"master"}, Kids(Child(databases, "System Databases")).Select(Function(n) n.Text))
         For Each kind In folders
             Dim node As TreeNode = Child(If(kind.Item2.StartsWith(".."), server, Child(databases, "Sales")), kind.Item1)
@@ -190,6 +190,8 @@ Public Class ConnectionTests
         Dim ticks As List(Of String)
 
         Child(Child(Child(Child(server, "Databases"), "Sales"), "Tables"), "Sales.Orders").Checked = True
+        ' The database Sales is listed before SalesArchive, and its name begins SalesArchive's.
+        Child(Child(Child(Child(server, "Databases"), "SalesArchive"), "Tables"), "dbo.Orders").Checked = True
         Dim roles As TreeNode = Child(server, "Server Roles")
         roles.Expand()
         roles.Checked = True
