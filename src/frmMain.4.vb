@@ -201,6 +201,13 @@ Partial Public Class frmMain
                                 intNodeCount = intNodeCount + objSelectedDatabase.Defaults.Count
                             End If
 
+                        Case "FullTextCatalogs"
+
+                            objTagParent = getParentTreeNode(objNode, "Database").Tag
+                            objSelectedServerTag = objTagParent
+                            objSelectedDatabase = objSelectedServerTag.DatabaseObject
+                            intNodeCount = intNodeCount + objSelectedDatabase.FullTextCatalogs.Count
+
                         Case "PartitionSchemes"
 
                             objTagParent = getParentTreeNode(objNode, "Database").Tag
@@ -875,6 +882,8 @@ Partial Public Class frmMain
                                 OutputNode(objNode, intNodeCount)
 
                                 objNode = Nothing
+                                DoEvents()
+                                If g_OperationCancelled Then Exit For
 
                             Next
 
@@ -1097,6 +1106,13 @@ Partial Public Class frmMain
                                 If g_OperationCancelled Then Exit For
 
                             Next
+
+                        ' Any other kind was counted as one object in the first pass. It has
+                        ' nothing to output, but the progress still moves on by one.
+                        Case Else
+
+                            intNodeCount = intNodeCount + 1
+                            g_frmPreview.UpdateOverallProgress(intNodeCount)
 
                     End Select
 

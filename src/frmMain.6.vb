@@ -411,7 +411,7 @@ Partial Public Class frmMain
                             stNodeInfo = New stTreeNodeTag
                             stNodeInfo.DatabaseObject = objDatabaseTrigger
                             stNodeInfo.PopulateOnExpand = False
-                            trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabaseTrigger.Name, "." & objDatabaseTrigger.Name, 25, 25)
+                            trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabaseTrigger.Name, objDatabaseTrigger.Name, 25, 25)
                             trvNode.Tag = stNodeInfo
                         End If
                     Next

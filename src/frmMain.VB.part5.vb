@@ -90,8 +90,8 @@ Partial Public Class frmMain
 
                 ' The tree's ticks are saved to a temp file, the Server is rebuilt over the same
                 ' ServerConnection so no cached object metadata is reused, the tree is reloaded,
-                ' and the ticks are put back. Reloading before saving would lose the user's
-                ' selection.
+                ' and the ticks are put back before the temp file is deleted. Reloading before
+                ' saving would lose the user's selection.
                 SaveSelection(strTempFileName)
 
                 g_objServer = Nothing
@@ -99,6 +99,7 @@ Partial Public Class frmMain
 
                 LoadObjectTree()
                 RestoreSelection(strTempFileName)
+                IO.File.Delete(strTempFileName)
 
             End If
 
