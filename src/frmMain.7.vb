@@ -148,11 +148,11 @@ Partial Public Class frmMain
                                 Do Until checkitem Is Nothing
                                     g_objTrace.LogTrace("thisnode.fullpath = " & checkitem.FullPath)
 
-                                    ' A child whose full path is a prefix of the saved line is
-                                    ' expanded, and the search moves into its children. If no
+                                    ' A child whose full path and separator begin the saved line
+                                    ' is expanded, and the search moves into its children. If no
                                     ' child matches, checkitem becomes Nothing and the remaining
                                     ' levels do nothing.
-                                    If item.StartsWith(checkitem.FullPath) Then
+                                    If item.StartsWith(checkitem.FullPath & "\") Then
                                         g_objTrace.LogTrace("Expand: " & checkitem.FullPath)
                                         checkitem.Expand()
 
@@ -171,12 +171,14 @@ Partial Public Class frmMain
                     ' Need to check all of the matching nodes
                     CheckNodes(Me.objectTreeView.Nodes.Item(0), htKeys)
                 End If
-
-                FileClose(filenum)
             End If
 
         Catch ex
             ShowError(ex, strWhere)
+        Finally
+            ' Closed here so that an error after opening does not leave the file open; 0 would
+            ' close every open file, and means none was opened.
+            If filenum <> 0 Then FileClose(filenum)
         End Try
     End Sub
 
@@ -240,10 +242,12 @@ Partial Public Class frmMain
                 ' OpenMode.Output replaces any previous contents of the file.
                 FileOpen(filenum, Filename, OpenMode.Output)
                 SaveNode(Me.objectTreeView.Nodes.Item(0), filenum)
-                FileClose(filenum)
             End If
             Catch ex
                 ShowError(ex, strWhere)
+            Finally
+                ' As in RestoreSelection, an empty tree still leaves the file closed.
+                If filenum <> 0 Then FileClose(filenum)
             End Try
     End Sub
 
@@ -340,7 +344,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub tsObjectRestore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsObjectSave.Click
+    Private Sub tsObjectRestore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsObjectLoad.Click
         Dim strWhere As String = ""
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "", "")
@@ -352,7 +356,7 @@ Partial Public Class frmMain
         End Try
     End Sub
 
-    Private Sub tsObjectSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsObjectLoad.Click
+    Private Sub tsObjectSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsObjectSave.Click
         Dim strWhere As String = ""
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "tsObjectSave_Click")

@@ -144,7 +144,7 @@ Public Class ConnectionTests
                        ("Backup Devices", "../BackupDevice", 16), ("Server Triggers", "../Trigger", 19)}
 
         catalog.Load(Path.Combine(Folder, "catalog", "DEVSERVER.xml"))
-        Assert.Equal({"System Databases", "Sales"}, databases.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        Assert.Equal({"System Databases", "Sales", "SalesArchive"}, databases.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
         Assert.Equal({"master"}, Kids(Child(databases, "System Databases")).Select(Function(n) n.Text))
         For Each kind In folders
             Dim node As TreeNode = Child(If(kind.Item2.StartsWith(".."), server, Child(databases, "Sales")), kind.Item1)
@@ -195,6 +195,8 @@ Public Class ConnectionTests
         Dim ticks As List(Of String)
 
         Child(Child(Child(Child(server, "Databases"), "Sales"), "Tables"), "Sales.Orders").Checked = True
+        ' The database Sales is listed before SalesArchive, and its name begins SalesArchive's.
+        Child(Child(Child(Child(server, "Databases"), "SalesArchive"), "Tables"), "dbo.Orders").Checked = True
         Dim roles As TreeNode = Child(server, "Server Roles")
         roles.Expand()
         roles.Checked = True
@@ -204,12 +206,14 @@ Public Class ConnectionTests
         Assert.Equal(ticks, Ticked(main.objectTreeView.Nodes(0)))
 
         m_FileName = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".ssl")
-        main.tsObjectLoad.PerformClick()
+        Assert.Equal(g_objMessages.getMessageForControl("frmMain", "tsObjectSaveTooltip"), main.tsObjectSave.ToolTipText)
+        main.tsObjectSave.PerformClick()
         Assert.Equal(ticks, File.ReadAllLines(m_FileName))
         main.mnuExit.PerformClick()
 
         main = Start(Connect("DEVSERVER"))
-        main.tsObjectSave.PerformClick()
+        Assert.Equal(g_objMessages.getMessageForControl("frmMain", "tsObjectRestoreTooltip"), main.tsObjectLoad.ToolTipText)
+        main.tsObjectLoad.PerformClick()
         Assert.Equal(ticks, Ticked(main.objectTreeView.Nodes(0)))
         File.Delete(m_FileName)
         Assert.Empty(Errors)
@@ -224,6 +228,15 @@ Public Class ConnectionTests
         Assert.Equal(0, main.objectTreeView.Nodes.Count)
         Assert.Null(g_objServer)
         Assert.Equal(enApplicationStates.STATE_DISCONNECTED, g_objOptions.Connection.State)
+        ' Saving and restoring a selection with no tree report the error and leave the file closed.
+        m_FileName = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".ssl")
+        main.tsObjectSave.PerformClick()
+        File.Open(m_FileName, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
+        main.tsObjectLoad.PerformClick()
+        File.Open(m_FileName, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
+        File.Delete(m_FileName)
+        Assert.Equal(2, Errors.Count)
+        Errors.Clear()
 
         m_Answers.Enqueue(Connect("DEVSERVER"))
         main.tsConnect.PerformClick()
