@@ -24,7 +24,7 @@ Public Class ObjectOutputTests
     <InlineData("User Defined Types|Amount", "[UserDefinedDataType] in database Sales|Money amounts in pounds and pence.|Properties|PositiveRule|Bound Columns|Balance|[Sales].[Customers]|Explicit Permissions|REFERENCES")>
     <InlineData("Rules|PositiveRule", "[Rule] in database Sales|Amounts may not be negative.|Script|@value|>0<|Dependencies|Objects that depend on PositiveRule|Properties|Owner")>
     <InlineData("Defaults|ZeroDefault", "[Default] in database Sales|Properties|Extended Properties|Release 1.0|Bound Columns|Balance|Bound Data Types|Amount|Script|dbo.ZeroDefault", "AS 0 /* no amount yet */")>
-    <InlineData("Database Triggers|.trgPreventDropTable", "[DatabaseDdlTrigger] in database Sales|Script|Properties|Extended Properties|CHG-1042", "scripts only */|ROLLBACK")>
+    <InlineData("Database Triggers|trgPreventDropTable", "[DatabaseDdlTrigger] in database Sales|Script|Properties|Extended Properties|CHG-1042", "scripts only */|ROLLBACK")>
     Public Sub Object_PrintsItsSections(ByVal captions As String, ByVal expected As String, Optional ByVal script As String = "", Optional ByVal notDependant As String = "")
         Dim html As String = Exported(captions.Split("|"c))
         For Each text As String In expected.Split("|"c)
@@ -43,7 +43,7 @@ Public Class ObjectOutputTests
         Dim context = g_objServer.Databases("Sales").Triggers("trgPreventDropTable").Properties("ExecutionContext")
         context.Value = Nothing
         Try
-            Assert.Contains("Quoted Identifier Status", Exported("Database Triggers", ".trgPreventDropTable"))
+            Assert.Contains("Quoted Identifier Status", Exported("Database Triggers", "trgPreventDropTable"))
         Finally
             context.Value = "Caller"
         End Try
