@@ -344,7 +344,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub tsObjectRestore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsObjectLoad.Click
+    Private Sub tsObjectRestore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsObjectSave.Click
         Dim strWhere As String = ""
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "", "")
@@ -356,7 +356,7 @@ Partial Public Class frmMain
         End Try
     End Sub
 
-    Private Sub tsObjectSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsObjectSave.Click
+    Private Sub tsObjectSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsObjectLoad.Click
         Dim strWhere As String = ""
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "tsObjectSave_Click")

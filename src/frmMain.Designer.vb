@@ -476,22 +476,22 @@ Partial Class frmMain
         'tsObjectLoad
         '
         Me.tsObjectLoad.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me.tsObjectLoad.Image = My.Resources.Resources.btnRestore3
+        Me.tsObjectLoad.Image = My.Resources.Resources.btnSave2
         Me.tsObjectLoad.ImageTransparentColor = System.Drawing.Color.Red
         Me.tsObjectLoad.Name = "tsObjectLoad"
         Me.tsObjectLoad.Size = New System.Drawing.Size(23, 22)
         Me.tsObjectLoad.Text = "Restore"
-        Me.tsObjectLoad.ToolTipText = "Restore previously saved selection"
+        Me.tsObjectLoad.ToolTipText = "Save selection to a file"
         '
         'tsObjectSave
         '
         Me.tsObjectSave.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me.tsObjectSave.Image = My.Resources.Resources.btnSave2
+        Me.tsObjectSave.Image = My.Resources.Resources.btnRestore3
         Me.tsObjectSave.ImageTransparentColor = System.Drawing.Color.Red
         Me.tsObjectSave.Name = "tsObjectSave"
         Me.tsObjectSave.Size = New System.Drawing.Size(23, 22)
         Me.tsObjectSave.Text = "Save"
-        Me.tsObjectSave.ToolTipText = "Save selection to a file"
+        Me.tsObjectSave.ToolTipText = "Restore previously saved selection"
         '
         'picSeparator
         '

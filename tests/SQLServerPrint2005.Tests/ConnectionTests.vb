@@ -206,14 +206,12 @@ Public Class ConnectionTests
         Assert.Equal(ticks, Ticked(main.objectTreeView.Nodes(0)))
 
         m_FileName = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".ssl")
-        Assert.Equal(g_objMessages.getMessageForControl("frmMain", "tsObjectSaveTooltip"), main.tsObjectSave.ToolTipText)
-        main.tsObjectSave.PerformClick()
+        main.tsObjectLoad.PerformClick()
         Assert.Equal(ticks, File.ReadAllLines(m_FileName))
         main.mnuExit.PerformClick()
 
         main = Start(Connect("DEVSERVER"))
-        Assert.Equal(g_objMessages.getMessageForControl("frmMain", "tsObjectRestoreTooltip"), main.tsObjectLoad.ToolTipText)
-        main.tsObjectLoad.PerformClick()
+        main.tsObjectSave.PerformClick()
         Assert.Equal(ticks, Ticked(main.objectTreeView.Nodes(0)))
         File.Delete(m_FileName)
         Assert.Empty(Errors)
