@@ -228,9 +228,9 @@ Public Class ConnectionTests
         Assert.Equal(enApplicationStates.STATE_DISCONNECTED, g_objOptions.Connection.State)
         ' Saving and restoring a selection with no tree report the error and leave the file closed.
         m_FileName = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".ssl")
-        main.tsObjectSave.PerformClick()
-        File.Open(m_FileName, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
         main.tsObjectLoad.PerformClick()
+        File.Open(m_FileName, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
+        main.tsObjectSave.PerformClick()
         File.Open(m_FileName, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
         File.Delete(m_FileName)
         Assert.Equal(2, Errors.Count)
