@@ -41,10 +41,11 @@ Friend Class frmPreview
     End Sub
 
     ''' <summary>
-    ''' While the output runs the button cancels it; once it is done it closes the window.
+    ''' While the output runs the button cancels it; once it is done, or ended by an error, it
+    ''' closes the window.
     ''' </summary>
     Private Sub cmdClose_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdClose.Click
-        If pnlProgress.Visible Then
+        If g_CurrentOperation <> enOperations.NO_OPERATION Then
             g_OperationCancelled = True
         Else
             Me.Close()

@@ -232,6 +232,13 @@ Public Class OutputTests
         Assert.Contains("shell32", Errors.Single)
         Assert.Null(g_frmPreview)
         Assert.Empty(m_Boxes)
+
+        ' A file in a missing folder ends the run with an error; the preview's button then closes it.
+        Errors.Clear()
+        Export("Rtf", Path.Combine("missing", "x.rtf"))
+        Assert.Contains("missing", Errors.Single)
+        g_frmPreview.cmdClose.PerformClick()
+        Assert.True(g_frmPreview.IsDisposed)
     End Sub
 
     <Fact>
