@@ -104,7 +104,7 @@ Partial Public Class frmMain
                     stNodeInfo = CType(trvParentNode.Parent.Tag, stTreeNodeTag)
 
                     ' Add in system databases node
-                    appNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemDatabases", "System Databases", 2, 2)
+                    appNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemDatabases", "System Databases", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
                     ' first, set up a fake entry to fool the treeview into
                     appNewApp.DatabaseObject = Nothing
                     appNewApp.PopulateOnExpand = True
@@ -132,7 +132,7 @@ Partial Public Class frmMain
                         If Not objDatabase.IsSystemObject Then
                             xmlDatabaseList = m_xmlDocument.SelectSingleNode("//Node[@NodeKind='Database']")
 
-                            trvNewNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabase.Name, appInfo, 3, 3)
+                            trvNewNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabase.Name, appInfo, TreeviewImages.Database, TreeviewImages.Database)
                             stNodeInfo = New stTreeNodeTag
 
                             g_objTrace.LogTrace("Current Database: '" & objDatabase.Name & "' Working Database: '" & g_objOptions.Connection.WorkingDatabase.Trim & "'")
@@ -161,7 +161,7 @@ Partial Public Class frmMain
                                 ' The details node is keyed by the database node's path plus the
                                 ' server name and "__Details". Its "DatabaseInfo" tag has
                                 ' PopulateOnExpand cleared, so it never loads children.
-                                newNode = trvNewNode.Nodes.Add(trvNewNode.FullPath & "\" & g_objServer.Name & "__Details", getControlMessageText(Me.Name, "OutputDetails", objDatabase.Name), 28, 28)
+                                newNode = trvNewNode.Nodes.Add(trvNewNode.FullPath & "\" & g_objServer.Name & "__Details", getControlMessageText(Me.Name, "OutputDetails", objDatabase.Name), TreeviewImages.Details, TreeviewImages.Details)
                                 newNode.ForeColor = Color.RoyalBlue
                                 info.DatabaseObject = objDatabase
                                 info.NodeKind = "DatabaseInfo"
@@ -201,7 +201,7 @@ Partial Public Class frmMain
                     For Each objDatabase In g_objServer.Databases
                         If objDatabase.IsSystemObject Then
                             xmlDatabaseList = m_xmlDocument.SelectSingleNode("//Node[@NodeKind='Database']")
-                            trvNewNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabase.Name, objDatabase.Name, 3, 3)
+                            trvNewNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabase.Name, objDatabase.Name, TreeviewImages.Database, TreeviewImages.Database)
                             stNodeInfo = New stTreeNodeTag
                             stNodeInfo.DatabaseObject = objDatabase
                             stNodeInfo.PopulateOnExpand = False
@@ -234,7 +234,7 @@ Partial Public Class frmMain
 
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
-                    appObjectNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemTables", "System Tables", 2, 2)
+                    appObjectNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemTables", "System Tables", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
                     ' The placeholder goes in before the loop adds system tables. This keeps it at
                     ' index 0, where the RemoveAt in this method expects it when the folder is
                     ' first expanded.
@@ -258,9 +258,9 @@ Partial Public Class frmMain
                         stNodeInfo.PopulateOnExpand = False
 
                         If objTable.IsSystemObject Then
-                            trvNode = appObjectNode.Nodes.Add(appObjectNode.FullPath & "\" & objTable.Schema & "." & objTable.Name, objTable.Schema & "." & objTable.Name, 10, 10)
+                            trvNode = appObjectNode.Nodes.Add(appObjectNode.FullPath & "\" & objTable.Schema & "." & objTable.Name, objTable.Schema & "." & objTable.Name, TreeviewImages.Table, TreeviewImages.Table)
                         Else
-                            trvNode = trvParentNode.Nodes.Add(appObjectNode.FullPath & "\" & objTable.Schema & "." & objTable.Name, objTable.Schema & "." & objTable.Name, 10, 10)
+                            trvNode = trvParentNode.Nodes.Add(appObjectNode.FullPath & "\" & objTable.Schema & "." & objTable.Name, objTable.Schema & "." & objTable.Name, TreeviewImages.Table, TreeviewImages.Table)
                         End If
                         trvNode.Tag = stNodeInfo
                     Next
@@ -286,7 +286,7 @@ Partial Public Class frmMain
                     stNodeInfo.PopulateOnExpand = False
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
-                    appObjectNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemViews", "System Views", 2, 2)
+                    appObjectNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemViews", "System Views", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
                     ' The placeholder is added before the system views so that it is the child at
                     ' index 0.
                     appObjectNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
@@ -301,9 +301,9 @@ Partial Public Class frmMain
                         stNodeInfo.DatabaseObject = objView
                         stNodeInfo.PopulateOnExpand = False
                         If objView.IsSystemObject Then
-                            trvNode = appObjectNode.Nodes.Add(appObjectNode.FullPath & "\" & objView.Schema & "." & objView.Name, objView.Schema & "." & objView.Name, 1, 1)
+                            trvNode = appObjectNode.Nodes.Add(appObjectNode.FullPath & "\" & objView.Schema & "." & objView.Name, objView.Schema & "." & objView.Name, TreeviewImages.View, TreeviewImages.View)
                         Else
-                            trvNode = trvParentNode.Nodes.Add(appObjectNode.FullPath & "\" & objView.Schema & "." & objView.Name, objView.Schema & "." & objView.Name, 1, 1)
+                            trvNode = trvParentNode.Nodes.Add(appObjectNode.FullPath & "\" & objView.Schema & "." & objView.Name, objView.Schema & "." & objView.Name, TreeviewImages.View, TreeviewImages.View)
                         End If
                         trvNode.Tag = stNodeInfo
                     Next
@@ -325,7 +325,7 @@ Partial Public Class frmMain
                     stNodeInfo.PopulateOnExpand = False
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
-                    appObjectNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemStoredProcedures", "System StoredProcedures", 2, 2)
+                    appObjectNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemStoredProcedures", "System StoredProcedures", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
                     ' The placeholder is added first so that it sits at index 0 ahead of the
                     ' system procedures.
                     appObjectNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
@@ -343,9 +343,9 @@ Partial Public Class frmMain
                         ' Keys for procedures and functions therefore differ in form from those of
                         ' other objects.
                         If objStoredProcedure.IsSystemObject Then
-                            trvNode = appObjectNode.Nodes.Add(objStoredProcedure.Schema & "." & objStoredProcedure.Name, objStoredProcedure.Schema & "." & objStoredProcedure.Name, 7, 7)
+                            trvNode = appObjectNode.Nodes.Add(objStoredProcedure.Schema & "." & objStoredProcedure.Name, objStoredProcedure.Schema & "." & objStoredProcedure.Name, TreeviewImages.StoredProcedure, TreeviewImages.StoredProcedure)
                         Else
-                            trvNode = trvParentNode.Nodes.Add(objStoredProcedure.Schema & "." & objStoredProcedure.Name, objStoredProcedure.Schema & "." & objStoredProcedure.Name, 7, 7)
+                            trvNode = trvParentNode.Nodes.Add(objStoredProcedure.Schema & "." & objStoredProcedure.Name, objStoredProcedure.Schema & "." & objStoredProcedure.Name, TreeviewImages.StoredProcedure, TreeviewImages.StoredProcedure)
                         End If
                         trvNode.Tag = stNodeInfo
                     Next
@@ -368,7 +368,7 @@ Partial Public Class frmMain
                     appNewApp = New stTreeNodeTag
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
-                    appObjectNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemStoredProcedures", "System Functions", 2, 2)
+                    appObjectNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemStoredProcedures", "System Functions", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
                     ' The placeholder is added first so that it sits at index 0 ahead of the
                     ' system functions.
                     appObjectNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
@@ -385,9 +385,9 @@ Partial Public Class frmMain
                         ' System functions use image 9, and all other functions use image 26 under
                         ' the Functions node.
                         If objUserDefinedFunction.IsSystemObject Then
-                            trvNode = appObjectNode.Nodes.Add(objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, 9, 9)
+                            trvNode = appObjectNode.Nodes.Add(objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, TreeviewImages.SystemFunction, TreeviewImages.SystemFunction)
                         Else
-                            trvNode = trvParentNode.Nodes.Add(objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, 26, 26)
+                            trvNode = trvParentNode.Nodes.Add(objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, TreeviewImages.UserDefinedFunction, TreeviewImages.UserDefinedFunction)
                         End If
                         trvNode.Tag = stNodeInfo
                     Next
@@ -411,7 +411,7 @@ Partial Public Class frmMain
                             stNodeInfo = New stTreeNodeTag
                             stNodeInfo.DatabaseObject = objDatabaseTrigger
                             stNodeInfo.PopulateOnExpand = False
-                            trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabaseTrigger.Name, objDatabaseTrigger.Name, 25, 25)
+                            trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabaseTrigger.Name, objDatabaseTrigger.Name, TreeviewImages.Trigger, TreeviewImages.Trigger)
                             trvNode.Tag = stNodeInfo
                         End If
                     Next
@@ -432,7 +432,7 @@ Partial Public Class frmMain
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objSqlAssembly
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objSqlAssembly.Name, objSqlAssembly.Name, 27, 27)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objSqlAssembly.Name, objSqlAssembly.Name, TreeviewImages.Assembly, TreeviewImages.Assembly)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -452,7 +452,7 @@ Partial Public Class frmMain
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objUserDefinedType
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objUserDefinedType.Name, objUserDefinedType.Name, 8, 8)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objUserDefinedType.Name, objUserDefinedType.Name, TreeviewImages.SystemDataType, TreeviewImages.SystemDataType)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -472,7 +472,7 @@ Partial Public Class frmMain
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objRule
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objRule.Name, objRule.Name, 24, 24)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objRule.Name, objRule.Name, TreeviewImages.Rule, TreeviewImages.Rule)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -492,7 +492,7 @@ Partial Public Class frmMain
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objDefault
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDefault.Name, objDefault.Name, 19, 19)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDefault.Name, objDefault.Name, TreeviewImages.Default, TreeviewImages.Default)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -577,7 +577,7 @@ Partial Public Class frmMain
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objUser
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objUser.Name, objUser.Name, 11, 11)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objUser.Name, objUser.Name, TreeviewImages.User, TreeviewImages.User)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -597,7 +597,7 @@ Partial Public Class frmMain
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objApplicationRole
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objApplicationRole.Name, objApplicationRole.Name, 13, 13)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objApplicationRole.Name, objApplicationRole.Name, TreeviewImages.Role, TreeviewImages.Role)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -617,7 +617,7 @@ Partial Public Class frmMain
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objDatabaseRole
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabaseRole.Name, objDatabaseRole.Name, 13, 13)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabaseRole.Name, objDatabaseRole.Name, TreeviewImages.Role, TreeviewImages.Role)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -637,7 +637,7 @@ Partial Public Class frmMain
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objSchema
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objSchema.Name, objSchema.Name, 6, 6)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objSchema.Name, objSchema.Name, TreeviewImages.Schema, TreeviewImages.Schema)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -657,7 +657,7 @@ Partial Public Class frmMain
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objSymmetricKey
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objSymmetricKey.Name, objSymmetricKey.Name, 14, 14)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objSymmetricKey.Name, objSymmetricKey.Name, TreeviewImages.SymmetricKey, TreeviewImages.SymmetricKey)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -679,7 +679,7 @@ Partial Public Class frmMain
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objLogin
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objLogin.Name, objLogin.Name, 5, 5)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objLogin.Name, objLogin.Name, TreeviewImages.Login, TreeviewImages.Login)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -699,7 +699,7 @@ Partial Public Class frmMain
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objServerRole
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objServerRole.Name, objServerRole.Name, 13, 13)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objServerRole.Name, objServerRole.Name, TreeviewImages.Role, TreeviewImages.Role)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -738,7 +738,7 @@ Partial Public Class frmMain
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objCredential
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objCredential.Name, objCredential.Name, 17, 17)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objCredential.Name, objCredential.Name, TreeviewImages.Credential, TreeviewImages.Credential)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -757,7 +757,7 @@ Partial Public Class frmMain
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objBackupDevice
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objBackupDevice.Name, objBackupDevice.Name, 16, 16)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objBackupDevice.Name, objBackupDevice.Name, TreeviewImages.BackupDevice, TreeviewImages.BackupDevice)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -773,12 +773,12 @@ Partial Public Class frmMain
                     stNodeInfo = nodInfoData
 
                     ' Server-level DDL triggers are added without any system-object filter. They
-                    ' reuse image 19, the same image used for Defaults.
+                    ' reuse the image used for Defaults.
                     For Each objDdlTrigger In g_objServer.Triggers
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objDdlTrigger
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDdlTrigger.Name, objDdlTrigger.Name, 19, 19)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDdlTrigger.Name, objDdlTrigger.Name, TreeviewImages.Default, TreeviewImages.Default)
                         trvNode.Tag = stNodeInfo
                     Next
 

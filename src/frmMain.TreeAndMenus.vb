@@ -59,7 +59,7 @@ Partial Public Class frmMain
                     End With
 
                     ' Add the 'root' node - this is the name of the server to connect to //
-                    trwServerNode = objectTreeView.Nodes.Add(g_objServer.Name, g_objServer.Name, 12, 12)
+                    trwServerNode = objectTreeView.Nodes.Add(g_objServer.Name, g_objServer.Name, TreeviewImages.Server, TreeviewImages.Server)
 
                     ' Add the node tag object //
                     stTag.DatabaseObject = g_objServer
@@ -106,7 +106,7 @@ Partial Public Class frmMain
 
                     ' The key is the server name plus "__Details", and the caption comes from the
                     ' message table for this form with the server name filled in.
-                    trwDetailsNode = trwServerNode.Nodes.Add(g_objServer.Name & "__Details", CStr(getControlMessageText(Me.Name, "OutputDetails", g_objServer.Name)), 28, 28)
+                    trwDetailsNode = trwServerNode.Nodes.Add(g_objServer.Name & "__Details", CStr(getControlMessageText(Me.Name, "OutputDetails", g_objServer.Name)), TreeviewImages.Details, TreeviewImages.Details)
 
                     trwDetailsNode.ForeColor = Color.RoyalBlue
 
@@ -180,7 +180,7 @@ Partial Public Class frmMain
             ' Each key is the parent's full path plus the caption, using the tree's path
             ' separator. For example, server "SRV1" with caption "Databases" gives the key
             ' "SRV1\Databases". Two equal captions under one parent give two equal keys.
-            trwChildNode = trwParentNode.Nodes.Add(trwParentNode.FullPath & "\" & strChildNodeCaption, strChildNodeCaption, 2, 2)
+            trwChildNode = trwParentNode.Nodes.Add(trwParentNode.FullPath & "\" & strChildNodeCaption, strChildNodeCaption, TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
 
             Dim stTag As New stTreeNodeTag
 
