@@ -12,12 +12,6 @@ Imports Microsoft.SqlServer.Management.Smo.Agent
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-#Region "Member Variables"
-
-    Private b As Boolean
-
-#End Region
-
 #Region "Code"
 
 #Region "OutputObjects"
@@ -78,9 +72,6 @@ Partial Public Class frmMain
                 Dim lSize As Integer = -1
 
                 Dim lCoverSheetPage As Integer = -1
-
-                Dim strTemp2 As String = ""
-                Dim strTemp3 As String = ""
 
                 Dim iPageEnd As Integer = -1
 
@@ -199,20 +190,16 @@ Partial Public Class frmMain
 
                 ElseIf OutputType = enOutputType.Print Then
 
-                    Dim objDialog As AxVSPrinter7Lib.AxVSPrinter = g_vsPrinter
-
                     g_objTrace.LogTrace("Show Printer Setup dialog box")
 
                     '' Show the Printer Setup dialog box
-                    If Not objDialog.PrintDialog(0) Then
+                    If Not g_vsPrinter.PrintDialog(0) Then
 
                         g_objTrace.LogTrace("Exiting print dialog returned false")
                         Me.Cursor = System.Windows.Forms.Cursors.Default
                         Exit Sub
 
                     End If
-
-                    objDialog = Nothing
 
                 End If
 
@@ -269,20 +256,10 @@ Partial Public Class frmMain
 
                     Case enOutputType.Print
 
-                        Dim objPreview As AxVSPrinter7Lib.AxVSPrinter = g_vsPrinter
+                        g_vsPrinter.AbortWindow = False
+                        g_vsPrinter.AbortTextPage = "Now Printing Page %d"
 
-                        objPreview.AbortWindow = False
-                        objPreview.AbortTextPage = "Now Printing Page %d"
-
-                        Dim objForm As frmPreview = g_frmPreview
-
-                        Dim rctScreen As System.Drawing.Rectangle = System.Windows.Forms.Screen.PrimaryScreen.Bounds
-
-                        objForm.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
-
-                        objForm = Nothing
-
-                        objPreview = Nothing
+                        g_frmPreview.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
 
                     Case enOutputType.PREVIEW
 
@@ -335,7 +312,7 @@ Partial Public Class frmMain
                         End Select
 
                         '' You must select at least one object to EXPORT/PREVIEW/PRINT.
-                        MsgBox(getCommonMessageText("M" & CStr(106), strMessage2), MsgBoxStyle.Information)
+                        MsgBox(getCommonMessageText("M" & CStr(enCommonMessages.COMMON_MESSAGE_NOTHING_SELECTED_TO_PROCESS), strMessage2), MsgBoxStyle.Information)
 
                         '' Set the ClosePreview flag to true
                         g_ClosePreview = True
@@ -393,7 +370,7 @@ Partial Public Class frmMain
                     If lCoverSheetPage <> -1 AndAlso lSize >= 0 Then g_vsPrinter.MovePages(lCoverSheetPage, lSize, True)
 
                     '' Convert the output file to PDF, if that was the selected export format
-                    If Not CBool(g_ExportFile = "") And (g_objOptions.Export.Format = ExportFormatSettings.vpxPDF) And g_vsPrinter.PageCount > 0 Then
+                    If Not (g_ExportFile = "") And (g_objOptions.Export.Format = ExportFormatSettings.vpxPDF) And g_vsPrinter.PageCount > 0 Then
 
                         Try
 
@@ -429,7 +406,7 @@ Partial Public Class frmMain
                     End If
 
                     '' view the exported file if required
-                    If (Not CBool(Trim(g_ExportFile) = "")) And g_objOptions.Export.ViewExportedFile Then
+                    If (Not (Trim(g_ExportFile) = "")) And g_objOptions.Export.ViewExportedFile Then
                         g_objTrace.LogTrace("View Exported file")
                         ViewExportedFile(g_ExportFile)
                         '' Close the preview screen, as the exported file will be opened up in its own package
