@@ -223,14 +223,12 @@ Partial Public Class frmMain
                 Case = "Tables"
                     Dim appNewApp As stTreeNodeTag
                     Dim appObjectNode As TreeNode
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
                     appNewApp = New stTreeNodeTag
                     ' The database comes from the nearest ancestor tagged "Database". The cast
                     ' assumes that ancestor's tag holds an SMO Database object.
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
 
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
@@ -275,12 +273,10 @@ Partial Public Class frmMain
                 Case = "Views"
                     Dim appNewApp As stTreeNodeTag
                     Dim appObjectNode As TreeNode
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
                     appNewApp = New stTreeNodeTag
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     ' Clearing the flag here changes only the local copy, not the database node's
                     ' tag.
                     stNodeInfo.PopulateOnExpand = False
@@ -316,12 +312,10 @@ Partial Public Class frmMain
                 Case = "StoredProcedures"
                     Dim appNewApp As stTreeNodeTag
                     Dim appObjectNode As TreeNode
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
                     appNewApp = New stTreeNodeTag
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     stNodeInfo.PopulateOnExpand = False
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
@@ -358,11 +352,9 @@ Partial Public Class frmMain
                 Case "Functions"
                     Dim appNewApp As stTreeNodeTag
                     Dim appObjectNode As TreeNode
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     appNewApp = New stTreeNodeTag
@@ -398,11 +390,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "DatabaseTriggers"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     ' Only non-system database DDL triggers are listed.
@@ -421,11 +411,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "Assemblies"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objSqlAssembly In objDatabase.Assemblies
@@ -441,11 +429,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "UserDefinedTypes"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objUserDefinedType In objDatabase.UserDefinedDataTypes
@@ -461,11 +447,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "Rules"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objRule In objDatabase.Rules
@@ -481,11 +465,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "Defaults"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objDefault In objDatabase.Defaults
@@ -502,11 +484,9 @@ Partial Public Class frmMain
 
 
                 Case "FullTextCatalogs"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objFullTextCatalog In objDatabase.FullTextCatalogs
@@ -524,11 +504,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "PartitionSchemes"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objPartitionScheme In objDatabase.PartitionSchemes
@@ -545,11 +523,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "PartitionFunctions"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objPartitionFunction In objDatabase.PartitionFunctions
@@ -566,11 +542,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "Users"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objUser In objDatabase.Users
@@ -586,11 +560,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "ApplicationRoles"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objApplicationRole In objDatabase.ApplicationRoles
@@ -606,11 +578,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "DatabaseRoles"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objDatabaseRole In objDatabase.Roles
@@ -626,11 +596,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "Schemas"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objSchema In objDatabase.Schemas
@@ -646,11 +614,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "SymmetricKeys"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objSymmetricKey In objDatabase.SymmetricKeys
@@ -666,14 +632,12 @@ Partial Public Class frmMain
                     End If
 
                 Case "Logins"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
                     ' Server-level lists always come from g_objServer, the single connected
                     ' server. The "Server" ancestor's tag is read but not used to choose the
                     ' server.
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
 
                     For Each objLogin In g_objServer.Logins
                         stNodeInfo = New stTreeNodeTag
@@ -689,11 +653,9 @@ Partial Public Class frmMain
 
 
                 Case "ServerRoles"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
 
                     For Each objServerRole In g_objServer.Roles
                         stNodeInfo = New stTreeNodeTag
@@ -708,11 +670,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "LinkedServers"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
 
                     For Each objLinkedServer In g_objServer.LinkedServers
                         stNodeInfo = New stTreeNodeTag
@@ -728,11 +688,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "Credentials"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
 
                     For Each objCredential In g_objServer.Credentials
                         stNodeInfo = New stTreeNodeTag
@@ -747,11 +705,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "BackupDevices"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
 
                     For Each objBackupDevice In g_objServer.BackupDevices
                         stNodeInfo = New stTreeNodeTag
@@ -766,11 +722,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "ServerTriggers"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
 
                     ' Server-level DDL triggers are added without any system-object filter. They
                     ' reuse the image used for Defaults.
