@@ -25,7 +25,6 @@ Partial Public Class frmMain
             Dim objNode As TreeNode
             Dim intNodeCount As Integer
             Dim objSelectedServerTag As basMain.stTreeNodeTag
-            Dim objTagParent As basMain.stTreeNodeTag
 
             Dim objSelectedDatabase As Database
             Dim objSelectedTable As Table
@@ -85,8 +84,7 @@ Partial Public Class frmMain
 
                             ' The folder sits below a Database node, and the collection is read
                             ' from the database held in that ancestor's tag.
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
 
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
@@ -100,8 +98,7 @@ Partial Public Class frmMain
 
                         Case "Views"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
 
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
@@ -113,16 +110,14 @@ Partial Public Class frmMain
 
                         Case "StoredProcedures"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
                             intNodeCount = intNodeCount + objSelectedDatabase.StoredProcedures.Count
 
 
                         Case "Functions"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
 
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
@@ -135,8 +130,7 @@ Partial Public Class frmMain
 
                         Case "DatabaseTriggers"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
                             If objSelectedDatabase.Triggers Is Nothing Then
@@ -147,8 +141,7 @@ Partial Public Class frmMain
 
                         Case "Assemblies"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
 
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
@@ -161,8 +154,7 @@ Partial Public Class frmMain
 
                         Case "UserDefinedTypes"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
 
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
@@ -176,8 +168,7 @@ Partial Public Class frmMain
 
                         Case "Rules"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
 
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
@@ -190,8 +181,7 @@ Partial Public Class frmMain
 
                         Case "Defaults"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
 
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
@@ -203,15 +193,13 @@ Partial Public Class frmMain
 
                         Case "FullTextCatalogs"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
                             intNodeCount = intNodeCount + objSelectedDatabase.FullTextCatalogs.Count
 
                         Case "PartitionSchemes"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
 
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
@@ -223,8 +211,7 @@ Partial Public Class frmMain
 
                         Case "PartitionFunctions"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
 
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
@@ -237,8 +224,7 @@ Partial Public Class frmMain
 
                         Case "Users"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
 
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
@@ -250,8 +236,7 @@ Partial Public Class frmMain
 
                         Case "ApplicationRoles"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
 
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
@@ -264,8 +249,7 @@ Partial Public Class frmMain
 
                         Case "DatabaseRoles"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
 
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
@@ -278,8 +262,7 @@ Partial Public Class frmMain
 
                         Case "Schemas"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
 
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
@@ -292,8 +275,7 @@ Partial Public Class frmMain
 
                         Case "SymmetricKeys"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
 
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
@@ -555,8 +537,7 @@ Partial Public Class frmMain
 
                             ' The folder's own tag is replaced by the Database ancestor's tag.
                             ' That tag is the one handed to OutputNode for each table.
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             ' The database is captured before the loop because the tag's
                             ' DatabaseObject is overwritten with each table below. The For Each
                             ' keeps enumerating the captured database's Tables collection.
@@ -601,8 +582,7 @@ Partial Public Class frmMain
                         ' detached node named schema.name.
                         Case "Views"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
                             For Each objSelectedView In objSelectedDatabase.Views
@@ -629,8 +609,7 @@ Partial Public Class frmMain
 
                         Case "StoredProcedures"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
                             For Each objSelectedStoredProcedure In objSelectedDatabase.StoredProcedures
@@ -650,8 +629,7 @@ Partial Public Class frmMain
 
                         Case "Functions"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
                             For Each objSelectedUserDefinedFunction In objSelectedDatabase.UserDefinedFunctions
@@ -678,8 +656,7 @@ Partial Public Class frmMain
 
                         Case "DatabaseTriggers"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
                             For Each objSelectedTrigger In objSelectedDatabase.Triggers
@@ -711,8 +688,7 @@ Partial Public Class frmMain
                         ' detached node carrying the shared tag.
                         Case "Assemblies"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
                             For Each objSelectedAssembly In objSelectedDatabase.Assemblies
@@ -733,8 +709,7 @@ Partial Public Class frmMain
 
                         Case "UserDefinedTypes"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
                             For Each objSelectedUserDefinedDataType In objSelectedDatabase.UserDefinedDataTypes
@@ -755,8 +730,7 @@ Partial Public Class frmMain
 
                         Case "Rules"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
                             For Each objSelectedRule In objSelectedDatabase.Rules
@@ -778,8 +752,7 @@ Partial Public Class frmMain
 
                         Case "Defaults"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
                             For Each objSelectedDefault In objSelectedDatabase.Defaults
@@ -800,8 +773,7 @@ Partial Public Class frmMain
 
                         Case "FullTextCatalogs"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
                             For Each objSelectedFullTextCatalog In objSelectedDatabase.FullTextCatalogs
@@ -822,8 +794,7 @@ Partial Public Class frmMain
 
                         Case "PartitionSchemes"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
                             For Each objSelectedPartitionScheme In objSelectedDatabase.PartitionSchemes
@@ -844,8 +815,7 @@ Partial Public Class frmMain
 
                         Case "PartitionFunctions"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
                             For Each objSelectedPartitionFunction In objSelectedDatabase.PartitionFunctions
@@ -867,8 +837,7 @@ Partial Public Class frmMain
 
                         Case "Users"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
                             For Each objSelectedUser In objSelectedDatabase.Users
@@ -889,8 +858,7 @@ Partial Public Class frmMain
 
                         Case "ApplicationRoles"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
                             For Each objSelectedApplicationRole In objSelectedDatabase.ApplicationRoles
@@ -911,8 +879,7 @@ Partial Public Class frmMain
 
                         Case "DatabaseRoles"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
                             For Each objSelectedDatabaseRole In objSelectedDatabase.Roles
@@ -934,8 +901,7 @@ Partial Public Class frmMain
 
                         Case "Schemas"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
                             For Each objSelectedSchema In objSelectedDatabase.Schemas
@@ -956,8 +922,7 @@ Partial Public Class frmMain
 
                         Case "SymmetricKeys"
 
-                            objTagParent = getParentTreeNode(objNode, "Database").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Database").Tag
                             objSelectedDatabase = objSelectedServerTag.DatabaseObject
 
                             For Each objSelectedSymmetricKey In objSelectedDatabase.SymmetricKeys
@@ -983,8 +948,7 @@ Partial Public Class frmMain
                             ' Only the Server ancestor's tag is taken, to carry each object. The
                             ' objects themselves always come from g_objServer, matching how the
                             ' first pass counted them.
-                            objTagParent = getParentTreeNode(objNode, "Server").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Server").Tag
 
                             For Each objSelectedLogin In g_objServer.Logins
 
@@ -1004,8 +968,7 @@ Partial Public Class frmMain
 
                         Case "ServerRoles"
 
-                            objTagParent = getParentTreeNode(objNode, "Server").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Server").Tag
 
                             For Each objSelectedServerRole In g_objServer.Roles
 
@@ -1025,8 +988,7 @@ Partial Public Class frmMain
 
                         Case "LinkedServers"
 
-                            objTagParent = getParentTreeNode(objNode, "Server").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Server").Tag
 
                             For Each objSelectedLinkedServer In g_objServer.LinkedServers
 
@@ -1046,8 +1008,7 @@ Partial Public Class frmMain
 
                         Case "Credentials"
 
-                            objTagParent = getParentTreeNode(objNode, "Server").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Server").Tag
 
                             For Each objSelectedCredential In g_objServer.Credentials
 
@@ -1067,8 +1028,7 @@ Partial Public Class frmMain
 
                         Case "BackupDevices"
 
-                            objTagParent = getParentTreeNode(objNode, "Server").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Server").Tag
 
                             For Each objSelectedServerBackupDevice In g_objServer.BackupDevices
 
@@ -1088,8 +1048,7 @@ Partial Public Class frmMain
 
                         Case "ServerTriggers"
 
-                            objTagParent = getParentTreeNode(objNode, "Server").Tag
-                            objSelectedServerTag = objTagParent
+                            objSelectedServerTag = getParentTreeNode(objNode, "Server").Tag
 
                             For Each objSelectedServerTrigger In g_objServer.Triggers
 
