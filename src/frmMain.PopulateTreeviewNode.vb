@@ -96,34 +96,34 @@ Partial Public Class frmMain
                 Case = "Databases"
 
 
-                    Dim appNewApp As stTreeNodeTag
-                    Dim appNode As TreeNode
-                    Dim appInfo As String
+                    Dim systemFolderTag As stTreeNodeTag
+                    Dim systemFolderNode As TreeNode
+                    Dim nodeText As String
 
-                    appNewApp = New stTreeNodeTag
+                    systemFolderTag = New stTreeNodeTag
                     stNodeInfo = CType(trvParentNode.Parent.Tag, stTreeNodeTag)
 
                     ' Add in system databases node
-                    appNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemDatabases", "System Databases", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
+                    systemFolderNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemDatabases", "System Databases", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
                     ' first, set up a fake entry to fool the treeview into
-                    appNewApp.DatabaseObject = Nothing
-                    appNewApp.PopulateOnExpand = True
-                    appNewApp.NodeKind = "SystemDatabases"
-                    appNode.Tag = appNewApp
-                    appNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
+                    systemFolderTag.DatabaseObject = Nothing
+                    systemFolderTag.PopulateOnExpand = True
+                    systemFolderTag.NodeKind = "SystemDatabases"
+                    systemFolderNode.Tag = systemFolderTag
+                    systemFolderNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
 
                     ' Enumerates every database on the connected server. System databases are
                     ' skipped here and appear only under the "System Databases" folder added
                     ' above.
                     For Each objDatabase In g_objServer.Databases
-                        appInfo = ""
+                        nodeText = ""
                         ' Only databases whose Version is 611 are shown by name alone and get
                         ' their object folders below. Every other database gets the "DBNotHandled"
                         ' text appended.
                         If objDatabase.Version = 611 Then
-                            appInfo = objDatabase.Name
+                            nodeText = objDatabase.Name
                         Else
-                            appInfo = objDatabase.Name & getControlMessageText(Me.Name, "DBNotHandled")
+                            nodeText = objDatabase.Name & getControlMessageText(Me.Name, "DBNotHandled")
                         End If
                         ' Reloads the database's properties from the server before IsSystemObject
                         ' and IsAccessible are read.
@@ -132,7 +132,7 @@ Partial Public Class frmMain
                         If Not objDatabase.IsSystemObject Then
                             xmlDatabaseList = m_xmlDocument.SelectSingleNode("//Node[@NodeKind='Database']")
 
-                            trvNewNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabase.Name, appInfo, TreeviewImages.Database, TreeviewImages.Database)
+                            trvNewNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabase.Name, nodeText, TreeviewImages.Database, TreeviewImages.Database)
                             stNodeInfo = New stTreeNodeTag
 
                             g_objTrace.LogTrace("Current Database: '" & objDatabase.Name & "' Working Database: '" & g_objOptions.Connection.WorkingDatabase.Trim & "'")
@@ -221,31 +221,31 @@ Partial Public Class frmMain
                     Exit Sub
 
                 Case = "Tables"
-                    Dim appNewApp As stTreeNodeTag
-                    Dim appObjectNode As TreeNode
+                    Dim systemFolderTag As stTreeNodeTag
+                    Dim systemFolderNode As TreeNode
                     Dim trvNode As TreeNode
 
-                    appNewApp = New stTreeNodeTag
+                    systemFolderTag = New stTreeNodeTag
                     ' The database comes from the nearest ancestor tagged "Database". The cast
                     ' assumes that ancestor's tag holds an SMO Database object.
                     stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
 
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
-                    appObjectNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemTables", "System Tables", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
+                    systemFolderNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemTables", "System Tables", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
                     ' The placeholder goes in before the loop adds system tables. This keeps it at
                     ' index 0, where the RemoveAt in this method expects it when the folder is
                     ' first expanded.
-                    appObjectNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
+                    systemFolderNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
 
                     ' first, set up a fake entry to fool the treeview into
-                    appNewApp.DatabaseObject = Nothing
+                    systemFolderTag.DatabaseObject = Nothing
                     ' With PopulateOnExpand set, the first expand of this folder comes back
                     ' through this method. That call removes the placeholder and leaves the system
                     ' tables already added below.
-                    appNewApp.PopulateOnExpand = True
-                    appNewApp.NodeKind = "SystemTables"
-                    appObjectNode.Tag = appNewApp
+                    systemFolderTag.PopulateOnExpand = True
+                    systemFolderTag.NodeKind = "SystemTables"
+                    systemFolderNode.Tag = systemFolderTag
 
                     ' System tables go into the "System Tables" folder. All other tables are added
                     ' directly under the Tables node.
@@ -256,9 +256,9 @@ Partial Public Class frmMain
                         stNodeInfo.PopulateOnExpand = False
 
                         If objTable.IsSystemObject Then
-                            trvNode = appObjectNode.Nodes.Add(appObjectNode.FullPath & "\" & objTable.Schema & "." & objTable.Name, objTable.Schema & "." & objTable.Name, TreeviewImages.Table, TreeviewImages.Table)
+                            trvNode = systemFolderNode.Nodes.Add(systemFolderNode.FullPath & "\" & objTable.Schema & "." & objTable.Name, objTable.Schema & "." & objTable.Name, TreeviewImages.Table, TreeviewImages.Table)
                         Else
-                            trvNode = trvParentNode.Nodes.Add(appObjectNode.FullPath & "\" & objTable.Schema & "." & objTable.Name, objTable.Schema & "." & objTable.Name, TreeviewImages.Table, TreeviewImages.Table)
+                            trvNode = trvParentNode.Nodes.Add(systemFolderNode.FullPath & "\" & objTable.Schema & "." & objTable.Name, objTable.Schema & "." & objTable.Name, TreeviewImages.Table, TreeviewImages.Table)
                         End If
                         trvNode.Tag = stNodeInfo
                     Next
@@ -266,68 +266,68 @@ Partial Public Class frmMain
                     ' When loading was triggered by checking the node, both the folder and its
                     ' system folder are expanded so the new children are shown.
                     If LoadingBecauseChecked Then
-                        appObjectNode.Expand()
+                        systemFolderNode.Expand()
                         trvParentNode.Expand()
                     End If
 
                 Case = "Views"
-                    Dim appNewApp As stTreeNodeTag
-                    Dim appObjectNode As TreeNode
+                    Dim systemFolderTag As stTreeNodeTag
+                    Dim systemFolderNode As TreeNode
                     Dim trvNode As TreeNode
 
-                    appNewApp = New stTreeNodeTag
+                    systemFolderTag = New stTreeNodeTag
                     stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     ' Clearing the flag here changes only the local copy, not the database node's
                     ' tag.
                     stNodeInfo.PopulateOnExpand = False
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
-                    appObjectNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemViews", "System Views", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
+                    systemFolderNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemViews", "System Views", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
                     ' The placeholder is added before the system views so that it is the child at
                     ' index 0.
-                    appObjectNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
+                    systemFolderNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
                     ' first, set up a fake entry to fool the treeview into
-                    appNewApp.DatabaseObject = Nothing
-                    appNewApp.PopulateOnExpand = True
-                    appNewApp.NodeKind = "SystemTables"
-                    appObjectNode.Tag = appNewApp
+                    systemFolderTag.DatabaseObject = Nothing
+                    systemFolderTag.PopulateOnExpand = True
+                    systemFolderTag.NodeKind = "SystemTables"
+                    systemFolderNode.Tag = systemFolderTag
 
                     For Each objView In objDatabase.Views
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objView
                         stNodeInfo.PopulateOnExpand = False
                         If objView.IsSystemObject Then
-                            trvNode = appObjectNode.Nodes.Add(appObjectNode.FullPath & "\" & objView.Schema & "." & objView.Name, objView.Schema & "." & objView.Name, TreeviewImages.View, TreeviewImages.View)
+                            trvNode = systemFolderNode.Nodes.Add(systemFolderNode.FullPath & "\" & objView.Schema & "." & objView.Name, objView.Schema & "." & objView.Name, TreeviewImages.View, TreeviewImages.View)
                         Else
-                            trvNode = trvParentNode.Nodes.Add(appObjectNode.FullPath & "\" & objView.Schema & "." & objView.Name, objView.Schema & "." & objView.Name, TreeviewImages.View, TreeviewImages.View)
+                            trvNode = trvParentNode.Nodes.Add(systemFolderNode.FullPath & "\" & objView.Schema & "." & objView.Name, objView.Schema & "." & objView.Name, TreeviewImages.View, TreeviewImages.View)
                         End If
                         trvNode.Tag = stNodeInfo
                     Next
 
                     If LoadingBecauseChecked Then
-                        appObjectNode.Expand()
+                        systemFolderNode.Expand()
                         trvParentNode.Expand()
                     End If
 
                 Case = "StoredProcedures"
-                    Dim appNewApp As stTreeNodeTag
-                    Dim appObjectNode As TreeNode
+                    Dim systemFolderTag As stTreeNodeTag
+                    Dim systemFolderNode As TreeNode
                     Dim trvNode As TreeNode
 
-                    appNewApp = New stTreeNodeTag
+                    systemFolderTag = New stTreeNodeTag
                     stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     stNodeInfo.PopulateOnExpand = False
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
-                    appObjectNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemStoredProcedures", "System StoredProcedures", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
+                    systemFolderNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemStoredProcedures", "System StoredProcedures", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
                     ' The placeholder is added first so that it sits at index 0 ahead of the
                     ' system procedures.
-                    appObjectNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
+                    systemFolderNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
                     ' first, set up a fake entry to fool the treeview into
-                    appNewApp.DatabaseObject = Nothing
-                    appNewApp.PopulateOnExpand = True
-                    appNewApp.NodeKind = "SystemStoredProcedures"
-                    appObjectNode.Tag = appNewApp
+                    systemFolderTag.DatabaseObject = Nothing
+                    systemFolderTag.PopulateOnExpand = True
+                    systemFolderTag.NodeKind = "SystemStoredProcedures"
+                    systemFolderNode.Tag = systemFolderTag
 
                     For Each objStoredProcedure In objDatabase.StoredProcedures
                         stNodeInfo = New stTreeNodeTag
@@ -337,7 +337,7 @@ Partial Public Class frmMain
                         ' Keys for procedures and functions therefore differ in form from those of
                         ' other objects.
                         If objStoredProcedure.IsSystemObject Then
-                            trvNode = appObjectNode.Nodes.Add(objStoredProcedure.Schema & "." & objStoredProcedure.Name, objStoredProcedure.Schema & "." & objStoredProcedure.Name, TreeviewImages.StoredProcedure, TreeviewImages.StoredProcedure)
+                            trvNode = systemFolderNode.Nodes.Add(objStoredProcedure.Schema & "." & objStoredProcedure.Name, objStoredProcedure.Schema & "." & objStoredProcedure.Name, TreeviewImages.StoredProcedure, TreeviewImages.StoredProcedure)
                         Else
                             trvNode = trvParentNode.Nodes.Add(objStoredProcedure.Schema & "." & objStoredProcedure.Name, objStoredProcedure.Schema & "." & objStoredProcedure.Name, TreeviewImages.StoredProcedure, TreeviewImages.StoredProcedure)
                         End If
@@ -345,30 +345,30 @@ Partial Public Class frmMain
                     Next
 
                     If LoadingBecauseChecked Then
-                        appObjectNode.Expand()
+                        systemFolderNode.Expand()
                         trvParentNode.Expand()
                     End If
 
                 Case "Functions"
-                    Dim appNewApp As stTreeNodeTag
-                    Dim appObjectNode As TreeNode
+                    Dim systemFolderTag As stTreeNodeTag
+                    Dim systemFolderNode As TreeNode
                     Dim trvNode As TreeNode
 
                     stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
-                    appNewApp = New stTreeNodeTag
+                    systemFolderTag = New stTreeNodeTag
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
-                    appObjectNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemStoredProcedures", "System Functions", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
+                    systemFolderNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemStoredProcedures", "System Functions", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
                     ' The placeholder is added first so that it sits at index 0 ahead of the
                     ' system functions.
-                    appObjectNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
+                    systemFolderNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
                     ' first, set up a fake entry to fool the treeview into
-                    appNewApp.DatabaseObject = Nothing
-                    appNewApp.PopulateOnExpand = True
-                    appNewApp.NodeKind = "SystemFunction"
-                    appObjectNode.Tag = appNewApp
+                    systemFolderTag.DatabaseObject = Nothing
+                    systemFolderTag.PopulateOnExpand = True
+                    systemFolderTag.NodeKind = "SystemFunction"
+                    systemFolderNode.Tag = systemFolderTag
 
                     For Each objUserDefinedFunction In objDatabase.UserDefinedFunctions
                         stNodeInfo = New stTreeNodeTag
@@ -377,7 +377,7 @@ Partial Public Class frmMain
                         ' System functions use image 9, and all other functions use image 26 under
                         ' the Functions node.
                         If objUserDefinedFunction.IsSystemObject Then
-                            trvNode = appObjectNode.Nodes.Add(objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, TreeviewImages.SystemFunction, TreeviewImages.SystemFunction)
+                            trvNode = systemFolderNode.Nodes.Add(objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, TreeviewImages.SystemFunction, TreeviewImages.SystemFunction)
                         Else
                             trvNode = trvParentNode.Nodes.Add(objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, TreeviewImages.UserDefinedFunction, TreeviewImages.UserDefinedFunction)
                         End If
@@ -385,7 +385,7 @@ Partial Public Class frmMain
                     Next
 
                     If LoadingBecauseChecked Then
-                        appObjectNode.Expand()
+                        systemFolderNode.Expand()
                         trvParentNode.Expand()
                     End If
 
