@@ -1,4 +1,3 @@
-Imports Extended.Print
 Imports System.ComponentModel
 
 Imports System.Data.SqlClient
