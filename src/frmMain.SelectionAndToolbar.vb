@@ -260,15 +260,15 @@ Partial Public Class frmMain
             ' Clearing first stops repeated calls from adding duplicate items.
             Me.ContextMenuStrip.Items.Clear()
 
-            AddContextMenu("Print", CType(getControlMessageText(Me.Name, "Print"), String), My.Resources.print, True)
-            AddContextMenu("Preview", CType(getControlMessageText(Me.Name, "Preview"), String), My.Resources.preview, True)
-            AddContextMenu("Export", CType(getControlMessageText(Me.Name, "Export"), String), My.Resources.Export, True)
+            AddContextMenu("Print", getControlMessageText(Me.Name, "Print"), My.Resources.print, True)
+            AddContextMenu("Preview", getControlMessageText(Me.Name, "Preview"), My.Resources.preview, True)
+            AddContextMenu("Export", getControlMessageText(Me.Name, "Export"), My.Resources.Export, True)
             AddContextMenu("Separator", "-", Nothing, True)
-            AddContextMenu("ConfigureObjectOptions", CType(getControlMessageText(Me.Name, "mnuConfigureDatabaseObjectsOutputOptions"), String), Nothing, True)
+            AddContextMenu("ConfigureObjectOptions", getControlMessageText(Me.Name, "mnuConfigureDatabaseObjectsOutputOptions"), Nothing, True)
             AddContextMenu("Separator", "-", Nothing, True)
-            AddContextMenu("Options", CType(getControlMessageText(Me.Name, "Options"), String), Nothing, True)
+            AddContextMenu("Options", getControlMessageText(Me.Name, "Options"), Nothing, True)
             AddContextMenu("Separator", "-", Nothing, True)
-            AddContextMenu("About", CType(getControlMessageText(Me.Name, "About"), String), Nothing, True)
+            AddContextMenu("About", getControlMessageText(Me.Name, "About"), Nothing, True)
 
             ' The tree shares the form's context menu instead of keeping its own.
             objectTreeView.ContextMenuStrip = Me.ContextMenuStrip
