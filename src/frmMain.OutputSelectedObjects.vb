@@ -373,7 +373,6 @@ Partial Public Class frmMain
             DatabaseObjectTrigger.Initialise()
             DatabaseObjectUser.Initialise()
             DatabaseObjectUserDefinedDataType.Initialise()
-            DatabaseObjectUserDefinedDataType.Initialise()
             DatabaseObjectView.Initialise()
 
             ' SetDefaultInitFields tells SMO which properties to load together with each object of
