@@ -9,7 +9,7 @@ Imports Microsoft.SqlServer.Management.Common
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-#Region "Tree View Selections"
+#Region "Commands"
 
     ''' <summary>
     ''' Show options dialog
