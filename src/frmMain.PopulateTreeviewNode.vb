@@ -96,34 +96,34 @@ Partial Public Class frmMain
                 Case = "Databases"
 
 
-                    Dim appNewApp As stTreeNodeTag
-                    Dim appNode As TreeNode
-                    Dim appInfo As String
+                    Dim systemFolderTag As stTreeNodeTag
+                    Dim systemFolderNode As TreeNode
+                    Dim nodeText As String
 
-                    appNewApp = New stTreeNodeTag
+                    systemFolderTag = New stTreeNodeTag
                     stNodeInfo = CType(trvParentNode.Parent.Tag, stTreeNodeTag)
 
                     ' Add in system databases node
-                    appNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemDatabases", "System Databases", 2, 2)
+                    systemFolderNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemDatabases", "System Databases", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
                     ' first, set up a fake entry to fool the treeview into
-                    appNewApp.DatabaseObject = Nothing
-                    appNewApp.PopulateOnExpand = True
-                    appNewApp.NodeKind = "SystemDatabases"
-                    appNode.Tag = appNewApp
-                    appNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
+                    systemFolderTag.DatabaseObject = Nothing
+                    systemFolderTag.PopulateOnExpand = True
+                    systemFolderTag.NodeKind = "SystemDatabases"
+                    systemFolderNode.Tag = systemFolderTag
+                    systemFolderNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
 
                     ' Enumerates every database on the connected server. System databases are
                     ' skipped here and appear only under the "System Databases" folder added
                     ' above.
                     For Each objDatabase In g_objServer.Databases
-                        appInfo = ""
+                        nodeText = ""
                         ' Only databases whose Version is 611 are shown by name alone and get
                         ' their object folders below. Every other database gets the "DBNotHandled"
                         ' text appended.
                         If objDatabase.Version = 611 Then
-                            appInfo = objDatabase.Name
+                            nodeText = objDatabase.Name
                         Else
-                            appInfo = objDatabase.Name & getControlMessageText(Me.Name, "DBNotHandled")
+                            nodeText = objDatabase.Name & getControlMessageText(Me.Name, "DBNotHandled")
                         End If
                         ' Reloads the database's properties from the server before IsSystemObject
                         ' and IsAccessible are read.
@@ -132,7 +132,7 @@ Partial Public Class frmMain
                         If Not objDatabase.IsSystemObject Then
                             xmlDatabaseList = m_xmlDocument.SelectSingleNode("//Node[@NodeKind='Database']")
 
-                            trvNewNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabase.Name, appInfo, 3, 3)
+                            trvNewNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabase.Name, nodeText, TreeviewImages.Database, TreeviewImages.Database)
                             stNodeInfo = New stTreeNodeTag
 
                             g_objTrace.LogTrace("Current Database: '" & objDatabase.Name & "' Working Database: '" & g_objOptions.Connection.WorkingDatabase.Trim & "'")
@@ -161,7 +161,7 @@ Partial Public Class frmMain
                                 ' The details node is keyed by the database node's path plus the
                                 ' server name and "__Details". Its "DatabaseInfo" tag has
                                 ' PopulateOnExpand cleared, so it never loads children.
-                                newNode = trvNewNode.Nodes.Add(trvNewNode.FullPath & "\" & g_objServer.Name & "__Details", getControlMessageText(Me.Name, "OutputDetails", objDatabase.Name), 28, 28)
+                                newNode = trvNewNode.Nodes.Add(trvNewNode.FullPath & "\" & g_objServer.Name & "__Details", getControlMessageText(Me.Name, "OutputDetails", objDatabase.Name), TreeviewImages.Details, TreeviewImages.Details)
                                 newNode.ForeColor = Color.RoyalBlue
                                 info.DatabaseObject = objDatabase
                                 info.NodeKind = "DatabaseInfo"
@@ -201,7 +201,7 @@ Partial Public Class frmMain
                     For Each objDatabase In g_objServer.Databases
                         If objDatabase.IsSystemObject Then
                             xmlDatabaseList = m_xmlDocument.SelectSingleNode("//Node[@NodeKind='Database']")
-                            trvNewNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabase.Name, objDatabase.Name, 3, 3)
+                            trvNewNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabase.Name, objDatabase.Name, TreeviewImages.Database, TreeviewImages.Database)
                             stNodeInfo = New stTreeNodeTag
                             stNodeInfo.DatabaseObject = objDatabase
                             stNodeInfo.PopulateOnExpand = False
@@ -221,33 +221,31 @@ Partial Public Class frmMain
                     Exit Sub
 
                 Case = "Tables"
-                    Dim appNewApp As stTreeNodeTag
-                    Dim appObjectNode As TreeNode
-                    Dim nodInfoData As stTreeNodeTag
+                    Dim systemFolderTag As stTreeNodeTag
+                    Dim systemFolderNode As TreeNode
                     Dim trvNode As TreeNode
 
-                    appNewApp = New stTreeNodeTag
+                    systemFolderTag = New stTreeNodeTag
                     ' The database comes from the nearest ancestor tagged "Database". The cast
                     ' assumes that ancestor's tag holds an SMO Database object.
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
 
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
-                    appObjectNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemTables", "System Tables", 2, 2)
+                    systemFolderNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemTables", "System Tables", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
                     ' The placeholder goes in before the loop adds system tables. This keeps it at
                     ' index 0, where the RemoveAt in this method expects it when the folder is
                     ' first expanded.
-                    appObjectNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
+                    systemFolderNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
 
                     ' first, set up a fake entry to fool the treeview into
-                    appNewApp.DatabaseObject = Nothing
+                    systemFolderTag.DatabaseObject = Nothing
                     ' With PopulateOnExpand set, the first expand of this folder comes back
                     ' through this method. That call removes the placeholder and leaves the system
                     ' tables already added below.
-                    appNewApp.PopulateOnExpand = True
-                    appNewApp.NodeKind = "SystemTables"
-                    appObjectNode.Tag = appNewApp
+                    systemFolderTag.PopulateOnExpand = True
+                    systemFolderTag.NodeKind = "SystemTables"
+                    systemFolderNode.Tag = systemFolderTag
 
                     ' System tables go into the "System Tables" folder. All other tables are added
                     ' directly under the Tables node.
@@ -258,9 +256,9 @@ Partial Public Class frmMain
                         stNodeInfo.PopulateOnExpand = False
 
                         If objTable.IsSystemObject Then
-                            trvNode = appObjectNode.Nodes.Add(appObjectNode.FullPath & "\" & objTable.Schema & "." & objTable.Name, objTable.Schema & "." & objTable.Name, 10, 10)
+                            trvNode = systemFolderNode.Nodes.Add(systemFolderNode.FullPath & "\" & objTable.Schema & "." & objTable.Name, objTable.Schema & "." & objTable.Name, TreeviewImages.Table, TreeviewImages.Table)
                         Else
-                            trvNode = trvParentNode.Nodes.Add(appObjectNode.FullPath & "\" & objTable.Schema & "." & objTable.Name, objTable.Schema & "." & objTable.Name, 10, 10)
+                            trvNode = trvParentNode.Nodes.Add(systemFolderNode.FullPath & "\" & objTable.Schema & "." & objTable.Name, objTable.Schema & "." & objTable.Name, TreeviewImages.Table, TreeviewImages.Table)
                         End If
                         trvNode.Tag = stNodeInfo
                     Next
@@ -268,72 +266,68 @@ Partial Public Class frmMain
                     ' When loading was triggered by checking the node, both the folder and its
                     ' system folder are expanded so the new children are shown.
                     If LoadingBecauseChecked Then
-                        appObjectNode.Expand()
+                        systemFolderNode.Expand()
                         trvParentNode.Expand()
                     End If
 
                 Case = "Views"
-                    Dim appNewApp As stTreeNodeTag
-                    Dim appObjectNode As TreeNode
-                    Dim nodInfoData As stTreeNodeTag
+                    Dim systemFolderTag As stTreeNodeTag
+                    Dim systemFolderNode As TreeNode
                     Dim trvNode As TreeNode
 
-                    appNewApp = New stTreeNodeTag
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    systemFolderTag = New stTreeNodeTag
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     ' Clearing the flag here changes only the local copy, not the database node's
                     ' tag.
                     stNodeInfo.PopulateOnExpand = False
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
-                    appObjectNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemViews", "System Views", 2, 2)
+                    systemFolderNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemViews", "System Views", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
                     ' The placeholder is added before the system views so that it is the child at
                     ' index 0.
-                    appObjectNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
+                    systemFolderNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
                     ' first, set up a fake entry to fool the treeview into
-                    appNewApp.DatabaseObject = Nothing
-                    appNewApp.PopulateOnExpand = True
-                    appNewApp.NodeKind = "SystemTables"
-                    appObjectNode.Tag = appNewApp
+                    systemFolderTag.DatabaseObject = Nothing
+                    systemFolderTag.PopulateOnExpand = True
+                    systemFolderTag.NodeKind = "SystemTables"
+                    systemFolderNode.Tag = systemFolderTag
 
                     For Each objView In objDatabase.Views
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objView
                         stNodeInfo.PopulateOnExpand = False
                         If objView.IsSystemObject Then
-                            trvNode = appObjectNode.Nodes.Add(appObjectNode.FullPath & "\" & objView.Schema & "." & objView.Name, objView.Schema & "." & objView.Name, 1, 1)
+                            trvNode = systemFolderNode.Nodes.Add(systemFolderNode.FullPath & "\" & objView.Schema & "." & objView.Name, objView.Schema & "." & objView.Name, TreeviewImages.View, TreeviewImages.View)
                         Else
-                            trvNode = trvParentNode.Nodes.Add(appObjectNode.FullPath & "\" & objView.Schema & "." & objView.Name, objView.Schema & "." & objView.Name, 1, 1)
+                            trvNode = trvParentNode.Nodes.Add(systemFolderNode.FullPath & "\" & objView.Schema & "." & objView.Name, objView.Schema & "." & objView.Name, TreeviewImages.View, TreeviewImages.View)
                         End If
                         trvNode.Tag = stNodeInfo
                     Next
 
                     If LoadingBecauseChecked Then
-                        appObjectNode.Expand()
+                        systemFolderNode.Expand()
                         trvParentNode.Expand()
                     End If
 
                 Case = "StoredProcedures"
-                    Dim appNewApp As stTreeNodeTag
-                    Dim appObjectNode As TreeNode
-                    Dim nodInfoData As stTreeNodeTag
+                    Dim systemFolderTag As stTreeNodeTag
+                    Dim systemFolderNode As TreeNode
                     Dim trvNode As TreeNode
 
-                    appNewApp = New stTreeNodeTag
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    systemFolderTag = New stTreeNodeTag
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     stNodeInfo.PopulateOnExpand = False
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
-                    appObjectNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemStoredProcedures", "System StoredProcedures", 2, 2)
+                    systemFolderNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemStoredProcedures", "System StoredProcedures", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
                     ' The placeholder is added first so that it sits at index 0 ahead of the
                     ' system procedures.
-                    appObjectNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
+                    systemFolderNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
                     ' first, set up a fake entry to fool the treeview into
-                    appNewApp.DatabaseObject = Nothing
-                    appNewApp.PopulateOnExpand = True
-                    appNewApp.NodeKind = "SystemStoredProcedures"
-                    appObjectNode.Tag = appNewApp
+                    systemFolderTag.DatabaseObject = Nothing
+                    systemFolderTag.PopulateOnExpand = True
+                    systemFolderTag.NodeKind = "SystemStoredProcedures"
+                    systemFolderNode.Tag = systemFolderTag
 
                     For Each objStoredProcedure In objDatabase.StoredProcedures
                         stNodeInfo = New stTreeNodeTag
@@ -343,40 +337,38 @@ Partial Public Class frmMain
                         ' Keys for procedures and functions therefore differ in form from those of
                         ' other objects.
                         If objStoredProcedure.IsSystemObject Then
-                            trvNode = appObjectNode.Nodes.Add(objStoredProcedure.Schema & "." & objStoredProcedure.Name, objStoredProcedure.Schema & "." & objStoredProcedure.Name, 7, 7)
+                            trvNode = systemFolderNode.Nodes.Add(objStoredProcedure.Schema & "." & objStoredProcedure.Name, objStoredProcedure.Schema & "." & objStoredProcedure.Name, TreeviewImages.StoredProcedure, TreeviewImages.StoredProcedure)
                         Else
-                            trvNode = trvParentNode.Nodes.Add(objStoredProcedure.Schema & "." & objStoredProcedure.Name, objStoredProcedure.Schema & "." & objStoredProcedure.Name, 7, 7)
+                            trvNode = trvParentNode.Nodes.Add(objStoredProcedure.Schema & "." & objStoredProcedure.Name, objStoredProcedure.Schema & "." & objStoredProcedure.Name, TreeviewImages.StoredProcedure, TreeviewImages.StoredProcedure)
                         End If
                         trvNode.Tag = stNodeInfo
                     Next
 
                     If LoadingBecauseChecked Then
-                        appObjectNode.Expand()
+                        systemFolderNode.Expand()
                         trvParentNode.Expand()
                     End If
 
                 Case "Functions"
-                    Dim appNewApp As stTreeNodeTag
-                    Dim appObjectNode As TreeNode
-                    Dim nodInfoData As stTreeNodeTag
+                    Dim systemFolderTag As stTreeNodeTag
+                    Dim systemFolderNode As TreeNode
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
-                    appNewApp = New stTreeNodeTag
+                    systemFolderTag = New stTreeNodeTag
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
-                    appObjectNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemStoredProcedures", "System Functions", 2, 2)
+                    systemFolderNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\SystemStoredProcedures", "System Functions", TreeviewImages.ClosedFolder, TreeviewImages.ClosedFolder)
                     ' The placeholder is added first so that it sits at index 0 ahead of the
                     ' system functions.
-                    appObjectNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
+                    systemFolderNode.Nodes.Add(getControlMessageText(Me.Name, "m_NodePlaceHolder"))
                     ' first, set up a fake entry to fool the treeview into
-                    appNewApp.DatabaseObject = Nothing
-                    appNewApp.PopulateOnExpand = True
-                    appNewApp.NodeKind = "SystemFunction"
-                    appObjectNode.Tag = appNewApp
+                    systemFolderTag.DatabaseObject = Nothing
+                    systemFolderTag.PopulateOnExpand = True
+                    systemFolderTag.NodeKind = "SystemFunction"
+                    systemFolderNode.Tag = systemFolderTag
 
                     For Each objUserDefinedFunction In objDatabase.UserDefinedFunctions
                         stNodeInfo = New stTreeNodeTag
@@ -385,24 +377,22 @@ Partial Public Class frmMain
                         ' System functions use image 9, and all other functions use image 26 under
                         ' the Functions node.
                         If objUserDefinedFunction.IsSystemObject Then
-                            trvNode = appObjectNode.Nodes.Add(objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, 9, 9)
+                            trvNode = systemFolderNode.Nodes.Add(objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, TreeviewImages.SystemFunction, TreeviewImages.SystemFunction)
                         Else
-                            trvNode = trvParentNode.Nodes.Add(objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, 26, 26)
+                            trvNode = trvParentNode.Nodes.Add(objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, objUserDefinedFunction.Schema & "." & objUserDefinedFunction.Name, TreeviewImages.UserDefinedFunction, TreeviewImages.UserDefinedFunction)
                         End If
                         trvNode.Tag = stNodeInfo
                     Next
 
                     If LoadingBecauseChecked Then
-                        appObjectNode.Expand()
+                        systemFolderNode.Expand()
                         trvParentNode.Expand()
                     End If
 
                 Case "DatabaseTriggers"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     ' Only non-system database DDL triggers are listed.
@@ -411,7 +401,7 @@ Partial Public Class frmMain
                             stNodeInfo = New stTreeNodeTag
                             stNodeInfo.DatabaseObject = objDatabaseTrigger
                             stNodeInfo.PopulateOnExpand = False
-                            trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabaseTrigger.Name, objDatabaseTrigger.Name, 25, 25)
+                            trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabaseTrigger.Name, objDatabaseTrigger.Name, TreeviewImages.Trigger, TreeviewImages.Trigger)
                             trvNode.Tag = stNodeInfo
                         End If
                     Next
@@ -421,18 +411,16 @@ Partial Public Class frmMain
                     End If
 
                 Case "Assemblies"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objSqlAssembly In objDatabase.Assemblies
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objSqlAssembly
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objSqlAssembly.Name, objSqlAssembly.Name, 27, 27)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objSqlAssembly.Name, objSqlAssembly.Name, TreeviewImages.Assembly, TreeviewImages.Assembly)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -441,18 +429,16 @@ Partial Public Class frmMain
                     End If
 
                 Case "UserDefinedTypes"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objUserDefinedType In objDatabase.UserDefinedDataTypes
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objUserDefinedType
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objUserDefinedType.Name, objUserDefinedType.Name, 8, 8)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objUserDefinedType.Name, objUserDefinedType.Name, TreeviewImages.SystemDataType, TreeviewImages.SystemDataType)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -461,18 +447,16 @@ Partial Public Class frmMain
                     End If
 
                 Case "Rules"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objRule In objDatabase.Rules
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objRule
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objRule.Name, objRule.Name, 24, 24)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objRule.Name, objRule.Name, TreeviewImages.Rule, TreeviewImages.Rule)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -481,18 +465,16 @@ Partial Public Class frmMain
                     End If
 
                 Case "Defaults"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objDefault In objDatabase.Defaults
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objDefault
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDefault.Name, objDefault.Name, 19, 19)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDefault.Name, objDefault.Name, TreeviewImages.Default, TreeviewImages.Default)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -502,11 +484,9 @@ Partial Public Class frmMain
 
 
                 Case "FullTextCatalogs"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objFullTextCatalog In objDatabase.FullTextCatalogs
@@ -524,11 +504,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "PartitionSchemes"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objPartitionScheme In objDatabase.PartitionSchemes
@@ -545,11 +523,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "PartitionFunctions"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objPartitionFunction In objDatabase.PartitionFunctions
@@ -566,18 +542,16 @@ Partial Public Class frmMain
                     End If
 
                 Case "Users"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objUser In objDatabase.Users
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objUser
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objUser.Name, objUser.Name, 11, 11)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objUser.Name, objUser.Name, TreeviewImages.User, TreeviewImages.User)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -586,18 +560,16 @@ Partial Public Class frmMain
                     End If
 
                 Case "ApplicationRoles"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objApplicationRole In objDatabase.ApplicationRoles
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objApplicationRole
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objApplicationRole.Name, objApplicationRole.Name, 13, 13)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objApplicationRole.Name, objApplicationRole.Name, TreeviewImages.Role, TreeviewImages.Role)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -606,18 +578,16 @@ Partial Public Class frmMain
                     End If
 
                 Case "DatabaseRoles"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objDatabaseRole In objDatabase.Roles
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objDatabaseRole
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabaseRole.Name, objDatabaseRole.Name, 13, 13)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDatabaseRole.Name, objDatabaseRole.Name, TreeviewImages.Role, TreeviewImages.Role)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -626,18 +596,16 @@ Partial Public Class frmMain
                     End If
 
                 Case "Schemas"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objSchema In objDatabase.Schemas
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objSchema
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objSchema.Name, objSchema.Name, 6, 6)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objSchema.Name, objSchema.Name, TreeviewImages.Schema, TreeviewImages.Schema)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -646,18 +614,16 @@ Partial Public Class frmMain
                     End If
 
                 Case "SymmetricKeys"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Database").Tag, stTreeNodeTag)
                     objDatabase = CType(stNodeInfo.DatabaseObject, Database)
 
                     For Each objSymmetricKey In objDatabase.SymmetricKeys
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objSymmetricKey
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objSymmetricKey.Name, objSymmetricKey.Name, 14, 14)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objSymmetricKey.Name, objSymmetricKey.Name, TreeviewImages.SymmetricKey, TreeviewImages.SymmetricKey)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -666,20 +632,18 @@ Partial Public Class frmMain
                     End If
 
                 Case "Logins"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
                     ' Server-level lists always come from g_objServer, the single connected
                     ' server. The "Server" ancestor's tag is read but not used to choose the
                     ' server.
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
 
                     For Each objLogin In g_objServer.Logins
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objLogin
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objLogin.Name, objLogin.Name, 5, 5)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objLogin.Name, objLogin.Name, TreeviewImages.Login, TreeviewImages.Login)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -689,17 +653,15 @@ Partial Public Class frmMain
 
 
                 Case "ServerRoles"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
 
                     For Each objServerRole In g_objServer.Roles
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objServerRole
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objServerRole.Name, objServerRole.Name, 13, 13)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objServerRole.Name, objServerRole.Name, TreeviewImages.Role, TreeviewImages.Role)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -708,11 +670,9 @@ Partial Public Class frmMain
                     End If
 
                 Case "LinkedServers"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
 
                     For Each objLinkedServer In g_objServer.LinkedServers
                         stNodeInfo = New stTreeNodeTag
@@ -728,17 +688,15 @@ Partial Public Class frmMain
                     End If
 
                 Case "Credentials"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
 
                     For Each objCredential In g_objServer.Credentials
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objCredential
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objCredential.Name, objCredential.Name, 17, 17)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objCredential.Name, objCredential.Name, TreeviewImages.Credential, TreeviewImages.Credential)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -747,17 +705,15 @@ Partial Public Class frmMain
                     End If
 
                 Case "BackupDevices"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
 
                     For Each objBackupDevice In g_objServer.BackupDevices
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objBackupDevice
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objBackupDevice.Name, objBackupDevice.Name, 16, 16)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objBackupDevice.Name, objBackupDevice.Name, TreeviewImages.BackupDevice, TreeviewImages.BackupDevice)
                         trvNode.Tag = stNodeInfo
                     Next
 
@@ -766,19 +722,17 @@ Partial Public Class frmMain
                     End If
 
                 Case "ServerTriggers"
-                    Dim nodInfoData As stTreeNodeTag
                     Dim trvNode As TreeNode
 
-                    nodInfoData = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
-                    stNodeInfo = nodInfoData
+                    stNodeInfo = CType(getParentTreeNode(trvParentNode, "Server").Tag, stTreeNodeTag)
 
                     ' Server-level DDL triggers are added without any system-object filter. They
-                    ' reuse image 19, the same image used for Defaults.
+                    ' reuse the image used for Defaults.
                     For Each objDdlTrigger In g_objServer.Triggers
                         stNodeInfo = New stTreeNodeTag
                         stNodeInfo.DatabaseObject = objDdlTrigger
                         stNodeInfo.PopulateOnExpand = False
-                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDdlTrigger.Name, objDdlTrigger.Name, 19, 19)
+                        trvNode = trvParentNode.Nodes.Add(trvParentNode.FullPath & "\" & objDdlTrigger.Name, objDdlTrigger.Name, TreeviewImages.Default, TreeviewImages.Default)
                         trvNode.Tag = stNodeInfo
                     Next
 
