@@ -88,7 +88,7 @@ Partial Public Class frmOptions
     ''' <summary>
     ''' This holds Nothing, not an empty string, until it is assigned.
     ''' </summary>
-    Private m_LaclsFontName As String
+    Private m_LastFontName As String
     Private m_LoadingDivider As Boolean
     Private m_LoadingFont As Boolean
     ''' <summary>
