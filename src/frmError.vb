@@ -42,17 +42,17 @@ Friend Class frmError
 		
 		Dim intCntr As Integer
 		Dim strAsc As String = ""
-		Dim strHex As String = ""
+		Dim strChar As String = ""
 		Dim strEncoded As String = ""
 		
 		' Leading and trailing spaces are trimmed before encoding.
 		strAsc = Trim(strData)
 		For intCntr = 1 To Len(strAsc)
-			strHex = Mid(strAsc, intCntr, 1)
-			ASCIICode = Asc(strHex)
+			strChar = Mid(strAsc, intCntr, 1)
+			ASCIICode = Asc(strChar)
 			' Only ASCII letters and digits pass through unchanged.
 			If (ASCIICode >= 48 And ASCIICode <= 57) Or (ASCIICode >= 97 And ASCIICode <= 122) Or (ASCIICode >= 65 And ASCIICode <= 90) Then
-				strEncoded = strEncoded & strHex
+				strEncoded = strEncoded & strChar
 			Else
 				' Double quotes are dropped from the output rather than encoded.
 				If ASCIICode = 34 Then
