@@ -156,10 +156,10 @@ Partial Public Class frmOptions
     ''' The boxes are taken to still hold values in the other unit.
     ''' </summary>
     Private Sub RecalculateMargins()
-        Dim OldMeasuringSystem As String
-        OldMeasuringSystem = g_objOptions.PageLayout.Margins.MeasuringSystem
+        Dim NewMeasuringSystem As String
+        NewMeasuringSystem = g_objOptions.PageLayout.Margins.MeasuringSystem
 
-        Select Case OldMeasuringSystem
+        Select Case NewMeasuringSystem
             Case "in"
                 Try
                     ' Centimetres to inches: 2.54 cm × 0.394 = 1.00076 in. A result outside
