@@ -6,7 +6,6 @@ Imports System.Windows.Forms
 
 Imports SQLServerPrint2005.basMain
 Imports SQLServerPrint2005.basOutputCommon
-Imports SQLServerPrint2005.basOutputUsingMSO
 
 
 Partial Public Class frmOptions
