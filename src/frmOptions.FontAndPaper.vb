@@ -89,8 +89,6 @@ Partial Public Class frmOptions
 
     Private Sub cboFontSizeSelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         Const THIS_PROC As String = "cboFontSize_SelectedIndexChanged"
-        Dim strProcName As String = THIS_PROC
-        Dim objDE As System.Collections.IDictionaryEnumerator
         Dim objFont As clsFont
 
         Try
@@ -99,8 +97,6 @@ Partial Public Class frmOptions
             If g_LoadingOptions Then Exit Sub
 
             If m_LoadingFonts = False Then
-                objDE = g_objOptions.Fonts.GetEnumerator
-
                 For Each objMV As clsMultipleValues In lstFontFor.SelectedItems
                     objFont = g_objOptions.Fonts.Font(objMV.getID)
                     ' CInt rounds half to even, so "10.5" stores 10 and "11.5" stores 12;
@@ -114,7 +110,7 @@ Partial Public Class frmOptions
                 DrawPreview()
             End If
         Catch ex As Exception
-            ShowError(ex, strProcName)
+            ShowError(ex, THIS_PROC)
         End Try
     End Sub
 

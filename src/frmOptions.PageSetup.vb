@@ -45,7 +45,7 @@ Partial Public Class frmOptions
             ' they keep the values last shown, and the toolbar buttons then apply to all of them.
             If lstFontFor.SelectedItems.Count = 1 Then
                 Dim o As clsMultipleValues = CType(lstFontFor.SelectedItem, clsMultipleValues)
-                ShowFontsFor((o.getID), False)
+                ShowFontsFor(o.getID, False)
             End If
         End If
     End Sub
@@ -53,7 +53,6 @@ Partial Public Class frmOptions
     Friend Sub OptionsNodeSelected(ByVal thisNode As System.Windows.Forms.TreeNode)
         ' Tag holds an enOptionsTabs value. The outer tab control is switched to its first page
         ' before the inner page is chosen.
-        Dim iIndex As Integer = CInt(thisNode.Tag)
         Dim TabNumber As enOptionsTabs = CType(thisNode.Tag, enOptionsTabs)
 
         tbOptions.SelectedIndex = 0
@@ -73,7 +72,7 @@ Partial Public Class frmOptions
                 ' opened.
                 If lstFontFor.SelectedItems.Count >= 1 Then
                     Dim o As clsMultipleValues = CType(lstFontFor.SelectedItem, clsMultipleValues)
-                    ShowFontsFor((o.getID))
+                    ShowFontsFor(o.getID)
                 End If
             Case enOptionsTabs.TBMAIN_HEADER_FOOTER
                 tbMain.SelectedIndex = tbMain.TabPages.IndexOf(tbMain_HeaderFooter)
@@ -193,15 +192,15 @@ Partial Public Class frmOptions
                 ' Maximum is lowered only after the conversion, so a centimetre value above 5 is
                 ' not clamped before it is converted. 5 in and 12.7 cm are the same limit, since
                 ' 5 × 2.54 = 12.7.
-                txtTopMargin.Maximum = CDec(5)
-                txtBottomMargin.Maximum = CDec(5)
-                txtLeftMargin.Maximum = CDec(5)
-                txtRightMargin.Maximum = CDec(5)
+                txtTopMargin.Maximum = 5D
+                txtBottomMargin.Maximum = 5D
+                txtLeftMargin.Maximum = 5D
+                txtRightMargin.Maximum = 5D
             Case "cm"
-                txtTopMargin.Maximum = CDec(12.7)
-                txtBottomMargin.Maximum = CDec(12.7)
-                txtLeftMargin.Maximum = CDec(12.7)
-                txtRightMargin.Maximum = CDec(12.7)
+                txtTopMargin.Maximum = 12.7D
+                txtBottomMargin.Maximum = 12.7D
+                txtLeftMargin.Maximum = 12.7D
+                txtRightMargin.Maximum = 12.7D
 
                 Try
                     ' Inches to centimetres: 1 in × 2.54 = 2.54 cm. A result above 12.7 throws,
@@ -250,15 +249,11 @@ Partial Public Class frmOptions
 
     Private Sub SelectPageBorder(ByVal v As VSPrinter7Lib.PageBorderSettings)
         Dim iIndex As Integer
-        Dim iCounter As Integer
-
-
-        iCounter = 0
 
         ' When nothing matches, the For loop leaves iIndex at Items.Count, and the next line turns
         ' that into 0, so an unknown border selects the first entry. With an empty list the loop
         ' never runs and no selection is made.
-        For iIndex = iCounter To (cboPageBorders.Items.Count - 1)
+        For iIndex = 0 To (cboPageBorders.Items.Count - 1)
             Dim vItem As clsMultipleValues = CType(cboPageBorders.Items(iIndex), clsMultipleValues)
 
             If vItem.getID = v Then Exit For
@@ -284,13 +279,10 @@ Partial Public Class frmOptions
 
     Private Sub SetMeasuringSystem(ByVal v As String)
         Dim iIndex As Integer
-        Dim iCounter As Integer
-
-        iCounter = 0
 
         ' Same lookup as SelectPageBorder: an unknown unit code selects the first entry, and an
         ' empty list selects nothing.
-        For iIndex = iCounter To (cboMeasuringSystem.Items.Count - 1)
+        For iIndex = 0 To (cboMeasuringSystem.Items.Count - 1)
             Dim vItem As clsMultipleValues = CType(cboMeasuringSystem.Items(iIndex), clsMultipleValues)
 
             If vItem.getID = v Then Exit For
@@ -307,12 +299,9 @@ Partial Public Class frmOptions
 
     Private Sub SetPaperBin(ByVal v As VSPrinter7Lib.PaperBinSettings)
         Dim iIndex As Integer
-        Dim iCounter As Integer
-
-        iCounter = 0
 
         ' An unknown paper bin selects the first entry; an empty list selects nothing.
-        For iIndex = iCounter To (cboPaperSources.Items.Count - 1)
+        For iIndex = 0 To (cboPaperSources.Items.Count - 1)
             Dim vItem As clsMultipleValues = CType(cboPaperSources.Items(iIndex), clsMultipleValues)
 
             If vItem.getID = v Then Exit For
@@ -328,12 +317,9 @@ Partial Public Class frmOptions
 
     Private Sub SetPaperSize(ByVal v As VSPrinter7Lib.PaperSizeSettings)
         Dim iIndex As Integer
-        Dim iCounter As Integer
-
-        iCounter = 0
 
         ' An unknown paper size selects the first entry; an empty list selects nothing.
-        For iIndex = iCounter To (cboPaperSizes.Items.Count - 1)
+        For iIndex = 0 To (cboPaperSizes.Items.Count - 1)
             Dim vItem As clsMultipleValues = CType(cboPaperSizes.Items(iIndex), clsMultipleValues)
 
             If vItem.getID = v Then Exit For
@@ -369,8 +355,7 @@ Partial Public Class frmOptions
                     iRelIndex = cboFontName.FindString(sFontName)
                     cboFontName.SelectedIndex = iRelIndex
 
-                    sFontName = .Size
-                    iRelIndex = cboFontSize.FindString(sFontName)
+                    iRelIndex = cboFontSize.FindString(.Size)
                     cboFontSize.SelectedIndex = iRelIndex
                     lblColor.Visible = clrFonts.Visible
 
@@ -503,7 +488,7 @@ Partial Public Class frmOptions
 
                 If lstFontFor.Items.Count > 0 Then
                     Dim obj As clsMultipleValues = CType(lstFontFor.Items(0), clsMultipleValues)
-                    ShowFontsFor((obj.getID))
+                    ShowFontsFor(obj.getID)
                 End If
 
                 ' The check box is the inverse of ColorMode: checked means colour printing is off.
@@ -583,19 +568,6 @@ Partial Public Class frmOptions
         Dim node As System.Windows.Forms.TreeNode
 
         node = e.Node
-        ' Get the parent node
-        Dim pNode As System.Windows.Forms.TreeNode
-        pNode = node
-
-        While True
-            If pNode.Parent Is Nothing Then Exit While
-            pNode = pNode.Parent
-        End While
-
-        If Not LastSelectedNode Is Nothing Then
-            Dim lnode As System.Windows.Forms.TreeNode
-            lnode = LastSelectedNode
-        End If
 
 
         If Not node.IsExpanded Then

@@ -49,13 +49,6 @@ Partial Public Class frmOptions
 
     Private Sub UpdatePreview(Optional ByVal ForceRefresh As Boolean = False)
         'Update the sample report displayed based on the message text
-        Dim sKey As String = ""
-        Dim prevPart As String = ""
-        Dim iCount As Int32 = 0
-        Dim bold As Boolean
-        Dim col As New Collection
-        Dim inCode As Boolean = False
-        Dim inComment As Boolean = False
         Dim temp As String = ""
 
         Try
@@ -77,14 +70,10 @@ Partial Public Class frmOptions
                 Dim e As System.Collections.IDictionaryEnumerator = g_objMessages.Keys.GetEnumerator
                 Dim key, mainKey As String
                 Dim line As String
-                Dim head As Boolean
 
                 Dim keyParts() As String
                 Dim grid As clsGrid
                 grid = New clsGrid
-                Dim sampleData As SortedList
-
-                sampleData = New SortedList
 
                 ' The sample data is collected from the messages once and reused by every later
                 ' preview.
@@ -106,8 +95,8 @@ Partial Public Class frmOptions
                     .Initialise(g_vsPrinter)
                     ' Sample grid strings must separate columns with a tab and rows with a
                     ' carriage return.
-                    .ColumnSeparator = Chr(9)
-                    .RowSeparator = Chr(13)
+                    .ColumnSeparator = vbTab
+                    .RowSeparator = vbCr
                     .TableBorder = VSPrinter7Lib.TableBorderSettings.tbBox
                 End With
 
@@ -185,10 +174,6 @@ Partial Public Class frmOptions
     Private Sub LoadObjectOptions()
         Dim lvwItem As ListViewItem
         Dim sKey As String = ""
-        Dim sConnect As String = ""
-        Dim sLastObjectType As String = ""
-
-        Dim sTags As Collection = Nothing
         Dim tag As Object
         Dim key As ICollection
 
@@ -317,12 +302,8 @@ Partial Public Class frmOptions
 
     Private Sub ValidateMargins()
         '' this sub resets any margin that is outside the allowed range
-        Dim iInc As Integer
-        Dim sMeasurement As String
         Const INCH_ALLOWANCE As Single = 0.5 '' Users increment in this value
         Const CM_ALLOWANCE As Single = 2
-
-        Dim X As Single, Y As Single, W As Single, H As Single
 
         ' The range is the spin box's own Minimum and Maximum, so those limits must already match
         ' the measuring system.
@@ -382,8 +363,8 @@ Partial Public Class frmOptions
             If Not g_LoadingOptions Then
                 ' This needs a font entry selected in lstFontFor; with none, the error is passed
                 ' to ShowError.
-                Dim o As frmOptions.clsMultipleValues = CType(Me.lstFontFor.SelectedItem, frmOptions.clsMultipleValues)
-                Dim fo As clsFont = g_objOptions.Fonts.Font(CStr(o.getID))
+                Dim o As clsMultipleValues = CType(Me.lstFontFor.SelectedItem, clsMultipleValues)
+                Dim fo As clsFont = g_objOptions.Fonts.Font(o.getID)
                 fo.Background = e.color
                 ' The changed font is written back with Replace before the preview is redrawn.
                 g_objOptions.Fonts.Replace(fo)
