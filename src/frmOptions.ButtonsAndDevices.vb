@@ -175,8 +175,8 @@ Partial Public Class frmOptions
                         End If
                     Next lngIndex
                     'Custom
-                    If .PaperSizes(256) Then
-                        cboPaperSizes.Items.Add(New clsMultipleValues("Custom", 256))
+                    If .PaperSizes(PaperSizeSettings.pprUser) Then
+                        cboPaperSizes.Items.Add(New clsMultipleValues("Custom", PaperSizeSettings.pprUser))
                     End If
 
                     'Select paper size
