@@ -167,9 +167,6 @@ Friend Class frmExport
 
     Private Sub btnSelectExportFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelectExportFile.Click
 
-        Dim sPath As String = ""
-
-
         With dlgOpenFile
 
             If System.IO.Directory.Exists(g_objOptions.Export.Path) Then
@@ -195,8 +192,7 @@ Friend Class frmExport
                     .FilterIndex = 4
             End Select
 
-            sPath = GetFileExt()
-            .DefaultExt = sPath
+            .DefaultExt = GetFileExt()
             .FileName = Trim(txtFilename.Text)
             If .ShowDialog() = System.Windows.Forms.DialogResult.OK Then
 
@@ -227,7 +223,6 @@ Friend Class frmExport
 
             basMain.g_objTrace.SetContext(COMPONENT_NAME, "rbtnCheckedChanged", "")
 
-            Dim sMsg As String = ""
             Dim sFileName As String = ""
             Dim sPath As String = ""
 
