@@ -289,7 +289,7 @@ Friend Class clsOptions
 				' Columns has already been limited to 1 to 5, so g_ColumnStart gets Columns + 1
 				' slots, indexes 0 to Columns.
 				ReDim g_ColumnStart(PageLayout.Columns)
-				PageLayout.Border = LoadOption(szSystemRoot, "Border", CType(3, VSPrinter7Lib.PageBorderSettings), 0, 9)
+				PageLayout.Border = LoadOption(szSystemRoot, "Border", VSPrinter7Lib.PageBorderSettings.pbTopBottom, 0, 9)
 				PageLayout.Landscape = LoadOption(szSystemRoot, "Landscape", False)
 				
 				' Header settings
@@ -327,7 +327,7 @@ Friend Class clsOptions
 				' Preview options
 				szSystemRoot = "Options/Preview"
 				Preview.WindowCoordinates = LoadOption(szSystemRoot, "WindowCoordinates", "0,0,400,500")
-				Preview.ZoomMode = LoadOption(szSystemRoot, "ZoomMode", CType(3, VSPrinter7Lib.ZoomModeSettings), 0, 5)
+				Preview.ZoomMode = LoadOption(szSystemRoot, "ZoomMode", VSPrinter7Lib.ZoomModeSettings.zmTwoPages, 0, 5)
 				' Zoom outside 50 to 300 percent, inclusive, falls back to 100.
 				Preview.Zoom = LoadOption(szSystemRoot, "Zoom", 100, 50, 300)
 				
@@ -340,10 +340,10 @@ Friend Class clsOptions
 				Else
 					Printer.Device = szMessage
 				End If
-				Printer.Duplex = LoadOption(szSystemRoot, "Duplex", CType(1, VSPrinter7Lib.DuplexSettings), 1, 3)
+				Printer.Duplex = LoadOption(szSystemRoot, "Duplex", VSPrinter7Lib.DuplexSettings.dpSimplex, 1, 3)
 				Printer.LineSpacing = LoadOption(szSystemRoot, "LineSpacing", 100, 50, 100)
-				Printer.PaperBin = LoadOption(szSystemRoot, "PaperBin", CType(7, VSPrinter7Lib.PaperBinSettings), 1, 256)
-				Printer.PaperSize = LoadOption(szSystemRoot, "PaperSize", CType(1, VSPrinter7Lib.PaperSizeSettings), 0, 255)
+				Printer.PaperBin = LoadOption(szSystemRoot, "PaperBin", VSPrinter7Lib.PaperBinSettings.binAuto, 1, 256)
+				Printer.PaperSize = LoadOption(szSystemRoot, "PaperSize", VSPrinter7Lib.PaperSizeSettings.pprLetter, 0, 255)
 				' Only the first time set up PaperSize
 				' Use can manually set it up to TabLoid and this setting will be remembered
 				' Set up Printer.PaperSize only the first time the tool is used
@@ -351,13 +351,13 @@ Friend Class clsOptions
 					Connection.LastRun = Now.ToString
 					If g_CurrentCultureInfo.LCID = 1033 Then
 						' Letter
-						Printer.PaperSize = 1
+						Printer.PaperSize = VSPrinter7Lib.PaperSizeSettings.pprLetter
 					Else
 						' A4
-						Printer.PaperSize = 9
+						Printer.PaperSize = VSPrinter7Lib.PaperSizeSettings.pprA4
 					End If
 				End If
-				Printer.PrintQuality = LoadOption(szSystemRoot, "PrintQuality", CType(-4, VSPrinter7Lib.PrintQualitySettings), -1, -1)
+				Printer.PrintQuality = LoadOption(szSystemRoot, "PrintQuality", VSPrinter7Lib.PrintQualitySettings.pqHigh, -1, -1)
 				Printer.ScaleOutput = LoadOption(szSystemRoot, "ScaleOutput", 100, 25, 400)
 				
 				' When False, the registration fields keep whatever they already hold.
