@@ -69,7 +69,7 @@ Class clsGrid
                 .PenColor = Color.Silver
                 ' TABS and CRs in the String are Table Columns and Row separators
                 .TableSep = vbTab & vbCr
-                .TextAlign = CType(6, VSPrinter7Lib.TextAlignSettings)
+                .TextAlign = VSPrinter7Lib.TextAlignSettings.taCenterMiddle
 
             End With
 
