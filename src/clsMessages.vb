@@ -125,7 +125,7 @@ Class clsMessages
                 If Not strCtlName = "" Then
 
                     strMsg = ""
-                    Select Case CStr(TypeName(objControl))
+                    Select Case TypeName(objControl)
                         Case "AxVSPrinter", _
                              "CheckedListBox", _
                              "ColorPicker", _
@@ -149,7 +149,7 @@ CheckIfContainer:
 
                     End Select
                     If Not blnFound Then
-                        strMsg = getMessageForControl(Name, CStr(strCtlName))
+                        strMsg = getMessageForControl(Name, strCtlName)
                     End If
                     Try
                         g_objTrace.LogTrace(Name & "." & objControl.Name & "=" & strMsg)

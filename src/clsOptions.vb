@@ -601,7 +601,7 @@ Friend Class clsOptions
 
 			szDividerXPath = szDividerXPath & "/Line"
 			With Dividers(DividerFor).Line
-				szBrush = CStr(.Color.ToString())
+				szBrush = .Color.ToString()
 				szBrush = After(szBrush, "color [")
 				szBrush = Before(szBrush, "]")
 				If szBrush.StartsWith("A=") Then
@@ -638,7 +638,7 @@ Friend Class clsOptions
 
 			Do While e.MoveNext
 				f = e.Value
-				szFontPath = "Options/Fonts/Font[@Name='" & CStr(f.FontFor) & "']"
+				szFontPath = "Options/Fonts/Font[@Name='" & f.FontFor & "']"
 
 				SaveOption(szFontPath, "FontName", f.Name)
 				SaveOption(szFontPath, "FontSize", f.Size)
