@@ -164,8 +164,6 @@ Module basMain
     End Enum
 
 
-    ' End of template-managed structures
-
 #End Region
 #Region " Option Managed Constants "
     Public Enum enDetailLevel
@@ -482,7 +480,7 @@ Module basMain
 
         Public Sub New(ByVal kind As TOKEN_KINDS, ByVal value As String, ByVal Header As Boolean, ByVal Attribute As Boolean)
             Me.Kind = kind
-            Me.Value = value ' Added in VB6 template 
+            Me.Value = value
             Me.Attribute = Attribute
             Me.Header = Header
         End Sub
@@ -656,7 +654,7 @@ Module basMain
     Friend g_tocEntries As New SortedList
 #End Region
 
-#Region " Form(Window) SetupTerminates and General support Procedures "
+#Region " General support Procedures "
 
     '*************************************************************
     'Sorts the items in a collection by a property value
@@ -1315,7 +1313,7 @@ Quick_exit:
     End Function
 #End Region
 
-#Region " Drop Down Menu Items "
+#Region " Error Report and Grid Column Widths "
     Friend Sub ShowError(ByVal e As Exception, Optional ByVal stage As String = Nothing)
         'Create class to handle errors
         Dim err As New frmError()
@@ -1363,7 +1361,7 @@ Quick_exit:
 
 #End Region
 
-#Region " User Customizable Lines and Student Code Experiments Unit Printing Functions "
+#Region " Help "
     Friend Sub HH_HELP_Click(ByVal ContextID As Integer)
         Dim HnDL As IntPtr = IntPtr.Zero
         Dim HelpFilePath As String
