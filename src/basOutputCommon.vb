@@ -2051,7 +2051,6 @@ Module basOutputCommon
     Friend Sub ViewExportedFile(ByVal DocName As String)
         Dim lResult As String = ""
         Dim bLength As Long
-        Dim bLengthQuadWord As Long
         Dim rc2 As Long
         Dim szMessage As String
         Dim szNode As String
@@ -2078,7 +2077,7 @@ Module basOutputCommon
                 Else
                     'paginated DHMTL
                     If (IO.File.Exists(strPath & "\" & strFileNameOnly & "1" & strExt)) Then
-                        rc2 = ShellExecute(CInt(bLengthQuadWord), "Open", strPath + "\" + strFileNameOnly & "1" & strExt, 0, 0, SW_SHOWNORMAL)
+                        rc2 = ShellExecute(0, "Open", strPath + "\" + strFileNameOnly & "1" & strExt, 0, 0, SW_SHOWNORMAL)
                     Else
                         rc2 = ShellExecute(0, "Open", strPath + "\" + strFileNameOnly & strExt, 0, 0, SW_SHOWNORMAL)
                     End If
