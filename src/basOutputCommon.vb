@@ -438,7 +438,7 @@ Module basOutputCommon
                 ' directly under a database, such as a table, view or procedure.
                 scr = New Scripter(oSource.Parent.Parent)
                 passDepends(0) = oSource
-                root = scr.DiscoverDependencies(passDepends, CType(1, DependencyType))
+                root = scr.DiscoverDependencies(passDepends, DependencyType.Parents)
                 g_frmPreview.tvwDependencies.Nodes.Clear()
                 AddDependOnDependencyObjects(oSource.Parent.Parent, root)
 
@@ -489,7 +489,7 @@ Module basOutputCommon
                 g_frmPreview.tvwDependencies.Nodes.Clear()
                 tnCurrent.Nodes.Clear()
                 g_frmPreview.tvwDependencies.Nodes.Add(tnCurrent)
-                root = scr.DiscoverDependencies(ourUrn, CType(0, DependencyType))
+                root = scr.DiscoverDependencies(ourUrn, DependencyType.Children)
 
 
                 If root.Count = 1 Then
