@@ -274,7 +274,6 @@ Module basOutputCommon
     ''' </summary>
     Friend Sub OutputHeading(ByVal Level As Integer, ByVal szHdr As String)
         Dim lResult As String = ""
-        Dim lIndent As Long
         Dim oFont As clsFont
         Dim vOutput As String
 
@@ -310,7 +309,6 @@ Module basOutputCommon
     ''' </summary>
     Friend Sub OutputCoverSheet(ByRef StartPage As Integer, ByRef EndPage As Integer)
         Dim lResult As String = ""
-        Dim oPIS As ObjectPermissionInfo()
         Dim vOutput As String = ""
 
         Try
@@ -397,24 +395,16 @@ Module basOutputCommon
     ''' </summary>
     Friend Sub OutputDependencies(ByVal oSource As Object)
         Dim lResult As String = ""
-        Dim oDepends As DependencyCollection
         Dim GrantorGrid As clsGrid
         Dim OutputGrid As clsGrid
         Dim vValues As ArrayList
-        Dim Opts As ScriptingOptions
         Dim scr As Scripter
         Dim root As DependencyTree
-        Dim urnParams As Urn()
         Dim szSelection As String
-        Dim lRtnValue As Long
-        Dim szOutput As String
         Dim objTreeNode As TreeNode
-        Dim parentNode As Microsoft.SqlServer.Management.Smo.DependencyTreeNode
         Dim strRootName As String
         Dim passDepends As SqlSmoObject()
-        Dim isSO As Boolean
         Dim tnCurrent As TreeNode
-        Dim objNode As TreeNode
         Dim ourUrn As Urn()
         Dim oFont As clsFont
         Try
@@ -536,8 +526,7 @@ Module basOutputCommon
         Dim lResult As String = ""
         Dim intCount As Integer
         Dim slItemsAlreadyOutput As SortedList
-        Dim lReturnValue As Long
-        Dim lBorder, lValue As Single
+        Dim lBorder As Single
         Dim oNode As TreeNode
         Dim uUrn As Urn
 
@@ -567,8 +556,7 @@ Module basOutputCommon
     Friend Sub OutputDependencyTreeNode(ByVal objGrid As clsGrid, ByVal n As TreeNode, ByRef ItemsAlreadyOutput As SortedList)
         Dim lResult As String = ""
         Dim objNode As TreeNode
-        Dim box, intColumn As Integer
-        Dim Indent, lDeltaY, lCurrentX, lCurrentY As Single
+        Dim Indent, lDeltaY, lCurrentY As Single
         Dim uUrn As Urn
 
         Try
@@ -963,7 +951,6 @@ Module basOutputCommon
         Dim m_bFontItalic As Boolean
         Dim m_sFontName As String
         Dim m_lFontSize As Integer
-        Dim szFont As String
         Dim lIndex As Integer
         Dim l_Width As Integer
         Dim szLineNumber As String
@@ -1061,11 +1048,9 @@ Module basOutputCommon
         Dim m_bFontItalic As Boolean
         Dim m_sFontName As String
         Dim m_lFontSize As Integer
-        Dim szFont As String
         Dim lIndex As Integer
         Dim l_Width As Integer
         Dim oFont As clsFont
-        Dim lWidth As Integer
         Dim szLineNumber As String
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "DrawText", "")
@@ -1397,7 +1382,6 @@ Module basOutputCommon
     ''' </summary>
     Friend Sub OutputIndex()
         Dim lResult As String = ""
-        Dim oPIS As ObjectPermissionInfo()
         Dim lCount As Integer
         Dim oIndex As tocEntry
         Try
@@ -1887,12 +1871,10 @@ Module basOutputCommon
     ''' NAME. For example, "&lt;TEMP&gt;" becomes the value of TEMP.
     ''' </summary>
     Friend Sub rtfReplaceEnvironmentVariables(ByRef ctrl As System.Windows.Forms.RichTextBox)
-        Dim oRTF As Object
         Dim bContinue As Boolean
         Dim loc_start, loc_end, lStart As Integer
         Dim szEnv As String = ""
         Dim sVariable As String
-        Dim strFontFace As String
         Dim lResult As String = ""
         Dim myOtherWhopper As String
 
@@ -2056,7 +2038,6 @@ Module basOutputCommon
         Dim szNode As String
         Dim szVersion As String
         Dim szParts As String
-        Dim szName As String
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "ViewExportedFile", "")
             szNode = ""
@@ -2153,7 +2134,6 @@ Module basOutputCommon
         Dim lResult As String = ""
         Dim lFillChar As Char = "."
         Dim lPadding As Double
-        Dim lPageNumColumn As Integer
         Dim oFont As clsFont
         Dim szPageNumber As String = ""
         Dim lLevel As Integer = -1
