@@ -644,7 +644,7 @@ Module basOutputCommon
     ''' Each flag that is set writes "X". A flag that is not set leaves the caller's string
     ''' untouched, so callers must initialise them.
     ''' </summary>
-    Friend Sub xgetPermissions(ByVal oPI As ObjectPermissionInfo, ByRef szAlter As String, ByRef szControl As String, ByRef szDelete As String, ByRef szInsert As String, ByRef szReferences As String, ByRef szSelect As String, ByRef szTakeOwnership As String, ByRef szUpdate As String, ByRef szViewOwnership As String)
+    Friend Sub getPermissions(ByVal oPI As ObjectPermissionInfo, ByRef szAlter As String, ByRef szControl As String, ByRef szDelete As String, ByRef szInsert As String, ByRef szReferences As String, ByRef szSelect As String, ByRef szTakeOwnership As String, ByRef szUpdate As String, ByRef szViewDefinition As String)
         Dim lResult As String = ""
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "getPermissions", "")
@@ -673,7 +673,7 @@ Module basOutputCommon
                 szUpdate = IIf(oPI.PermissionType.Update, "X", ".")
             End If
             If oPI.PermissionType.ViewDefinition Then
-                szViewOwnership = IIf(oPI.PermissionType.ViewDefinition, "X", ".")
+                szViewDefinition = IIf(oPI.PermissionType.ViewDefinition, "X", ".")
             End If
         Catch ex As Exception
             ShowError(ex, lResult)
