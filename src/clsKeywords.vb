@@ -215,21 +215,21 @@ Friend Class clsKeywords
                         If tmp.Length <> 2 Then
                             Continue For
                         Else
-                            szKeyIndentAfter = Trim(tmp(0))
-                            szKeyIndentBefore = Trim(tmp(1))
+                            szKeyIndentBefore = Trim(tmp(0))
+                            szKeyIndentAfter = Trim(tmp(1))
 
                             ' Entries whose first Indent value is not numeric are skipped without
                             ' a message.
-                            If Not IsNumeric(szKeyIndentAfter) Then
-                            ElseIf Not IsNumeric(szKeyIndentBefore) Then
+                            If Not IsNumeric(szKeyIndentBefore) Then
+                            ElseIf Not IsNumeric(szKeyIndentAfter) Then
                                 System.Console.WriteLine("Syntax error in line. Indent After is not numeric. " & szIndent)
                             Else
                                 With KeywordObject
                                     .Name = szKeyword
                                     ' The first Indent value becomes IndentBefore and the second
                                     ' becomes IndentAfter, so "0,1" gives 0 and 1.
-                                    .IndentBefore = CInt(szKeyIndentAfter)
-                                    .IndentAfter = CInt(szKeyIndentBefore)
+                                    .IndentBefore = CInt(szKeyIndentBefore)
+                                    .IndentAfter = CInt(szKeyIndentAfter)
                                     ' Two word keywords are always the same Indent Before and After
                                     .TwoWordKeyword = InStr(szKeyword, " ") > 0
                                 End With
@@ -254,8 +254,8 @@ Friend Class clsKeywords
                                     Else
                                         With KeywordObject
                                             .Name = szKeyword
-                                            .IndentBefore = CInt(szKeyIndentAfter)
-                                            .IndentAfter = CInt(szKeyIndentBefore)
+                                            .IndentBefore = CInt(szKeyIndentBefore)
+                                            .IndentAfter = CInt(szKeyIndentAfter)
                                             ' Two word keywords are always the same Indent Before and After
                                             .TwoWordKeyword = InStr(szKeyword, " ") > 0
                                             ' Each flag is True only for the exact text "1".
