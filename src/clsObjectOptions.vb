@@ -32,7 +32,7 @@ Class clsObjectOptions
             For Each xeProperty In xmlProperties
                 propertyOption = New basMain.stProperty
                 propertyOption.Name = xeProperty.GetAttribute("Name")
-                propertyOption.Output = CBool(xeProperty.GetAttribute("Output") = "1")
+                propertyOption.Output = xeProperty.GetAttribute("Output") = "1"
                 properties.Add(propertyOption.Name, propertyOption)
             Next
         End If
