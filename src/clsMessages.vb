@@ -51,9 +51,7 @@ Class clsMessages
     End Function
 
     Public Function getCommonMessageText(ByVal ID As String) As String
-        Dim strMsg As String
-        strMsg = getMessage("Common." & ID, m_culture)              'Note: prefix: Common
-        Return strMsg
+        Return getMessage("Common." & ID, m_culture)              'Note: prefix: Common
     End Function
 
 
