@@ -1095,12 +1095,10 @@ Quick_exit:
         '-----------------------------------------------
         ' The sequence is important and should go from the longer sign to the smaller sign
         '-----------------------------------------------
-        Dim Temp As String = ""
         Dim szLine As String = ""
 
         szLine = Trim(Line)
-        Temp = "'"
-        LineStartsWithComment = StartsWith(szLine, Temp) Or StartsWith(szLine, "REM ")
+        LineStartsWithComment = StartsWith(szLine, "'") Or StartsWith(szLine, "REM ")
     End Function
     Friend Function PeekNextChar(ByRef Buffer As String) As String
         '********************************************************
@@ -1137,7 +1135,6 @@ Quick_exit:
         '************************************************************************************************
         '  VB .NET Class
         Using c As New System.Windows.Forms.Control, g As System.Drawing.Graphics = c.CreateGraphics()
-            Dim f As PointF = New PointF()
             If Direction = 0 Then
                 Return (1440 / g.DpiX) * p
             Else
@@ -1343,7 +1340,6 @@ Quick_exit:
         'Although the function does the same job as getIndent, just changed to avoid unnecessary confusion
         Dim columnWidths() As String = oGrid.Format.Split(CChar(oGrid.ColumnSeparator))
         '****************************************************************
-        getColumnWidth = 0
         getColumnWidth = Val(columnWidths(column).Replace("<", "").Replace(">", "").Replace("^", "").Trim())
 
     End Function
