@@ -149,7 +149,7 @@ Module basOutputCommon
         Dim lResult As String = ""
         Dim oGrid As clsGrid
         Dim szServer As String
-        Dim vOutput As Long
+        Dim lIndentLeft As Long
         Dim oFont As clsFont
         Dim szPath As String
         Dim szUniqueKey As String
@@ -213,7 +213,7 @@ Module basOutputCommon
                 ' Alignment and left indent are saved here and restored after the heading, so the
                 ' title box spans the full width whatever indent the caller is using.
                 lAlignment = .TextAlign
-                vOutput = CLng(.IndentLeft)
+                lIndentLeft = CLng(.IndentLeft)
                 .IndentLeft = 0
                 .TextAlign = Alignment
 
@@ -259,7 +259,7 @@ Module basOutputCommon
                 End With
 
                 .TextAlign = lAlignment 'default alignment
-                .IndentLeft = vOutput
+                .IndentLeft = lIndentLeft
             End With
             oFont = Nothing
 
@@ -275,16 +275,13 @@ Module basOutputCommon
     Friend Sub OutputHeading(ByVal Level As Integer, ByVal szHdr As String)
         Dim lResult As String = ""
         Dim oFont As clsFont
-        Dim vOutput As String
 
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "OutputHeading", "")
-            vOutput = ""
 
             SetFonts(enFONTS.FONT_HEADER, True)
             DisplayStatus(szHdr)
             With g_vsPrinter
-                Dim defaultAlignment As TextAlignSettings = .TextAlign
                 .GetMargins()
                 .TextAlign = TextAlignSettings.taLeftBottom
                 If g_objOptions.Printer.ColorMode = False Then
