@@ -553,21 +553,18 @@ Module basOutputCommon
     Friend Sub OutputDependencyTreeNode(ByVal objGrid As clsGrid, ByVal n As TreeNode, ByRef ItemsAlreadyOutput As SortedList)
         Dim lResult As String = ""
         Dim objNode As TreeNode
-        Dim Indent, lDeltaY, lCurrentY As Single
+        Dim Indent As Single
         Dim uUrn As Urn
 
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "OutputDependencyTreeNode", "")
             Indent = g_vsPrinter.CurrentX + 240
-            lDeltaY = g_vsPrinter.CurrentX + 120
-            lCurrentY = g_vsPrinter.TextHeight("X")
             If TypeOf (n.Tag) Is Urn Then
                 uUrn = n.Tag
                 If Not (ItemsAlreadyOutput.Contains(uUrn.GetAttribute("Name") & "." & uUrn.Type.ToString)) Then
                     ItemsAlreadyOutput.Add(uUrn.GetAttribute("Name") & "." & uUrn.Type.ToString, uUrn)
                 End If
             End If
-            lCurrentY = g_vsPrinter.CurrentY
             For Each objNode In n.Nodes
                 g_vsPrinter.CurrentX = Indent
                 OutputDependencyTreeNode(objGrid, objNode, ItemsAlreadyOutput)
@@ -590,13 +587,11 @@ Module basOutputCommon
         Dim vOldPenWidth As Object
         Dim vOldPenColor As Color
         Try
-            Dim szLineChar As String = ""
             Dim Drawline As Boolean = False
             g_objTrace.SetContext(COMPONENT_NAME, "OutputDividerline", "")
             Drawline = True
             If Drawline Then
                 If g_OperationCancelled Then Exit Sub
-                szLineChar = "M"
                 lPenWidth = g_objOptions.Dividers(DividerFor).Line.Thickness
                 Dim vColor As Color = g_objOptions.Dividers(DividerFor).Line.Color
                 With g_vsPrinter
