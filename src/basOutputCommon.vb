@@ -938,18 +938,18 @@ Module basOutputCommon
     ''' </summary>
     Friend Sub DrawText(ByVal Text As String)
         Dim lResult As String = ""
-        Dim m_bFontBold As Boolean
-        Dim m_lFontColor As Color
-        Dim m_bFontItalic As Boolean
-        Dim m_sFontName As String
-        Dim m_lFontSize As Integer
+        Dim bFontBold As Boolean
+        Dim lFontColor As Color
+        Dim bFontItalic As Boolean
+        Dim sFontName As String
+        Dim lFontSize As Integer
         Dim lIndex As Integer
         Dim l_Width As Integer
         Dim szLineNumber As String
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "DrawText", "")
             Static lCurrentIndent As Integer = -1
-            m_sFontName = ""
+            sFontName = ""
             szLineNumber = ""
             ' Empty text is ignored, which also ends the per-character recursion.
             If Text = "" Then
@@ -971,11 +971,11 @@ Module basOutputCommon
 
                     ' The current font is saved because the continuation mark below changes it; it
                     ' is restored before the text itself is written.
-                    m_bFontBold = .FontBold
-                    m_bFontItalic = .FontItalic
-                    m_sFontName = .FontName 'FontName
-                    m_lFontSize = CInt(.FontSize) 'FontSize
-                    m_lFontColor = g_vsPrinter.TextColor
+                    bFontBold = .FontBold
+                    bFontItalic = .FontItalic
+                    sFontName = .FontName 'FontName
+                    lFontSize = CInt(.FontSize) 'FontSize
+                    lFontColor = g_vsPrinter.TextColor
 
                     If getTextWidth(Text) >= l_Width Then
                         For lIndex = 1 To Len(Text)
@@ -1009,13 +1009,13 @@ Module basOutputCommon
 
                         End If
 
-                        .FontName = m_sFontName
-                        .FontSize = m_lFontSize
-                        .FontBold = m_bFontBold
-                        .FontItalic = m_bFontItalic
+                        .FontName = sFontName
+                        .FontSize = lFontSize
+                        .FontBold = bFontBold
+                        .FontItalic = bFontItalic
 
 
-                        .TextColor = m_lFontColor
+                        .TextColor = lFontColor
                         .CtlText = Text
 
                     End If
@@ -1035,11 +1035,11 @@ Module basOutputCommon
     ''' </summary>
     Friend Sub DrawText(ByVal Text As String, ByVal Font As enFONTS)
         Dim lResult As String = ""
-        Dim m_bFontBold As Boolean
-        Dim m_lFontColor As Color
-        Dim m_bFontItalic As Boolean
-        Dim m_sFontName As String
-        Dim m_lFontSize As Integer
+        Dim bFontBold As Boolean
+        Dim lFontColor As Color
+        Dim bFontItalic As Boolean
+        Dim sFontName As String
+        Dim lFontSize As Integer
         Dim lIndex As Integer
         Dim l_Width As Integer
         Dim oFont As clsFont
@@ -1047,7 +1047,7 @@ Module basOutputCommon
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "DrawText", "")
             Static lCurrentIndent As Integer = -1
-            m_sFontName = ""
+            sFontName = ""
             szLineNumber = ""
             If Text = "" Then
                 Exit Sub
@@ -1066,11 +1066,11 @@ Module basOutputCommon
                 If getTextWidth(Text) > lCurrentRemainingWidth Then
 
 
-                    m_bFontBold = .FontBold
-                    m_bFontItalic = .FontItalic
-                    m_sFontName = .FontName 'FontName
-                    m_lFontSize = CInt(.FontSize) 'FontSize
-                    m_lFontColor = g_vsPrinter.TextColor
+                    bFontBold = .FontBold
+                    bFontItalic = .FontItalic
+                    sFontName = .FontName 'FontName
+                    lFontSize = CInt(.FontSize) 'FontSize
+                    lFontColor = g_vsPrinter.TextColor
 
                     If getTextWidth(Text) >= l_Width Then
                         For lIndex = 1 To Len(Text)
@@ -1102,12 +1102,12 @@ Module basOutputCommon
 
 
                         'cleanup
-                        .FontName = m_sFontName
-                        .FontSize = m_lFontSize
-                        .FontBold = m_bFontBold
-                        .FontItalic = m_bFontItalic
+                        .FontName = sFontName
+                        .FontSize = lFontSize
+                        .FontBold = bFontBold
+                        .FontItalic = bFontItalic
 
-                        .TextColor = m_lFontColor
+                        .TextColor = lFontColor
                         .CtlText = Text
 
                     End If
