@@ -1123,7 +1123,7 @@ Module basOutputCommon
 
     ''' <summary>
     ''' Writes the page footer as raw RTF into the export stream, only when an export file is set
-    ''' and ExportFormat is 4.
+    ''' and ExportFormat is vpxRTF.
     ''' </summary>
     Friend Sub ExportFooter()
         Dim lResult As String = ""
@@ -1133,7 +1133,7 @@ Module basOutputCommon
         Dim strHdrFtr As Object
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "ExportFooter", "")
-            If Not (Len(g_vsPrinter.ExportFile) = 0) And g_vsPrinter.ExportFormat = 4 Then
+            If Not (Len(g_vsPrinter.ExportFile) = 0) And g_vsPrinter.ExportFormat = ExportFormatSettings.vpxRTF Then
                 ' The static last-page value limits the raw RTF footer to one per page. It is
                 ' updated only when something was written, so an empty footer is checked again on
                 ' each call.
@@ -1183,7 +1183,7 @@ Module basOutputCommon
         Dim strHdrFtr As Object
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "ExportHeader", "")
-            If Not (Len(g_vsPrinter.ExportFile) = 0) And g_vsPrinter.ExportFormat = 4 Then
+            If Not (Len(g_vsPrinter.ExportFile) = 0) And g_vsPrinter.ExportFormat = ExportFormatSettings.vpxRTF Then
                 If Not (m_lLastHeaderPageIndexed = g_vsPrinter.CurrentPage) Then
                     strHeader = ""
                     szExportRaw = ""
