@@ -948,7 +948,6 @@ Module basOutputCommon
         Dim szLineNumber As String
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "DrawText", "")
-            Static lCurrentIndent As Integer = -1
             sFontName = ""
             szLineNumber = ""
             ' Empty text is ignored, which also ends the per-character recursion.
@@ -1046,7 +1045,6 @@ Module basOutputCommon
         Dim szLineNumber As String
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "DrawText", "")
-            Static lCurrentIndent As Integer = -1
             sFontName = ""
             szLineNumber = ""
             If Text = "" Then
@@ -1396,14 +1394,11 @@ Module basOutputCommon
         ' Prints the gutter for the next code line and advances g_LineNumber. The counter advances
         ' whether or not numbers are printed, and headings record it for the index.
         Dim lResult As String = ""
-        Static g_CodeKey As Boolean = False
-        Dim szCodeKey As String
         Dim szLineNumber As String
 
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "OutputLineNumber", "")
             szLineNumber = ""
-            szCodeKey = ""
             m_LineNumberMargin = 0
             If g_objOptions.LineNumbers.Print Then
                 With g_vsPrinter
