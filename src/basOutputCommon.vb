@@ -1546,7 +1546,7 @@ Module basOutputCommon
                 opiHolder = CType(sortUsers.GetByIndex(intCount), ObjectPermissionInfo)
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont(oFont.Name, 9, oFont.Foreground, True, oFont.Italic, False)
-                DrawPara(opiHolder.Grantee & " [" & CType(opiHolder.GranteeType, System.Enum).ToString & "]")
+                DrawPara(opiHolder.Grantee & " [" & opiHolder.GranteeType.ToString & "]")
 
                 With oGrid
                     .Initialise(g_vsPrinter)
