@@ -1863,7 +1863,7 @@ Module basOutputCommon
         Dim szEnv As String = ""
         Dim sVariable As String
         Dim lResult As String = ""
-        Dim myOtherWhopper As String
+        Dim szEnvValue As String
 
         sVariable = ""
         bContinue = True
@@ -1882,13 +1882,13 @@ Module basOutputCommon
                     szEnv = ctrl.SelectedText
                     ctrl.SelectionStart = loc_start
                     ctrl.SelectionLength = loc_end - loc_start + 1
-                    myOtherWhopper = Environ(szEnv)
+                    szEnvValue = Environ(szEnv)
 
                     ' After a replacement the search restarts at the same position, so the
                     ' inserted value is itself scanned for further tags; otherwise the scan moves
                     ' one character on.
-                    If Not (myOtherWhopper Is Nothing) Then
-                        ctrl.SelectedText = myOtherWhopper
+                    If Not (szEnvValue Is Nothing) Then
+                        ctrl.SelectedText = szEnvValue
                     Else
                         lStart = lStart + 1
                     End If
