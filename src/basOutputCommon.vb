@@ -2022,14 +2022,8 @@ Module basOutputCommon
         Dim bLength As Long
         Dim rc2 As Long
         Dim szMessage As String
-        Dim szNode As String
-        Dim szVersion As String
-        Dim szParts As String
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "ViewExportedFile", "")
-            szNode = ""
-            szVersion = ""
-            szParts = ""
 
             If (g_objOptions.Export.Format = ExportFormatSettings.vpxDHTML) Or (g_objOptions.Export.Format = ExportFormatSettings.vpxPagedDHMTL) Then
                 Dim strFileNameOnly As String
