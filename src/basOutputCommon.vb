@@ -778,8 +778,6 @@ Module basOutputCommon
         Dim TabBreak As Integer
         Dim TabSize As Integer
 
-        TabSize = DefaultTabSize
-
         TabSize = 2
         While (True)
 
@@ -806,8 +804,6 @@ Module basOutputCommon
             g_objTrace.SetContext(COMPONENT_NAME, "AddChildDependencyObjects", "")
             Dim dtChild As DependencyTreeNode = dependencyTreeNode.FirstChild
             Do While dtChild IsNot Nothing
-                Dim szUID As String
-                szUID = dtChild.Urn.GetAttribute("Name") & " (" & dtChild.Urn.Type & ")"
                 Dim newNode As TreeNode = New TreeNode(dtChild.Urn.GetAttribute("Name") & " (" & dtChild.Urn.Type & ")")
                 newNode.Tag = dtChild.Urn
                 parentNode.Nodes.Add(newNode)
@@ -840,7 +836,6 @@ Module basOutputCommon
                 objNode = New TreeNode("Depends On")
                 ' The string tag, not a Urn, keeps this grouping node out of the printed rows.
                 objNode.Tag = "DependsOn"
-                newNode.Tag = objRoot.Urn
                 newNode.Nodes.Add(objNode)
                 AddChildDependencyObjects(objNode, objRoot)
                 objRoot = objRoot.NextSibling
@@ -873,7 +868,6 @@ Module basOutputCommon
     ''' </summary>
     Friend Sub DrawPara(ByVal Text As String)
         Dim lResult As String = ""
-        Dim lColumnEnd As Double
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "DrawPara", "")
 
@@ -883,7 +877,6 @@ Module basOutputCommon
                     ' CalcParagraph measures without printing and sets TextHei. Measurement uses
                     ' the untrimmed text; printing uses the right-trimmed text.
                     .CalcParagraph = Text
-                    lColumnEnd = .CurrentX
                     If .CurrentY + .TextHei > .PageHeight - .MarginBottom Then
                         NewPage(False)
                         .GetMargins()
@@ -905,7 +898,6 @@ Module basOutputCommon
     ''' </summary>
     Friend Sub DrawPara(ByVal Text As String, ByVal Font As enFONTS)
         Dim lResult As String = ""
-        Dim lColumnEnd As Double
         Dim oFont As clsFont
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "DrawPara", "")
@@ -915,7 +907,6 @@ Module basOutputCommon
                 g_SomeOutputGenerated = True
                 With g_vsPrinter
                     .CalcParagraph = Text
-                    lColumnEnd = .CurrentX
                     If .CurrentY + .TextHei > .PageHeight - .MarginBottom Then
                         NewPage(False)
                         .GetMargins()
