@@ -144,26 +144,16 @@ Class clsGrid
         Dim dblIndent As Double
         Dim objFont As clsFont
 
-        Dim szopt As String
-        Dim sztbl1 As String
         Dim szHDR As String
         Dim szFMT As String
-        Dim szDATA As String
 
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "LoadOptions", "")
             '++++++++++++++++++++++++++++++++++++++++++++++++++++++++
             ' Load the key values from the options object
 
-            szopt = ""
-            sztbl1 = ""
-            szFMT = ""
-            szHDR = ""
-            szDATA = ""
-
             szFMT = m_fmt
             szHDR = m_hdr
-            szDATA = m_data
 
             '++++++++++++++++++++++++++++++++++++++++++++++++++++++++
 
