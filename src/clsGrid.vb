@@ -657,11 +657,9 @@ Class clsGrid
         '---------------------------------------------------------
         ' Purpose: Remove the final Column Separator and replace with the RowSeparator
         '---------------------------------------------------------
-        Dim RowSep As String
         Dim tmp As String
 
         tmp = ""
-        RowSep = ""
 
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "FinaliseRow", "")
