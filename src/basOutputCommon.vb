@@ -149,7 +149,7 @@ Module basOutputCommon
         Dim lResult As String = ""
         Dim oGrid As clsGrid
         Dim szServer As String
-        Dim vOutput As Long
+        Dim lIndentLeft As Long
         Dim oFont As clsFont
         Dim szPath As String
         Dim szUniqueKey As String
@@ -213,7 +213,7 @@ Module basOutputCommon
                 ' Alignment and left indent are saved here and restored after the heading, so the
                 ' title box spans the full width whatever indent the caller is using.
                 lAlignment = .TextAlign
-                vOutput = CLng(.IndentLeft)
+                lIndentLeft = CLng(.IndentLeft)
                 .IndentLeft = 0
                 .TextAlign = Alignment
 
@@ -259,7 +259,7 @@ Module basOutputCommon
                 End With
 
                 .TextAlign = lAlignment 'default alignment
-                .IndentLeft = vOutput
+                .IndentLeft = lIndentLeft
             End With
             oFont = Nothing
 
@@ -274,18 +274,14 @@ Module basOutputCommon
     ''' </summary>
     Friend Sub OutputHeading(ByVal Level As Integer, ByVal szHdr As String)
         Dim lResult As String = ""
-        Dim lIndent As Long
         Dim oFont As clsFont
-        Dim vOutput As String
 
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "OutputHeading", "")
-            vOutput = ""
 
             SetFonts(enFONTS.FONT_HEADER, True)
             DisplayStatus(szHdr)
             With g_vsPrinter
-                Dim defaultAlignment As TextAlignSettings = .TextAlign
                 .GetMargins()
                 .TextAlign = TextAlignSettings.taLeftBottom
                 If g_objOptions.Printer.ColorMode = False Then
@@ -310,7 +306,6 @@ Module basOutputCommon
     ''' </summary>
     Friend Sub OutputCoverSheet(ByRef StartPage As Integer, ByRef EndPage As Integer)
         Dim lResult As String = ""
-        Dim oPIS As ObjectPermissionInfo()
         Dim vOutput As String = ""
 
         Try
@@ -397,24 +392,16 @@ Module basOutputCommon
     ''' </summary>
     Friend Sub OutputDependencies(ByVal oSource As Object)
         Dim lResult As String = ""
-        Dim oDepends As DependencyCollection
         Dim GrantorGrid As clsGrid
         Dim OutputGrid As clsGrid
         Dim vValues As ArrayList
-        Dim Opts As ScriptingOptions
         Dim scr As Scripter
         Dim root As DependencyTree
-        Dim urnParams As Urn()
         Dim szSelection As String
-        Dim lRtnValue As Long
-        Dim szOutput As String
         Dim objTreeNode As TreeNode
-        Dim parentNode As Microsoft.SqlServer.Management.Smo.DependencyTreeNode
         Dim strRootName As String
         Dim passDepends As SqlSmoObject()
-        Dim isSO As Boolean
         Dim tnCurrent As TreeNode
-        Dim objNode As TreeNode
         Dim ourUrn As Urn()
         Dim oFont As clsFont
         Try
@@ -438,7 +425,7 @@ Module basOutputCommon
                 ' directly under a database, such as a table, view or procedure.
                 scr = New Scripter(oSource.Parent.Parent)
                 passDepends(0) = oSource
-                root = scr.DiscoverDependencies(passDepends, CType(1, DependencyType))
+                root = scr.DiscoverDependencies(passDepends, DependencyType.Parents)
                 g_frmPreview.tvwDependencies.Nodes.Clear()
                 AddDependOnDependencyObjects(oSource.Parent.Parent, root)
 
@@ -489,7 +476,7 @@ Module basOutputCommon
                 g_frmPreview.tvwDependencies.Nodes.Clear()
                 tnCurrent.Nodes.Clear()
                 g_frmPreview.tvwDependencies.Nodes.Add(tnCurrent)
-                root = scr.DiscoverDependencies(ourUrn, CType(0, DependencyType))
+                root = scr.DiscoverDependencies(ourUrn, DependencyType.Children)
 
 
                 If root.Count = 1 Then
@@ -536,8 +523,7 @@ Module basOutputCommon
         Dim lResult As String = ""
         Dim intCount As Integer
         Dim slItemsAlreadyOutput As SortedList
-        Dim lReturnValue As Long
-        Dim lBorder, lValue As Single
+        Dim lBorder As Single
         Dim oNode As TreeNode
         Dim uUrn As Urn
 
@@ -567,22 +553,18 @@ Module basOutputCommon
     Friend Sub OutputDependencyTreeNode(ByVal objGrid As clsGrid, ByVal n As TreeNode, ByRef ItemsAlreadyOutput As SortedList)
         Dim lResult As String = ""
         Dim objNode As TreeNode
-        Dim box, intColumn As Integer
-        Dim Indent, lDeltaY, lCurrentX, lCurrentY As Single
+        Dim Indent As Single
         Dim uUrn As Urn
 
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "OutputDependencyTreeNode", "")
             Indent = g_vsPrinter.CurrentX + 240
-            lDeltaY = g_vsPrinter.CurrentX + 120
-            lCurrentY = g_vsPrinter.TextHeight("X")
             If TypeOf (n.Tag) Is Urn Then
                 uUrn = n.Tag
                 If Not (ItemsAlreadyOutput.Contains(uUrn.GetAttribute("Name") & "." & uUrn.Type.ToString)) Then
                     ItemsAlreadyOutput.Add(uUrn.GetAttribute("Name") & "." & uUrn.Type.ToString, uUrn)
                 End If
             End If
-            lCurrentY = g_vsPrinter.CurrentY
             For Each objNode In n.Nodes
                 g_vsPrinter.CurrentX = Indent
                 OutputDependencyTreeNode(objGrid, objNode, ItemsAlreadyOutput)
@@ -605,13 +587,11 @@ Module basOutputCommon
         Dim vOldPenWidth As Object
         Dim vOldPenColor As Color
         Try
-            Dim szLineChar As String = ""
             Dim Drawline As Boolean = False
             g_objTrace.SetContext(COMPONENT_NAME, "OutputDividerline", "")
             Drawline = True
             If Drawline Then
                 If g_OperationCancelled Then Exit Sub
-                szLineChar = "M"
                 lPenWidth = g_objOptions.Dividers(DividerFor).Line.Thickness
                 Dim vColor As Color = g_objOptions.Dividers(DividerFor).Line.Color
                 With g_vsPrinter
@@ -656,7 +636,7 @@ Module basOutputCommon
     ''' Each flag that is set writes "X". A flag that is not set leaves the caller's string
     ''' untouched, so callers must initialise them.
     ''' </summary>
-    Friend Sub xgetPermissions(ByVal oPI As ObjectPermissionInfo, ByRef szAlter As String, ByRef szControl As String, ByRef szDelete As String, ByRef szInsert As String, ByRef szReferences As String, ByRef szSelect As String, ByRef szTakeOwnership As String, ByRef szUpdate As String, ByRef szViewOwnership As String)
+    Friend Sub getPermissions(ByVal oPI As ObjectPermissionInfo, ByRef szAlter As String, ByRef szControl As String, ByRef szDelete As String, ByRef szInsert As String, ByRef szReferences As String, ByRef szSelect As String, ByRef szTakeOwnership As String, ByRef szUpdate As String, ByRef szViewDefinition As String)
         Dim lResult As String = ""
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "getPermissions", "")
@@ -685,7 +665,7 @@ Module basOutputCommon
                 szUpdate = IIf(oPI.PermissionType.Update, "X", ".")
             End If
             If oPI.PermissionType.ViewDefinition Then
-                szViewOwnership = IIf(oPI.PermissionType.ViewDefinition, "X", ".")
+                szViewDefinition = IIf(oPI.PermissionType.ViewDefinition, "X", ".")
             End If
         Catch ex As Exception
             ShowError(ex, lResult)
@@ -798,8 +778,6 @@ Module basOutputCommon
         Dim TabBreak As Integer
         Dim TabSize As Integer
 
-        TabSize = DefaultTabSize
-
         TabSize = 2
         While (True)
 
@@ -826,8 +804,6 @@ Module basOutputCommon
             g_objTrace.SetContext(COMPONENT_NAME, "AddChildDependencyObjects", "")
             Dim dtChild As DependencyTreeNode = dependencyTreeNode.FirstChild
             Do While dtChild IsNot Nothing
-                Dim szUID As String
-                szUID = dtChild.Urn.GetAttribute("Name") & " (" & dtChild.Urn.Type & ")"
                 Dim newNode As TreeNode = New TreeNode(dtChild.Urn.GetAttribute("Name") & " (" & dtChild.Urn.Type & ")")
                 newNode.Tag = dtChild.Urn
                 parentNode.Nodes.Add(newNode)
@@ -860,7 +836,6 @@ Module basOutputCommon
                 objNode = New TreeNode("Depends On")
                 ' The string tag, not a Urn, keeps this grouping node out of the printed rows.
                 objNode.Tag = "DependsOn"
-                newNode.Tag = objRoot.Urn
                 newNode.Nodes.Add(objNode)
                 AddChildDependencyObjects(objNode, objRoot)
                 objRoot = objRoot.NextSibling
@@ -893,7 +868,6 @@ Module basOutputCommon
     ''' </summary>
     Friend Sub DrawPara(ByVal Text As String)
         Dim lResult As String = ""
-        Dim lColumnEnd As Double
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "DrawPara", "")
 
@@ -903,7 +877,6 @@ Module basOutputCommon
                     ' CalcParagraph measures without printing and sets TextHei. Measurement uses
                     ' the untrimmed text; printing uses the right-trimmed text.
                     .CalcParagraph = Text
-                    lColumnEnd = .CurrentX
                     If .CurrentY + .TextHei > .PageHeight - .MarginBottom Then
                         NewPage(False)
                         .GetMargins()
@@ -925,7 +898,6 @@ Module basOutputCommon
     ''' </summary>
     Friend Sub DrawPara(ByVal Text As String, ByVal Font As enFONTS)
         Dim lResult As String = ""
-        Dim lColumnEnd As Double
         Dim oFont As clsFont
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "DrawPara", "")
@@ -935,7 +907,6 @@ Module basOutputCommon
                 g_SomeOutputGenerated = True
                 With g_vsPrinter
                     .CalcParagraph = Text
-                    lColumnEnd = .CurrentX
                     If .CurrentY + .TextHei > .PageHeight - .MarginBottom Then
                         NewPage(False)
                         .GetMargins()
@@ -958,19 +929,17 @@ Module basOutputCommon
     ''' </summary>
     Friend Sub DrawText(ByVal Text As String)
         Dim lResult As String = ""
-        Dim m_bFontBold As Boolean
-        Dim m_lFontColor As Color
-        Dim m_bFontItalic As Boolean
-        Dim m_sFontName As String
-        Dim m_lFontSize As Integer
-        Dim szFont As String
+        Dim bFontBold As Boolean
+        Dim lFontColor As Color
+        Dim bFontItalic As Boolean
+        Dim sFontName As String
+        Dim lFontSize As Integer
         Dim lIndex As Integer
         Dim l_Width As Integer
         Dim szLineNumber As String
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "DrawText", "")
-            Static lCurrentIndent As Integer = -1
-            m_sFontName = ""
+            sFontName = ""
             szLineNumber = ""
             ' Empty text is ignored, which also ends the per-character recursion.
             If Text = "" Then
@@ -992,11 +961,11 @@ Module basOutputCommon
 
                     ' The current font is saved because the continuation mark below changes it; it
                     ' is restored before the text itself is written.
-                    m_bFontBold = .FontBold
-                    m_bFontItalic = .FontItalic
-                    m_sFontName = .FontName 'FontName
-                    m_lFontSize = CInt(.FontSize) 'FontSize
-                    m_lFontColor = g_vsPrinter.TextColor
+                    bFontBold = .FontBold
+                    bFontItalic = .FontItalic
+                    sFontName = .FontName 'FontName
+                    lFontSize = CInt(.FontSize) 'FontSize
+                    lFontColor = g_vsPrinter.TextColor
 
                     If getTextWidth(Text) >= l_Width Then
                         For lIndex = 1 To Len(Text)
@@ -1030,13 +999,13 @@ Module basOutputCommon
 
                         End If
 
-                        .FontName = m_sFontName
-                        .FontSize = m_lFontSize
-                        .FontBold = m_bFontBold
-                        .FontItalic = m_bFontItalic
+                        .FontName = sFontName
+                        .FontSize = lFontSize
+                        .FontBold = bFontBold
+                        .FontItalic = bFontItalic
 
 
-                        .TextColor = m_lFontColor
+                        .TextColor = lFontColor
                         .CtlText = Text
 
                     End If
@@ -1056,21 +1025,18 @@ Module basOutputCommon
     ''' </summary>
     Friend Sub DrawText(ByVal Text As String, ByVal Font As enFONTS)
         Dim lResult As String = ""
-        Dim m_bFontBold As Boolean
-        Dim m_lFontColor As Color
-        Dim m_bFontItalic As Boolean
-        Dim m_sFontName As String
-        Dim m_lFontSize As Integer
-        Dim szFont As String
+        Dim bFontBold As Boolean
+        Dim lFontColor As Color
+        Dim bFontItalic As Boolean
+        Dim sFontName As String
+        Dim lFontSize As Integer
         Dim lIndex As Integer
         Dim l_Width As Integer
         Dim oFont As clsFont
-        Dim lWidth As Integer
         Dim szLineNumber As String
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "DrawText", "")
-            Static lCurrentIndent As Integer = -1
-            m_sFontName = ""
+            sFontName = ""
             szLineNumber = ""
             If Text = "" Then
                 Exit Sub
@@ -1089,11 +1055,11 @@ Module basOutputCommon
                 If getTextWidth(Text) > lCurrentRemainingWidth Then
 
 
-                    m_bFontBold = .FontBold
-                    m_bFontItalic = .FontItalic
-                    m_sFontName = .FontName 'FontName
-                    m_lFontSize = CInt(.FontSize) 'FontSize
-                    m_lFontColor = g_vsPrinter.TextColor
+                    bFontBold = .FontBold
+                    bFontItalic = .FontItalic
+                    sFontName = .FontName 'FontName
+                    lFontSize = CInt(.FontSize) 'FontSize
+                    lFontColor = g_vsPrinter.TextColor
 
                     If getTextWidth(Text) >= l_Width Then
                         For lIndex = 1 To Len(Text)
@@ -1125,12 +1091,12 @@ Module basOutputCommon
 
 
                         'cleanup
-                        .FontName = m_sFontName
-                        .FontSize = m_lFontSize
-                        .FontBold = m_bFontBold
-                        .FontItalic = m_bFontItalic
+                        .FontName = sFontName
+                        .FontSize = lFontSize
+                        .FontBold = bFontBold
+                        .FontItalic = bFontItalic
 
-                        .TextColor = m_lFontColor
+                        .TextColor = lFontColor
                         .CtlText = Text
 
                     End If
@@ -1146,7 +1112,7 @@ Module basOutputCommon
 
     ''' <summary>
     ''' Writes the page footer as raw RTF into the export stream, only when an export file is set
-    ''' and ExportFormat is 4.
+    ''' and ExportFormat is vpxRTF.
     ''' </summary>
     Friend Sub ExportFooter()
         Dim lResult As String = ""
@@ -1156,7 +1122,7 @@ Module basOutputCommon
         Dim strHdrFtr As Object
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "ExportFooter", "")
-            If Not (Len(g_vsPrinter.ExportFile) = 0) And g_vsPrinter.ExportFormat = 4 Then
+            If Not (Len(g_vsPrinter.ExportFile) = 0) And g_vsPrinter.ExportFormat = ExportFormatSettings.vpxRTF Then
                 ' The static last-page value limits the raw RTF footer to one per page. It is
                 ' updated only when something was written, so an empty footer is checked again on
                 ' each call.
@@ -1206,7 +1172,7 @@ Module basOutputCommon
         Dim strHdrFtr As Object
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "ExportHeader", "")
-            If Not (Len(g_vsPrinter.ExportFile) = 0) And g_vsPrinter.ExportFormat = 4 Then
+            If Not (Len(g_vsPrinter.ExportFile) = 0) And g_vsPrinter.ExportFormat = ExportFormatSettings.vpxRTF Then
                 If Not (m_lLastHeaderPageIndexed = g_vsPrinter.CurrentPage) Then
                     strHeader = ""
                     szExportRaw = ""
@@ -1397,7 +1363,6 @@ Module basOutputCommon
     ''' </summary>
     Friend Sub OutputIndex()
         Dim lResult As String = ""
-        Dim oPIS As ObjectPermissionInfo()
         Dim lCount As Integer
         Dim oIndex As tocEntry
         Try
@@ -1420,14 +1385,11 @@ Module basOutputCommon
         ' Prints the gutter for the next code line and advances g_LineNumber. The counter advances
         ' whether or not numbers are printed, and headings record it for the index.
         Dim lResult As String = ""
-        Static g_CodeKey As Boolean = False
-        Dim szCodeKey As String
         Dim szLineNumber As String
 
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "OutputLineNumber", "")
             szLineNumber = ""
-            szCodeKey = ""
             m_LineNumberMargin = 0
             If g_objOptions.LineNumbers.Print Then
                 With g_vsPrinter
@@ -1575,7 +1537,7 @@ Module basOutputCommon
                 opiHolder = CType(sortUsers.GetByIndex(intCount), ObjectPermissionInfo)
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont(oFont.Name, 9, oFont.Foreground, True, oFont.Italic, False)
-                DrawPara(opiHolder.Grantee & " [" & CType(opiHolder.GranteeType, System.Enum).ToString & "]")
+                DrawPara(opiHolder.Grantee & " [" & opiHolder.GranteeType.ToString & "]")
 
                 With oGrid
                     .Initialise(g_vsPrinter)
@@ -1887,14 +1849,12 @@ Module basOutputCommon
     ''' NAME. For example, "&lt;TEMP&gt;" becomes the value of TEMP.
     ''' </summary>
     Friend Sub rtfReplaceEnvironmentVariables(ByRef ctrl As System.Windows.Forms.RichTextBox)
-        Dim oRTF As Object
         Dim bContinue As Boolean
         Dim loc_start, loc_end, lStart As Integer
         Dim szEnv As String = ""
         Dim sVariable As String
-        Dim strFontFace As String
         Dim lResult As String = ""
-        Dim myOtherWhopper As String
+        Dim szEnvValue As String
 
         sVariable = ""
         bContinue = True
@@ -1913,13 +1873,13 @@ Module basOutputCommon
                     szEnv = ctrl.SelectedText
                     ctrl.SelectionStart = loc_start
                     ctrl.SelectionLength = loc_end - loc_start + 1
-                    myOtherWhopper = Environ(szEnv)
+                    szEnvValue = Environ(szEnv)
 
                     ' After a replacement the search restarts at the same position, so the
                     ' inserted value is itself scanned for further tags; otherwise the scan moves
                     ' one character on.
-                    If Not (myOtherWhopper Is Nothing) Then
-                        ctrl.SelectedText = myOtherWhopper
+                    If Not (szEnvValue Is Nothing) Then
+                        ctrl.SelectedText = szEnvValue
                     Else
                         lStart = lStart + 1
                     End If
@@ -2051,18 +2011,10 @@ Module basOutputCommon
     Friend Sub ViewExportedFile(ByVal DocName As String)
         Dim lResult As String = ""
         Dim bLength As Long
-        Dim bLengthQuadWord As Long
         Dim rc2 As Long
         Dim szMessage As String
-        Dim szNode As String
-        Dim szVersion As String
-        Dim szParts As String
-        Dim szName As String
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "ViewExportedFile", "")
-            szNode = ""
-            szVersion = ""
-            szParts = ""
 
             If (g_objOptions.Export.Format = ExportFormatSettings.vpxDHTML) Or (g_objOptions.Export.Format = ExportFormatSettings.vpxPagedDHMTL) Then
                 Dim strFileNameOnly As String
@@ -2078,7 +2030,7 @@ Module basOutputCommon
                 Else
                     'paginated DHMTL
                     If (IO.File.Exists(strPath & "\" & strFileNameOnly & "1" & strExt)) Then
-                        rc2 = ShellExecute(CInt(bLengthQuadWord), "Open", strPath + "\" + strFileNameOnly & "1" & strExt, 0, 0, SW_SHOWNORMAL)
+                        rc2 = ShellExecute(0, "Open", strPath + "\" + strFileNameOnly & "1" & strExt, 0, 0, SW_SHOWNORMAL)
                     Else
                         rc2 = ShellExecute(0, "Open", strPath + "\" + strFileNameOnly & strExt, 0, 0, SW_SHOWNORMAL)
                     End If
@@ -2154,7 +2106,6 @@ Module basOutputCommon
         Dim lResult As String = ""
         Dim lFillChar As Char = "."
         Dim lPadding As Double
-        Dim lPageNumColumn As Integer
         Dim oFont As clsFont
         Dim szPageNumber As String = ""
         Dim lLevel As Integer = -1

@@ -69,7 +69,7 @@ Class clsGrid
                 .PenColor = Color.Silver
                 ' TABS and CRs in the String are Table Columns and Row separators
                 .TableSep = vbTab & vbCr
-                .TextAlign = CType(6, VSPrinter7Lib.TextAlignSettings)
+                .TextAlign = VSPrinter7Lib.TextAlignSettings.taCenterMiddle
 
             End With
 
@@ -144,26 +144,16 @@ Class clsGrid
         Dim dblIndent As Double
         Dim objFont As clsFont
 
-        Dim szopt As String
-        Dim sztbl1 As String
         Dim szHDR As String
         Dim szFMT As String
-        Dim szDATA As String
 
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "LoadOptions", "")
             '++++++++++++++++++++++++++++++++++++++++++++++++++++++++
             ' Load the key values from the options object
 
-            szopt = ""
-            sztbl1 = ""
-            szFMT = ""
-            szHDR = ""
-            szDATA = ""
-
             szFMT = m_fmt
             szHDR = m_hdr
-            szDATA = m_data
 
             '++++++++++++++++++++++++++++++++++++++++++++++++++++++++
 
@@ -667,11 +657,9 @@ Class clsGrid
         '---------------------------------------------------------
         ' Purpose: Remove the final Column Separator and replace with the RowSeparator
         '---------------------------------------------------------
-        Dim RowSep As String
         Dim tmp As String
 
         tmp = ""
-        RowSep = ""
 
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "FinaliseRow", "")

@@ -51,9 +51,7 @@ Class clsMessages
     End Function
 
     Public Function getCommonMessageText(ByVal ID As String) As String
-        Dim strMsg As String
-        strMsg = getMessage("Common." & ID, m_culture)              'Note: prefix: Common
-        Return strMsg
+        Return getMessage("Common." & ID, m_culture)              'Note: prefix: Common
     End Function
 
 
@@ -125,7 +123,7 @@ Class clsMessages
                 If Not strCtlName = "" Then
 
                     strMsg = ""
-                    Select Case CStr(TypeName(objControl))
+                    Select Case TypeName(objControl)
                         Case "AxVSPrinter", _
                              "CheckedListBox", _
                              "ColorPicker", _
@@ -149,7 +147,7 @@ CheckIfContainer:
 
                     End Select
                     If Not blnFound Then
-                        strMsg = getMessageForControl(Name, CStr(strCtlName))
+                        strMsg = getMessageForControl(Name, strCtlName)
                     End If
                     Try
                         g_objTrace.LogTrace(Name & "." & objControl.Name & "=" & strMsg)
