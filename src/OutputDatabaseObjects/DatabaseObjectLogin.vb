@@ -20,7 +20,7 @@ Friend Module DatabaseObjectLogin
 
     Private Const COMPONENT_NAME As String = "DatabaseObjectLogin"
     Private Const EOT As String = Chr(3)
-    Const TableBorder = CType(7, VSPrinter7Lib.TableBorderSettings)
+    Const TableBorder = VSPrinter7Lib.TableBorderSettings.tbAll
 
     Private WithEvents oChabiWala As clsChabiWala
 

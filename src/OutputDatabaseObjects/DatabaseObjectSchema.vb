@@ -14,7 +14,7 @@ Namespace OutputDatabaseObjects
 
 		Private Const COMPONENT_NAME As String = "DatabaseObjectSchema"
 		Private Const EOT As String = Chr(3)
-		Private Const TableBorder As VSPrinter7Lib.TableBorderSettings = CType(7, VSPrinter7Lib.TableBorderSettings)
+		Private Const TableBorder As VSPrinter7Lib.TableBorderSettings = VSPrinter7Lib.TableBorderSettings.tbAll
 
 		Private WithEvents oChabiWala As clsChabiWala
 

@@ -9,7 +9,7 @@ Friend Module DatabaseObjectTrigger
 
     Private Const EOT As String = Chr(3)
 
-    Private Const TableBorder As VSPrinter7Lib.TableBorderSettings = CType(7, VSPrinter7Lib.TableBorderSettings)
+    Private Const TableBorder As VSPrinter7Lib.TableBorderSettings = VSPrinter7Lib.TableBorderSettings.tbAll
     'The VSPrinter settings changed to display the table in a better manner.
 
     Private WithEvents oChabiWala As clsChabiWala
