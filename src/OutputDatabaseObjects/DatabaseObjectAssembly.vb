@@ -218,7 +218,7 @@ Namespace OutputDatabaseObjects
                 End If
 
 
-                basOutputCommon.OutputMainHeading(oAssembly, True, CType(7, VSPrinter7Lib.TextAlignSettings), strText)
+                basOutputCommon.OutputMainHeading(oAssembly, True, VSPrinter7Lib.TextAlignSettings.taJustMiddle, strText)
                 basOutputCommon.DisplayStatus(basMain.getCommonMessageText("Processing", oAssembly.Name))
                 If ObjectOption.isRequired(basMain.enDetailLevel.dlPrintProperties) Then OutputProperties(oAssembly)
 

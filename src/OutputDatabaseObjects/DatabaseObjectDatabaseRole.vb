@@ -143,7 +143,7 @@ Namespace OutputDatabaseObjects
                     End If
                 End If
 
-                OutputMainHeading(oDatabaseRole, True, CType(7, TextAlignSettings), strData)
+                OutputMainHeading(oDatabaseRole, True, TextAlignSettings.taJustMiddle, strData)
 
                 DisplayStatus(getCommonMessageText("Processing", oDatabaseRole.Name))
 

@@ -324,7 +324,7 @@ Friend Module DatabaseObjectLogin
                 End If
             End If
 
-            OutputMainHeading(oLogin, True, CType(7, VSPrinter7Lib.TextAlignSettings), sMainHeading)
+            OutputMainHeading(oLogin, True, VSPrinter7Lib.TextAlignSettings.taJustMiddle, sMainHeading)
 
             DisplayStatus(getCommonMessageText("Processing", oLogin.Name))
 

@@ -273,7 +273,7 @@ Namespace OutputDatabaseObjects
 					End If
 				End If
 
-				OutputMainHeading(oSchema, True, CType(7, VSPrinter7Lib.TextAlignSettings), Header)
+				OutputMainHeading(oSchema, True, VSPrinter7Lib.TextAlignSettings.taJustMiddle, Header)
 
 				DisplayStatus(getCommonMessageText("Processing", oSchema.Name))
 

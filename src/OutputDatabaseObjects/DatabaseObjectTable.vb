@@ -215,7 +215,7 @@ Friend Module DatabaseObjectTable
                         SetFont(oFont.Name, oFont.Size, oFont.Foreground, False, oFont.Italic, False)
 
                         .Indent = 0
-                        .Alignment = CType(6, VSPrinter7Lib.TextAlignSettings)
+                        .Alignment = VSPrinter7Lib.TextAlignSettings.taCenterMiddle
                         .SetFormatUsingString(True, getControlMessageText("OutputLayout", "NameValueColumnFormat"))
                         .SetHeaderUsingString(getControlMessageText("OutputLayout", "NameValueColumnHeading"))
 
@@ -235,7 +235,7 @@ Friend Module DatabaseObjectTable
 
                         .OutputBody(enFONTS.FONT_TEXT)
                         .StartTable()
-                        .Alignment = CType(8, VSPrinter7Lib.TextAlignSettings)
+                        .Alignment = VSPrinter7Lib.TextAlignSettings.taLeftBottom
                         .SetFormatUsingString(True, getControlMessageText("OutputLayout", "ChecksColumnFormat"))
                         .SetHeaderUsingString(getControlMessageText("OutputLayout", "ChecksColumnHeading"))
 
@@ -676,7 +676,7 @@ Friend Module DatabaseObjectTable
                     PrepareNewPage()
                 End If
             End If
-            OutputMainHeading(oTable, True, CType(7, VSPrinter7Lib.TextAlignSettings), obtain)
+            OutputMainHeading(oTable, True, VSPrinter7Lib.TextAlignSettings.taJustMiddle, obtain)
             ' The help paragraph is printed once per run, under the first table's heading.
             If m_FirstTime Then
                 DrawPara(CStr(getControlMessageText("OutputLayout", "TableColumnHelp")))

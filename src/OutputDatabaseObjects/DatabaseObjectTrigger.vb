@@ -277,7 +277,7 @@ Friend Module DatabaseObjectTrigger
             End If
 
             'Mark trigger name Heading on new Page
-            OutputMainHeading(oTrigger, True, CType(7, VSPrinter7Lib.TextAlignSettings), Style)
+            OutputMainHeading(oTrigger, True, VSPrinter7Lib.TextAlignSettings.taJustMiddle, Style)
 
             DisplayStatus(getCommonMessageText("Processing", oTrigger.Name))
 

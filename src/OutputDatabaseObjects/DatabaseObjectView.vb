@@ -282,7 +282,7 @@ Namespace OutputDatabaseObjects
           PrepareNewPage()
         End If
 
-        OutputMainHeading(oView, True, CType(7, TextAlignSettings), sTopicComment)
+        OutputMainHeading(oView, True, TextAlignSettings.taJustMiddle, sTopicComment)
 
         ' The column help text is printed once per run. Initialise re-arms it.
         If m_FirstTime Then
