@@ -85,7 +85,7 @@ Namespace OutputDatabaseObjects
                 ' Checked before the heading so a cancelled run leaves no empty section.
                 If basMain.g_OperationCancelled Then Exit Sub
                 If oAssembly.ExtendedProperties.Count > 0 Then
-                    basOutputCommon.OutputHeading(0, CType(basMain.getControlMessageText("OutputLayout", "ExtendedProperties"), String))
+                    basOutputCommon.OutputHeading(0, basMain.getControlMessageText("OutputLayout", "ExtendedProperties"))
                     With objGrid
                         .Initialise(basMain.g_vsPrinter)
                         .ColumnSeparator = vbTab
@@ -93,8 +93,8 @@ Namespace OutputDatabaseObjects
                         .TableBorder = TableBorder
                         objFont = basMain.g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                         SetFont(objFont.Name, objFont.Size, objFont.Foreground, False, objFont.Italic, False)
-                        .SetFormatUsingString(True, CType(basMain.getControlMessageText("OutputLayout", "PropertyValueColumnFormat"), String))
-                        Call .SetHeaderUsingString(CType(basMain.getControlMessageText("OutputLayout", "PropertyValueColumnHeading"), String))
+                        .SetFormatUsingString(True, basMain.getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
+                        Call .SetHeaderUsingString(basMain.getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                         .OutputHeader(8)
                         ' Each extended property becomes one row: name in the first column, value
                         ' in the second.
@@ -136,7 +136,7 @@ Namespace OutputDatabaseObjects
 
                 If basMain.g_OperationCancelled Then Exit Sub
 
-                basOutputCommon.OutputHeading(0, CType(basMain.getControlMessageText("OutputLayout", "Properties"), String))
+                basOutputCommon.OutputHeading(0, basMain.getControlMessageText("OutputLayout", "Properties"))
                 ObjectOption = basMain.g_objOptions.ObjectOptions(TypeName(oAssembly))
                 With Grid
                     .Initialise(basMain.g_vsPrinter)
@@ -145,8 +145,8 @@ Namespace OutputDatabaseObjects
                     .TableBorder = TableBorder
                     objFont = basMain.g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                     SetFont(objFont.Name, objFont.Size, objFont.Foreground, False, objFont.Italic, False)
-                    .SetFormatUsingString(True, CType(basMain.getControlMessageText("OutputLayout", "PropertyValueColumnFormat"), String))
-                    Call .SetHeaderUsingString(CType(basMain.getControlMessageText("OutputLayout", "PropertyValueColumnHeading"), String))
+                    .SetFormatUsingString(True, basMain.getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
+                    Call .SetHeaderUsingString(basMain.getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                     .OutputHeader(8)
                     ' The SortedList keys on property name, so rows print in name order, not in
                     ' SMO order. A repeated name would make Add throw, which the Catch reports.

@@ -64,7 +64,7 @@ Namespace OutputDatabaseObjects
 				' OutputSchema also checks the count before calling here. This check keeps the
 				' method from printing an empty section when called directly.
 				If oSchema.ExtendedProperties.Count > 0 Then
-					OutputHeading(0, CStr(getControlMessageText("OutputLayout", "ExtendedProperties")))
+					OutputHeading(0, getControlMessageText("OutputLayout", "ExtendedProperties"))
 					With oGridFields
 						.Initialise(g_vsPrinter)
 
@@ -73,8 +73,8 @@ Namespace OutputDatabaseObjects
 						.TableBorder = TableBorder
 						Font = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
 						SetFont(Font.Name, Font.Size, Font.Foreground, False, Font.Italic, False)
-						.SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "PropertyValueColumnFormat")))
-						.SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "PropertyValueColumnHeading")))
+						.SetFormatUsingString(True, getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
+						.SetHeaderUsingString(getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
 						.OutputHeader(8)
 
 						For Each oExtendedProperty In oSchema.ExtendedProperties
@@ -108,7 +108,7 @@ Namespace OutputDatabaseObjects
 
 				If g_OperationCancelled Then Exit Try
 
-				OutputHeading(0, CStr(getControlMessageText("OutputLayout", "OwnedObjects")))
+				OutputHeading(0, getControlMessageText("OutputLayout", "OwnedObjects"))
 
 				Dim aryUrns() As Urn
 
@@ -135,8 +135,8 @@ Namespace OutputDatabaseObjects
 						.TableBorder = TableBorder
 						Font = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
 						SetFont(Font.Name, Font.Size, Font.Foreground, False, Font.Italic, False)
-						.SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "OwnedObjectsFormat")))
-						.SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "OwnedObjectsHeading")))
+						.SetFormatUsingString(True, getControlMessageText("OutputLayout", "OwnedObjectsFormat"))
+						.SetHeaderUsingString(getControlMessageText("OutputLayout", "OwnedObjectsHeading"))
 						.OutputHeader(8)
 
 						For intLoop = 0 To aryUrns.Length - 1
@@ -186,7 +186,7 @@ Namespace OutputDatabaseObjects
 
 				If g_OperationCancelled Then Exit Try
 
-				OutputHeading(0, CStr(getControlMessageText("OutputLayout", "Properties")))
+				OutputHeading(0, getControlMessageText("OutputLayout", "Properties"))
 
 				' Output options are looked up by the SMO type name of the object.
 				oObjectOption = g_objOptions.ObjectOptions.Item(TypeName(oSchema))
@@ -198,8 +198,8 @@ Namespace OutputDatabaseObjects
 					.TableBorder = TableBorder
 					Font = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
 					SetFont(Font.Name, Font.Size, Font.Foreground, False, Font.Italic, False)
-					.SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "PropertyValueColumnFormat")))
-					.SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "PropertyValueColumnHeading")))
+					.SetFormatUsingString(True, getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
+					.SetHeaderUsingString(getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
 					.OutputHeader(8)
 
 					For Each oProperty In oSchema.Properties
@@ -326,7 +326,7 @@ Namespace OutputDatabaseObjects
 
 				If g_OperationCancelled Then Exit Try
 
-				OutputHeading(0, CStr(getControlMessageText("OutputLayout", "Script")))
+				OutputHeading(0, getControlMessageText("OutputLayout", "Script"))
 				OutputSQL(SQL, True)
 
 				DoEvents()

@@ -127,7 +127,7 @@ Friend Module DatabaseObjectServer
             ' in OutputServer print nothing.
             If g_OperationCancelled Then Exit Sub
 
-            OutputHeading(0, CStr(getControlMessageText("OutputLayout", "Properties")))
+            OutputHeading(0, getControlMessageText("OutputLayout", "Properties"))
 
             '
             '   Get the options for the server object.
@@ -141,9 +141,9 @@ Friend Module DatabaseObjectServer
 
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont(oFont.Name, oFont.Size, oFont.Foreground, False, oFont.Italic, False)
-                .SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "PropertyValueColumnFormat")))
+                .SetFormatUsingString(True, getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
 
-                .SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "PropertyValueColumnHeading")))
+                .SetHeaderUsingString(getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                 .OutputHeader()
                 '
                 '   Get the properties. 
@@ -214,7 +214,7 @@ Friend Module DatabaseObjectServer
                 Exit Sub
             End If
 
-            OutputHeading(0, CStr(getControlMessageText("OutputLayout", "Information")))
+            OutputHeading(0, getControlMessageText("OutputLayout", "Information"))
 
             '
             '   Get the options for the server object.
@@ -228,9 +228,9 @@ Friend Module DatabaseObjectServer
 
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont(oFont.Name, oFont.Size, oFont.Foreground, False, oFont.Italic, False)
-                .SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "PropertyValueColumnFormat")))
+                .SetFormatUsingString(True, getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
 
-                .SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "PropertyValueColumnHeading")))
+                .SetHeaderUsingString(getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                 .OutputHeader()
                 '
                 '   Get the properties. 
@@ -294,7 +294,7 @@ Friend Module DatabaseObjectServer
                 Exit Sub
             End If
 
-            OutputHeading(0, CStr(getControlMessageText("OutputLayout", "Configuration")))
+            OutputHeading(0, getControlMessageText("OutputLayout", "Configuration"))
 
             '
             '   Get the options for the server object.
@@ -311,9 +311,9 @@ Friend Module DatabaseObjectServer
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont(oFont.Name, oFont.Size, oFont.Foreground, False, oFont.Italic, False)
 
-                .SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "NameDescriptionFormat")))
+                .SetFormatUsingString(True, getControlMessageText("OutputLayout", "NameDescriptionFormat"))
 
-                .SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "NameDescriptionHeading")))
+                .SetHeaderUsingString(getControlMessageText("OutputLayout", "NameDescriptionHeading"))
                 ' The heading is output once. Each loop pass then outputs just the single row
                 ' added for that setting.
                 .OutputHeader()
@@ -350,8 +350,8 @@ Friend Module DatabaseObjectServer
                         ' The nested value tables use the text font in italics regardless of the
                         ' configured italic setting, which marks them apart from the setting rows.
                         SetFont(oFont.Name, oFont.Size, oFont.Foreground, False, True, False)
-                        .SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "ExtendedPropertyValueColumnFormat")))
-                        .SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "ExtendedPropertyValueColumnHeading")))
+                        .SetFormatUsingString(True, getControlMessageText("OutputLayout", "ExtendedPropertyValueColumnFormat"))
+                        .SetHeaderUsingString(getControlMessageText("OutputLayout", "ExtendedPropertyValueColumnHeading"))
                         '
                         '   Get the properties. 
                         '
@@ -422,7 +422,7 @@ Friend Module DatabaseObjectServer
                 Exit Sub
             End If
 
-            OutputHeading(0, CStr(getControlMessageText("OutputLayout", "Settings")))
+            OutputHeading(0, getControlMessageText("OutputLayout", "Settings"))
 
             '
             '   Get the options for the server object.
@@ -436,9 +436,9 @@ Friend Module DatabaseObjectServer
 
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont(oFont.Name, oFont.Size, oFont.Foreground, False, oFont.Italic, False)
-                .SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "PropertyValueColumnFormat")))
+                .SetFormatUsingString(True, getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
 
-                .SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "PropertyValueColumnHeading")))
+                .SetHeaderUsingString(getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                 .OutputHeader()
                 '
                 '   Get the properties. 
@@ -503,7 +503,7 @@ Friend Module DatabaseObjectServer
                 Exit Sub
             End If
 
-            OutputHeading(0, CStr(getControlMessageText("OutputLayout", "UserOptions")))
+            OutputHeading(0, getControlMessageText("OutputLayout", "UserOptions"))
 
             '
             '   Get the options for the server object.
@@ -518,9 +518,9 @@ Friend Module DatabaseObjectServer
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont(oFont.Name, oFont.Size, oFont.Foreground, False, oFont.Italic, False)
 
-                .SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "PropertyValueColumnFormat")))
+                .SetFormatUsingString(True, getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
 
-                .SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "PropertyValueColumnHeading")))
+                .SetHeaderUsingString(getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                 .OutputHeader()
                 '
                 '   Get the properties. 
@@ -583,7 +583,7 @@ Friend Module DatabaseObjectServer
                 Exit Sub
             End If
 
-            OutputHeading(0, CStr(getControlMessageText("OutputLayout", "Processors")))
+            OutputHeading(0, getControlMessageText("OutputLayout", "Processors"))
 
 
             oOptions = g_objOptions.ObjectOptions(TypeName(oServer))
@@ -920,7 +920,7 @@ Friend Module DatabaseObjectServer
 
             If g_OperationCancelled Then Exit Sub
 
-            OutputHeading(0, CStr(getControlMessageText("OutputLayout", "ExplicitPermissions")))
+            OutputHeading(0, getControlMessageText("OutputLayout", "ExplicitPermissions"))
 
             If oPIS.Length = 0 Then
                 OutputNone()
@@ -961,9 +961,9 @@ Friend Module DatabaseObjectServer
                         oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                         SetFont(oFont.Name, oFont.Size, oFont.Foreground, False, oFont.Italic, False)
 
-                        .SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "SchemaExplicitPermissionsColumnFormat")))
+                        .SetFormatUsingString(True, getControlMessageText("OutputLayout", "SchemaExplicitPermissionsColumnFormat"))
 
-                        .SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "SchemaExplicitPermissionsColumnHeading")))
+                        .SetHeaderUsingString(getControlMessageText("OutputLayout", "SchemaExplicitPermissionsColumnHeading"))
                         .OutputHeader()
                         '
                         '   Now the permissions.

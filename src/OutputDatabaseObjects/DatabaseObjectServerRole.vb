@@ -160,7 +160,7 @@ Module DatabaseObjectServerRole
             g_objTrace.SetContext(COMPONENT_NAME, THIS_SUB)
 
             If g_OperationCancelled Then Exit Sub
-            OutputHeading(0, CStr(getControlMessageText("OutputLayout", "Members")))
+            OutputHeading(0, getControlMessageText("OutputLayout", "Members"))
             ' One entry per member login; the list may be empty.
             sMemberList = oServerRole.EnumServerRoleMembers()
             ' An empty role still gets its Members heading, followed by the none marker instead of
@@ -206,7 +206,7 @@ Module DatabaseObjectServerRole
             g_objTrace.SetContext(COMPONENT_NAME, THIS_SUB)
 
             If g_OperationCancelled Then Exit Sub
-            OutputHeading(0, CStr(getControlMessageText("OutputLayout", "Properties")))
+            OutputHeading(0, getControlMessageText("OutputLayout", "Properties"))
             oDetails = g_objOptions.ObjectOptions(TypeName(oServerRole))
 
             With oTableLayout
@@ -220,8 +220,8 @@ Module DatabaseObjectServerRole
                 mvarCurrentFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont(mvarCurrentFont.Name, mvarCurrentFont.Size, mvarCurrentFont.Foreground, False, mvarCurrentFont.Italic, False)
 
-                .SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "PropertyValueColumnFormat")))
-                .SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "PropertyValueColumnHeading")))
+                .SetFormatUsingString(True, getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
+                .SetHeaderUsingString(getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                 .OutputHeader(8)
 
                 'load up the properties to be output into a sorted list	

@@ -87,7 +87,7 @@ Module DatabaseObjectStoredProcedure
             ' Without this check an object with no extended properties would still print an empty
             ' heading.
             If oStoredProcedure.ExtendedProperties.Count > 0 Then
-                OutputHeading(0, CStr(getControlMessageText("OutputLayout", "ExtendedProperties")))
+                OutputHeading(0, getControlMessageText("OutputLayout", "ExtendedProperties"))
                 With oGrid
                     .Initialise(g_vsPrinter)
 
@@ -101,8 +101,8 @@ Module DatabaseObjectStoredProcedure
                     SetFont(mvarCurrentFont.Name, mvarCurrentFont.Size, mvarCurrentFont.Foreground, False, mvarCurrentFont.Italic, False)
 
 
-                    .SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "PropertyValueColumnFormat")))
-                    .SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "PropertyValueColumnHeading")))
+                    .SetFormatUsingString(True, getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
+                    .SetHeaderUsingString(getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                     .OutputHeader(8)
 
                     For Each oExtendedPro In oStoredProcedure.ExtendedProperties
@@ -146,7 +146,7 @@ Module DatabaseObjectStoredProcedure
             g_objTrace.SetContext(COMPONENT_NAME, THIS_SUB)
 
             If g_OperationCancelled Then Exit Sub
-            OutputHeading(0, CStr(getControlMessageText("OutputLayout", "Properties")))
+            OutputHeading(0, getControlMessageText("OutputLayout", "Properties"))
             oDetails = g_objOptions.ObjectOptions(TypeName(oStoredProcedure))
 
             With oTableLayout
@@ -160,8 +160,8 @@ Module DatabaseObjectStoredProcedure
                 mvarCurrentFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont(mvarCurrentFont.Name, mvarCurrentFont.Size, mvarCurrentFont.Foreground, False, mvarCurrentFont.Italic, False)
 
-                .SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "PropertyValueColumnFormat")))
-                .SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "PropertyValueColumnHeading")))
+                .SetFormatUsingString(True, getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
+                .SetHeaderUsingString(getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                 .OutputHeader(8)
 
                 'load up the properties to be output into a sorted list	
@@ -317,7 +317,7 @@ Module DatabaseObjectStoredProcedure
             sOut = ""
 
             If g_OperationCancelled Then Exit Sub
-            OutputHeading(0, CStr(getControlMessageText("OutputLayout", "Script")))
+            OutputHeading(0, getControlMessageText("OutputLayout", "Script"))
 
             ' The heading comes first, so the script prints under its own Script heading.
             OutputSQL(SQL, True)

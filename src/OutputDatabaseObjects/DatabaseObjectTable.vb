@@ -679,7 +679,7 @@ Friend Module DatabaseObjectTable
             OutputMainHeading(oTable, True, VSPrinter7Lib.TextAlignSettings.taJustMiddle, obtain)
             ' The help paragraph is printed once per run, under the first table's heading.
             If m_FirstTime Then
-                DrawPara(CStr(getControlMessageText("OutputLayout", "TableColumnHelp")))
+                DrawPara(getControlMessageText("OutputLayout", "TableColumnHelp"))
                 m_FirstTime = False
             End If
 

@@ -68,7 +68,7 @@ Friend Module DatabaseObjectUserDefinedDataType
             If g_OperationCancelled Then Exit Sub
             If oType.ExtendedProperties.Count > 0 Then
                 OutputHeading(enFONTS.FONT_HEADING, _
-                    CStr(getControlMessageText("OutputLayout", "ExtendedProperties")))
+                    getControlMessageText("OutputLayout", "ExtendedProperties"))
                 With oGrid
                     .Initialise(g_vsPrinter)
                     .ColumnSeparator = vbTab
@@ -77,9 +77,9 @@ Friend Module DatabaseObjectUserDefinedDataType
                     oNewFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                     SetFont(oNewFont.Name, oNewFont.Size, oNewFont.Foreground, , oNewFont.Italic)
                     .SetFormatUsingString(True, _
-                        CStr(getControlMessageText("OutputLayout", "PropertyValueColumnFormat")))
+                        getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
                     .SetHeaderUsingString( _
-                        CStr(getControlMessageText("OutputLayout", "PropertyValueColumnHeading")))
+                        getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                     .OutputHeader()
                     For Each oProperty In oType.ExtendedProperties
                         .AddColumns(New Object() {oProperty.Name})
@@ -112,7 +112,7 @@ Friend Module DatabaseObjectUserDefinedDataType
 
             If g_OperationCancelled Then Exit Sub
 
-            OutputHeading(enFONTS.FONT_HEADING, CStr(getControlMessageText("OutputLayout", "Properties")))
+            OutputHeading(enFONTS.FONT_HEADING, getControlMessageText("OutputLayout", "Properties"))
             Dim stOptions As stObjectOption = g_objOptions.ObjectOptions(TypeName(oType))
             With oGrid
                 .Initialise(g_vsPrinter)
@@ -122,8 +122,8 @@ Friend Module DatabaseObjectUserDefinedDataType
                 oNewFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont(oNewFont.Name, oNewFont.Size, oNewFont.Foreground, , oNewFont.Italic)
                 .SetFormatUsingString(True, _
-                    CStr(getControlMessageText("OutputLayout", "PropertyValueColumnFormat")))
-                .SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "PropertyValueColumnHeading")))
+                    getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
+                .SetHeaderUsingString(getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                 .OutputHeader()
                 For Each oProperty In oType.Properties
                     If CBool(stOptions.isPropertyToOutput(oProperty.Name)) Then
@@ -234,7 +234,7 @@ Friend Module DatabaseObjectUserDefinedDataType
             Dim stOptions As stObjectOption = g_objOptions.ObjectOptions(TypeName(oType))
             g_CurrentDatabase = DirectCast(oType.Parent, Database)
             g_CurrentObject = oType
-            OutputHeading(enFONTS.FONT_HEADING, CStr(getControlMessageText("OutputLayout", "BoundColumns")))
+            OutputHeading(enFONTS.FONT_HEADING, getControlMessageText("OutputLayout", "BoundColumns"))
             stOptions = g_objOptions.ObjectOptions(TypeName(oType))
             Dim oCol As SqlSmoObject()
             oCol = oType.EnumBoundColumns()
@@ -250,8 +250,8 @@ Friend Module DatabaseObjectUserDefinedDataType
                     oNewFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                     SetFont(oNewFont.Name, _
                         oNewFont.Size, oNewFont.Foreground, , oNewFont.Italic)
-                    .SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "BoundColumnFormat")))
-                    .SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "BoundColumnHeading")))
+                    .SetFormatUsingString(True, getControlMessageText("OutputLayout", "BoundColumnFormat"))
+                    .SetHeaderUsingString(getControlMessageText("OutputLayout", "BoundColumnHeading"))
                     .OutputHeader()
                     For Each oItem In oCol
                         oBoundColumn = CType(oItem, Column)
@@ -298,7 +298,7 @@ Friend Module DatabaseObjectUserDefinedDataType
             Dim sTag As String = ""
 
             If g_OperationCancelled Then Exit Sub
-            OutputHeading(enFONTS.FONT_HEADING, CStr(getControlMessageText("OutputLayout", "Script")))
+            OutputHeading(enFONTS.FONT_HEADING, getControlMessageText("OutputLayout", "Script"))
 
             OutputSQL(SQL, True)
             DoEvents()
