@@ -158,7 +158,7 @@ Namespace OutputDatabaseObjects
                     For Count = 0 To Properties.Count - 1
                         Property1 = CType(Properties.GetByIndex(Count), Microsoft.SqlServer.Management.Smo.Property)
                         strPermission = CType(Property1.Value, String)
-                        Call .AddColumns(toReadable(Property1.Name), CType(Property1.Value, Object))
+                        Call .AddColumns(toReadable(Property1.Name), Property1.Value)
                         ' Cancelling here exits before OutputBody, so rows already added are never
                         ' printed.
                         If basMain.g_OperationCancelled Then Exit Sub
@@ -235,7 +235,7 @@ Namespace OutputDatabaseObjects
 
                 If ObjectOption.isRequired(basMain.enDetailLevel.dlPrintPermissions) And basMain.g_OperationCancelled = False Then basOutputCommon.OutputPermissions(oAssembly.EnumObjectPermissions())
 
-                If ObjectOption.isRequired(basMain.enDetailLevel.dlPrintDependencies) And basMain.g_OperationCancelled = False Then basOutputCommon.OutputDependencies(CType(oAssembly, SqlAssembly))
+                If ObjectOption.isRequired(basMain.enDetailLevel.dlPrintDependencies) And basMain.g_OperationCancelled = False Then basOutputCommon.OutputDependencies(oAssembly)
 
 
                 basMain.DoEvents()

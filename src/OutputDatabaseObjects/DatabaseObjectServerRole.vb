@@ -238,7 +238,7 @@ Module DatabaseObjectServerRole
                 For iCounter = 0 To slProperties.Count - 1
                     oProperty = slProperties.GetByIndex(iCounter)
                     sValue = CStr(oProperty.Value)
-                    .AddColumns(toReadable(oProperty.Name), CStr(sValue))
+                    .AddColumns(toReadable(oProperty.Name), sValue)
                 Next
 
                 .OutputBody(enFONTS.FONT_TEXT, -1)
