@@ -76,7 +76,7 @@ Friend Module DatabaseObjectApplicationRole
         Dim oObjectOption As stObjectOption
         Dim oPropertyCollection As ArrayList
         Dim iRegistrationResult As Integer
-        Dim sPre2008Heading As String
+        Dim sDescription As String
 
         Try
 
@@ -85,7 +85,7 @@ Friend Module DatabaseObjectApplicationRole
             oHeaderGrid = New clsGrid
             oGrid = New clsGrid
             oPropertyCollection = New ArrayList
-            sPre2008Heading = ""
+            sDescription = ""
 
             If g_OperationCancelled = True Then Exit Sub
 
@@ -117,7 +117,7 @@ Friend Module DatabaseObjectApplicationRole
 			End If
 
             ' Output Heading
-            basOutputCommon.OutputMainHeading(oRole, True, (TextAlignSettings.taJustBottom), sPre2008Heading)
+            basOutputCommon.OutputMainHeading(oRole, True, (TextAlignSettings.taJustBottom), sDescription)
             DisplayStatus(getCommonMessageText("Processing", oRole.Name))
 
             ' Output the properties

@@ -411,7 +411,6 @@ Module DatabaseObjectDatabase
             Dim oObject As Object
             Dim oOptions As stObjectOption
             Dim oTable As DataTable
-            Dim sDescription As String
             Dim sField As String
             Dim sHTML As String
             Dim sID As String
@@ -427,7 +426,7 @@ Module DatabaseObjectDatabase
             Dim aryList As New ArrayList
             Dim oTemp As Object
             Dim lRegistration As Integer
-            Dim slanguage As String = ""
+            Dim sDescription As String = ""
 
             If g_OperationCancelled Then Exit Sub
 
@@ -464,7 +463,7 @@ Module DatabaseObjectDatabase
             End If
 
 
-            OutputMainHeading(oDatabase, True, TextAlignSettings.taJustBottom, slanguage)
+            OutputMainHeading(oDatabase, True, TextAlignSettings.taJustBottom, sDescription)
 
             DisplayStatus(getCommonMessageText("Processing", oDatabase.Name))
 

@@ -178,7 +178,7 @@ Module DatabaseObjectDefault
         Dim objOptions As stObjectOption
         Dim l As ArrayList
         Dim lAnswer As Integer
-        Dim CopyrightWarning As String
+        Dim sDescription As String
         Dim sScript() As String
 
         Try
@@ -187,7 +187,7 @@ Module DatabaseObjectDefault
             oGrid = New clsGrid
             Dim g As New clsGrid
             l = New ArrayList
-            CopyrightWarning = ""
+            sDescription = ""
 
 
             If g_OperationCancelled Then Exit Sub
@@ -220,7 +220,7 @@ Module DatabaseObjectDefault
 
             ' Output the base information about the default itself
             '#####################################################
-            OutputMainHeading(oDefault, True, TextAlignSettings.taRightMiddle, CopyrightWarning)
+            OutputMainHeading(oDefault, True, TextAlignSettings.taRightMiddle, sDescription)
 
             DisplayStatus(getCommonMessageText("Processing", oDefault.Name))
 

@@ -77,7 +77,7 @@ Module DatabaseObjectServerRole
         Dim oDetails As stObjectOption
         Dim alObjects As ArrayList
         Dim lChabiWalaRetValue As Integer
-        Dim sSide As String
+        Dim sDescription As String
 
         Try
 
@@ -86,7 +86,7 @@ Module DatabaseObjectServerRole
             oTableLayout = New clsGrid()
             oGrid = New clsGrid()
             alObjects = New ArrayList
-            sSide = ""
+            sDescription = ""
 
             If g_OperationCancelled Then Exit Sub
             ' The registration check runs again for every role, so a changed user name or code
@@ -118,7 +118,7 @@ Module DatabaseObjectServerRole
                 PrepareNewPage()
             End If
 
-            OutputMainHeading(oServerRole, True, TextAlignSettings.taLeftJustify, sSide)
+            OutputMainHeading(oServerRole, True, TextAlignSettings.taLeftJustify, sDescription)
 
             DisplayStatus(getCommonMessageText("Processing", oServerRole.Name))
 

@@ -213,7 +213,7 @@ Module DatabaseObjectStoredProcedure
 
         Dim alObjects As ArrayList
         Dim lChabiWalaRetValue As Integer
-        Dim sSide As String
+        Dim sDescription As String
 
         Try
 
@@ -222,7 +222,7 @@ Module DatabaseObjectStoredProcedure
             oTableLayout = New clsGrid
             oGrid = New clsGrid
             alObjects = New ArrayList
-            sSide = ""
+            sDescription = ""
             If g_OperationCancelled Then Exit Sub
             ' The registration check runs again for every procedure, so a changed user name or
             ' code takes effect on the next one.
@@ -255,7 +255,7 @@ Module DatabaseObjectStoredProcedure
             g_CurrentPrintingMode = enPrinting.PRINTING_OBJECT_DETAILS
 
             ' Output the main heading
-            OutputMainHeading(oStoredProcedure, True, TextAlignSettings.taLeftJustify, sSide)
+            OutputMainHeading(oStoredProcedure, True, TextAlignSettings.taLeftJustify, sDescription)
 
             DisplayStatus(getCommonMessageText("Processing", oStoredProcedure.Name))
 

@@ -635,7 +635,7 @@ Friend Module DatabaseObjectTable
             Dim strDefault As String
             Dim objDefault As DefaultConstraint
             Dim oFont As clsFont
-            Dim obtain As String 'stores the value of extended property
+            Dim sDescription As String 'stores the value of extended property
             Dim oDataSet As DataSet
             Dim oDataTable As DataTable
 
@@ -644,7 +644,7 @@ Friend Module DatabaseObjectTable
             objCavernGrid = New clsGrid
 
             MyColumnCollection = New ArrayList
-            obtain = ""
+            sDescription = ""
             strDefault = ""
             oDataTable = Nothing
 
@@ -676,7 +676,7 @@ Friend Module DatabaseObjectTable
                     PrepareNewPage()
                 End If
             End If
-            OutputMainHeading(oTable, True, VSPrinter7Lib.TextAlignSettings.taJustMiddle, obtain)
+            OutputMainHeading(oTable, True, VSPrinter7Lib.TextAlignSettings.taJustMiddle, sDescription)
             ' The help paragraph is printed once per run, under the first table's heading.
             If m_FirstTime Then
                 DrawPara(getControlMessageText("OutputLayout", "TableColumnHelp"))
@@ -718,7 +718,7 @@ Friend Module DatabaseObjectTable
 
                 'BOOKMARK: printing column definitions for the table
                 For i As Integer = 0 To oTable.Columns.Count - 1
-                    obtain = ""
+                    sDescription = ""
                     Dim oColumn As Column
                     ' The loop runs to oTable.Columns.Count in both modes. MyColumnCollection
                     ' holds exactly one name per column, so the sorted index stays in range.
@@ -789,18 +789,18 @@ Friend Module DatabaseObjectTable
                         oDataTable.Select("objname='" & Replace(oColumn.Name, "'", "''") & "' and Name = 'MS_Description'")
 
                     ' A description is taken only when exactly one MS_Description row exists.
-                    ' Item(3) is the value column of the query. With no such row, obtain stays
+                    ' Item(3) is the value column of the query. With no such row, sDescription stays
                     ' empty and no description table is drawn.
                     If oRows.Length = 1 Then
                         oDataRow = oRows(0)
 
-                        obtain = CStr(oDataRow.Item(3))
+                        sDescription = CStr(oDataRow.Item(3))
                     End If
 
                     ' The description goes into its own one-column grid in the comment font. It is
                     ' indented with getIndent of the column grid, the same indent the property
                     ' table below uses.
-                    If Not obtain = "" Then
+                    If Not sDescription = "" Then
 
                         objCavernGrid = New clsGrid
                         Dim ColumnFormat As String = ""
@@ -817,7 +817,7 @@ Friend Module DatabaseObjectTable
 
                             'Output the extended property column
                             .SetFormatUsingString(True, getControlMessageText("OutputLayout", "SingleColumnFormat"))
-                            .AddColumns(obtain, "")
+                            .AddColumns(sDescription, "")
                             .StartTable()
                             .OutputHeader()
                             .SetTableCells()

@@ -237,7 +237,7 @@ Friend Module DatabaseObjectTrigger
             Dim oGrid As New clsGrid
             Dim oMainGrid As New clsGrid
             Dim arrayList As New ArrayList
-            Dim Style As String = ""
+            Dim sDescription As String = ""
 
             'Check the operation has not been cancelled by the user
             If g_OperationCancelled Then
@@ -277,7 +277,7 @@ Friend Module DatabaseObjectTrigger
             End If
 
             'Mark trigger name Heading on new Page
-            OutputMainHeading(oTrigger, True, VSPrinter7Lib.TextAlignSettings.taJustMiddle, Style)
+            OutputMainHeading(oTrigger, True, VSPrinter7Lib.TextAlignSettings.taJustMiddle, sDescription)
 
             DisplayStatus(getCommonMessageText("Processing", oTrigger.Name))
 

@@ -261,7 +261,7 @@ Module DatabaseObjectUser
 
 			Dim objResultGrid As New clsGrid
 			Dim ProductLevel As Integer
-			Dim UserType As String = ""
+			Dim sDescription As String = ""
 
 			If g_OperationCancelled Then
 				Exit Sub
@@ -291,7 +291,7 @@ Module DatabaseObjectUser
 				PrepareNewPage()
 			End If
 
-			OutputMainHeading(oUser, True, VSPrinter7Lib.TextAlignSettings.taJustBottom, UserType)
+			OutputMainHeading(oUser, True, VSPrinter7Lib.TextAlignSettings.taJustBottom, sDescription)
 
 			DisplayStatus(getCommonMessageText("Processing", oUser.Name))
 
