@@ -630,7 +630,7 @@ Friend Module DatabaseObjectTable
 
             Dim g_objTableGrid As clsGrid
             Dim g_ColumnGrid As clsGrid
-            Dim objCavernGrid As clsGrid
+            Dim objExtendedPropertyGrid As clsGrid
             Dim MyColumnCollection As ArrayList
             Dim strDefault As String
             Dim objDefault As DefaultConstraint
@@ -641,7 +641,7 @@ Friend Module DatabaseObjectTable
 
             g_objTableGrid = New clsGrid
             g_ColumnGrid = New clsGrid
-            objCavernGrid = New clsGrid
+            objExtendedPropertyGrid = New clsGrid
 
             MyColumnCollection = New ArrayList
             sDescription = ""
@@ -802,10 +802,10 @@ Friend Module DatabaseObjectTable
                     ' table below uses.
                     If Not sDescription = "" Then
 
-                        objCavernGrid = New clsGrid
+                        objExtendedPropertyGrid = New clsGrid
                         Dim ColumnFormat As String = ""
 
-                        With objCavernGrid
+                        With objExtendedPropertyGrid
                             .Initialise(g_vsPrinter)
                             .Indent = getIndent(g_ColumnGrid, 1)
                             .ColumnSeparator = vbTab
@@ -838,9 +838,9 @@ Friend Module DatabaseObjectTable
 
                         If oRows.Length > 0 Then
 
-                            objCavernGrid = New clsGrid
+                            objExtendedPropertyGrid = New clsGrid
 
-                            With objCavernGrid
+                            With objExtendedPropertyGrid
                                 .Initialise(g_vsPrinter)
                                 .Indent = getIndent(g_ColumnGrid, 1)
                                 .ColumnSeparator = vbTab
