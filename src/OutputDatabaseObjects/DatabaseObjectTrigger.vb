@@ -133,7 +133,7 @@ Friend Module DatabaseObjectTrigger
         Dim ErrorText As String = ""
         Dim i As Integer
         Dim CurrentFont As clsFont
-        Dim g_objCurrentObjectOptions As stObjectOption
+        Dim oObjectOptions As stObjectOption
         Dim oProperty As Microsoft.SqlServer.Management.Smo.Property
         Dim sVal As String
 
@@ -151,7 +151,7 @@ Friend Module DatabaseObjectTrigger
             OutputHeading(0, getControlMessageText("OutputLayout", "Properties"))
 
             'Extract the settings specific for field
-            g_objCurrentObjectOptions = g_objOptions.ObjectOptions(TypeName(oTrigger))
+            oObjectOptions = g_objOptions.ObjectOptions(TypeName(oTrigger))
 
             With oGrid
                 'Initialise with The VSPrinter object
@@ -177,7 +177,7 @@ Friend Module DatabaseObjectTrigger
 
                 'Work through each of the available properties
                 For Each oProperty In oTrigger.Properties
-                    If g_objCurrentObjectOptions.isPropertyToOutput(oProperty.Name) Then
+                    If oObjectOptions.isPropertyToOutput(oProperty.Name) Then
                         'Added To order list, we need to have the available properties
                         'in alphabtic order and some odd places do not contain all entries
                         OrderedProperties.Add(oProperty.Name, oProperty)
@@ -228,7 +228,7 @@ Friend Module DatabaseObjectTrigger
 
         Dim CurrentFont As clsFont
         Dim iChabi As Integer
-        Dim g_objCurrentObjectOptions As stObjectOption
+        Dim oObjectOptions As stObjectOption
 
 
         Try
@@ -257,7 +257,7 @@ Friend Module DatabaseObjectTrigger
             g_CurrentPrintingMode = enPrinting.PRINTING_OBJECT_DETAILS
 
             'Extract the settings specific for the trigger
-            g_objCurrentObjectOptions = g_objOptions.ObjectOptions(TypeName(oTrigger))
+            oObjectOptions = g_objOptions.ObjectOptions(TypeName(oTrigger))
 
 
             g_CurrentDatabase = oTrigger.Parent
@@ -271,7 +271,7 @@ Friend Module DatabaseObjectTrigger
                 m_FirstTime = False
             Else
                 'Always a new line for new objects when the option is set
-                If g_objCurrentObjectOptions.isRequired(enDetailLevel.dlPrintOnNewPage) Then
+                If oObjectOptions.isRequired(enDetailLevel.dlPrintOnNewPage) Then
                     PrepareNewPage()
                 End If
             End If
@@ -282,7 +282,7 @@ Friend Module DatabaseObjectTrigger
             DisplayStatus(getCommonMessageText("Processing", oTrigger.Name))
 
             ' The script is skipped once the user has cancelled, even when the option asks for it.
-            If g_objCurrentObjectOptions.isRequired(enDetailLevel.dlPrintScript) And (Not g_OperationCancelled) Then
+            If oObjectOptions.isRequired(enDetailLevel.dlPrintScript) And (Not g_OperationCancelled) Then
                 If oTrigger.Properties("Text").ToString <> "" Then
                     ' The script is taken from the Text property's string: it is split at its first
                     ' three '/' and the fourth piece, the whole script, is used from "Value=" on.
@@ -295,12 +295,12 @@ Friend Module DatabaseObjectTrigger
             End If
 
             'check if object properties need to be outputed
-            If g_objCurrentObjectOptions.isRequired(enDetailLevel.dlPrintProperties) Then
+            If oObjectOptions.isRequired(enDetailLevel.dlPrintProperties) Then
                 OutputProperties(oTrigger)
             End If
 
             'check if object extended properties need to be outputed
-            If g_objCurrentObjectOptions.isRequired(enDetailLevel.dlPrintExtendedProperties) And Not g_OperationCancelled Then
+            If oObjectOptions.isRequired(enDetailLevel.dlPrintExtendedProperties) And Not g_OperationCancelled Then
                 If oTrigger.ExtendedProperties.Count > 0 Then
                     ' A lone MS_Description extended property is not printed. The table appears
                     ' only for two or more entries, or for a single entry with another name.
