@@ -93,8 +93,8 @@ Module DatabaseObjectDatabase
 
             With oGrid
                 .Initialise(g_vsPrinter)
-                .ColumnSeparator = Chr(9)
-                .RowSeparator = Chr(13)
+                .ColumnSeparator = vbTab
+                .RowSeparator = vbCr
                 .TableBorder = TableBorder
 
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
@@ -202,8 +202,8 @@ Module DatabaseObjectDatabase
 
             With oGrid
                 .Initialise(g_vsPrinter)
-                .ColumnSeparator = Chr(9)
-                .RowSeparator = Chr(13)
+                .ColumnSeparator = vbTab
+                .RowSeparator = vbCr
                 .TableBorder = TableBorder
 
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
@@ -331,8 +331,8 @@ Module DatabaseObjectDatabase
 
             With oGrid
                 .Initialise(g_vsPrinter)
-                .ColumnSeparator = Chr(9)
-                .RowSeparator = Chr(13)
+                .ColumnSeparator = vbTab
+                .RowSeparator = vbCr
                 .TableBorder = TableBorder
 
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
@@ -831,8 +831,8 @@ Module DatabaseObjectDatabase
                     ' The same oGrid serves every grantee, and each pass starts again with
                     ' Initialise before its header is written.
                     .Initialise(g_vsPrinter)
-                    .ColumnSeparator = Chr(9)
-                    .RowSeparator = Chr(13)
+                    .ColumnSeparator = vbTab
+                    .RowSeparator = vbCr
                     .TableBorder = TableBorder
 
                     oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
@@ -897,8 +897,8 @@ Module DatabaseObjectDatabase
 
             With oGrid
                 .Initialise(g_vsPrinter)
-                .ColumnSeparator = Chr(9)
-                .RowSeparator = Chr(13)
+                .ColumnSeparator = vbTab
+                .RowSeparator = vbCr
                 .TableBorder = TableBorder
 
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
@@ -1022,8 +1022,8 @@ Module DatabaseObjectDatabase
 
             With oGrid
                 .Initialise(g_vsPrinter)
-                .ColumnSeparator = Chr(9)
-                .RowSeparator = Chr(13)
+                .ColumnSeparator = vbTab
+                .RowSeparator = vbCr
                 .TableBorder = TableBorder
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont( _
@@ -1092,8 +1092,8 @@ Module DatabaseObjectDatabase
 
             With oGrid
                 .Initialise(g_vsPrinter)
-                .ColumnSeparator = Chr(9)
-                .RowSeparator = Chr(13)
+                .ColumnSeparator = vbTab
+                .RowSeparator = vbCr
                 .TableBorder = TableBorder
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont( _
@@ -1174,8 +1174,8 @@ Module DatabaseObjectDatabase
 
             With oGrid
                 .Initialise(g_vsPrinter)
-                .ColumnSeparator = Chr(9)
-                .RowSeparator = Chr(13)
+                .ColumnSeparator = vbTab
+                .RowSeparator = vbCr
                 .TableBorder = TableBorder
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont( _

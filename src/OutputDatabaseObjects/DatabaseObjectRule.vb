@@ -258,7 +258,7 @@ Namespace OutputDatabaseObjects
                 If objectOptions.isRequired(enDetailLevel.dlPrintScript) And Not g_OperationCancelled Then
                     ' Header and body are joined with CR LF so the header ends on its own line
                     ' before the body.
-                    OutputScript(oRule.TextHeader & Chr(13) & Chr(10) & oRule.TextBody)
+                    OutputScript(oRule.TextHeader & vbCrLf & oRule.TextBody)
                 End If
 
                 If objectOptions.isRequired(enDetailLevel.dlPrintDependencies) And Not g_OperationCancelled Then
