@@ -117,7 +117,7 @@ Friend Module DatabaseObjectApplicationRole
 			End If
 
             ' Output Heading
-            basOutputCommon.OutputMainHeading(oRole, True, (TextAlignSettings.taJustBottom), sDescription)
+            basOutputCommon.OutputMainHeading(oRole, True, TextAlignSettings.taJustBottom, sDescription)
             DisplayStatus(getCommonMessageText("Processing", oRole.Name))
 
             ' Output the properties
