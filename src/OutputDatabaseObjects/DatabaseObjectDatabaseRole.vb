@@ -138,7 +138,7 @@ Namespace OutputDatabaseObjects
                     PrepareNewPage()
                     m_FirstTime = False
                 Else
-                    If CBool(oObjectOptions.isRequired(enDetailLevel.dlPrintOnNewPage)) Then
+                    If oObjectOptions.isRequired(enDetailLevel.dlPrintOnNewPage) Then
                         PrepareNewPage()
                     End If
                 End If
@@ -148,7 +148,7 @@ Namespace OutputDatabaseObjects
                 DisplayStatus(getCommonMessageText("Processing", oDatabaseRole.Name))
 
                 ' Output properties
-                If CBool(oObjectOptions.isRequired(enDetailLevel.dlPrintProperties)) Then OutputProperties(oDatabaseRole)
+                If oObjectOptions.isRequired(enDetailLevel.dlPrintProperties) Then OutputProperties(oDatabaseRole)
 
                 ' Output extended properties
                 If oDatabaseRole.ExtendedProperties.Count > 0 Then
@@ -161,23 +161,23 @@ Namespace OutputDatabaseObjects
                     Else
                         ' Cancellation is checked before each section so a cancel skips the
                         ' remaining ones. Each Output sub also checks again on entry.
-                        If CBool(oObjectOptions.isRequired(enDetailLevel.dlPrintExtendedProperties) And
-                            Not g_OperationCancelled) Then OutputExtendedProperties(oDatabaseRole)
+                        If oObjectOptions.isRequired(enDetailLevel.dlPrintExtendedProperties) And
+                            Not g_OperationCancelled Then OutputExtendedProperties(oDatabaseRole)
                     End If
                 End If
 
                 ' Output owned schemas
-                If CBool(oObjectOptions.isRequired(enDetailLevel.dlPrintOwnedSchemas) And
-                    Not g_OperationCancelled) Then OutputOwnedSchemas(oDatabaseRole)
+                If oObjectOptions.isRequired(enDetailLevel.dlPrintOwnedSchemas) And
+                    Not g_OperationCancelled Then OutputOwnedSchemas(oDatabaseRole)
 
                 ' output member list
-                If CBool(oObjectOptions.isRequired(enDetailLevel.dlPrintMembers) And
-                    Not g_OperationCancelled) Then OutputMembers(oDatabaseRole)
+                If oObjectOptions.isRequired(enDetailLevel.dlPrintMembers) And
+                    Not g_OperationCancelled Then OutputMembers(oDatabaseRole)
 
                 ' EnumObjectPermissions is called only when this section is required and the run
                 ' is not cancelled.
-                If CBool(oObjectOptions.isRequired(enDetailLevel.dlPrintSecurables) And
-                    Not g_OperationCancelled) Then OutputPermissions(oDatabaseRole.EnumObjectPermissions())
+                If oObjectOptions.isRequired(enDetailLevel.dlPrintSecurables) And
+                    Not g_OperationCancelled Then OutputPermissions(oDatabaseRole.EnumObjectPermissions())
 
                 DisplayStatus("")
                 ' Lets pending window messages be processed before the next object is documented.
@@ -370,7 +370,7 @@ Namespace OutputDatabaseObjects
                     For Each oProperty In oDatabaseRole.Properties
                         ' Only properties the layout options select for this object type are
                         ' collected.
-                        If CBool(oObjectOptions.isPropertyToOutput(oProperty.Name)) Then
+                        If oObjectOptions.isPropertyToOutput(oProperty.Name) Then
                             oProperties.Add(oProperty.Name, oProperty)
                         End If
                     Next

@@ -138,7 +138,7 @@ Module DatabaseObjectDefault
                 ' SortedList puts them in name order, and a duplicate name would throw and end the
                 ' section through the Catch.
                 For Each p In oDefault.Properties
-                    If CBool(objOptions.isPropertyToOutput(p.Name)) Then
+                    If objOptions.isPropertyToOutput(p.Name) Then
                         propertyList.Add(p.Name, p)
                     End If
                 Next
@@ -215,7 +215,7 @@ Module DatabaseObjectDefault
                 PrepareNewPage()
                 m_FirstTime = False
             Else
-                If CBool(objOptions.isRequired(enDetailLevel.dlPrintOnNewPage)) Then PrepareNewPage()
+                If objOptions.isRequired(enDetailLevel.dlPrintOnNewPage) Then PrepareNewPage()
             End If
 
             ' Output the base information about the default itself
@@ -224,7 +224,7 @@ Module DatabaseObjectDefault
 
             DisplayStatus(getCommonMessageText("Processing", oDefault.Name))
 
-            If CBool(objOptions.isRequired(enDetailLevel.dlPrintProperties)) Then
+            If objOptions.isRequired(enDetailLevel.dlPrintProperties) Then
                 OutputProperties(oDefault)
             End If
 

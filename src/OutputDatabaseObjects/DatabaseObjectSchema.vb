@@ -268,7 +268,7 @@ Namespace OutputDatabaseObjects
 					PrepareNewPage()
 					m_FirstTime = False
 				Else
-					If CBool(objectOption.isRequired(enDetailLevel.dlPrintOnNewPage)) Then
+					If objectOption.isRequired(enDetailLevel.dlPrintOnNewPage) Then
 						PrepareNewPage()
 					End If
 				End If
@@ -287,7 +287,7 @@ Namespace OutputDatabaseObjects
 
 				' Unlike the other sections, this check does not test g_OperationCancelled;
 				' OutputProperties tests it itself.
-				If CBool(objectOption.isRequired(enDetailLevel.dlPrintProperties)) Then
+				If objectOption.isRequired(enDetailLevel.dlPrintProperties) Then
 					OutputProperties(oSchema)
 				End If
 				If oSchema.ExtendedProperties.Count > 0 Then

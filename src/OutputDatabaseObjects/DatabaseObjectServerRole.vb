@@ -114,7 +114,7 @@ Module DatabaseObjectServerRole
             If m_FirstTime Then
                 PrepareNewPage()
                 m_FirstTime = False
-            ElseIf CBool(oDetails.isRequired(enDetailLevel.dlPrintOnNewPage)) Then
+            ElseIf oDetails.isRequired(enDetailLevel.dlPrintOnNewPage) Then
                 PrepareNewPage()
             End If
 

@@ -244,7 +244,7 @@ Module DatabaseObjectStoredProcedure
                 ' each procedure on its own page.
                 PrepareNewPage()
                 m_FirstTime = False
-            ElseIf CBool(oDetails.isRequired(enDetailLevel.dlPrintOnNewPage)) Then
+            ElseIf oDetails.isRequired(enDetailLevel.dlPrintOnNewPage) Then
                 PrepareNewPage()
             End If
 

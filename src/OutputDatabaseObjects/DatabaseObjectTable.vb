@@ -672,7 +672,7 @@ Friend Module DatabaseObjectTable
             If m_FirstTime Then
                 PrepareNewPage()
             Else
-                If CBool(oOption.isRequired(enDetailLevel.dlPrintOnNewPage)) Then
+                If oOption.isRequired(enDetailLevel.dlPrintOnNewPage) Then
                     PrepareNewPage()
                 End If
             End If
@@ -701,7 +701,7 @@ Friend Module DatabaseObjectTable
                 .OutputHeader()
 
                 'loop through the columns using the settings as in the program options
-                If CBool(oOption.isRequired(enDetailLevel.dlSortFields)) Then
+                If oOption.isRequired(enDetailLevel.dlSortFields) Then
                     ' With dlSortFields set, the column names are collected and sorted so the loop
                     ' below can look columns up by name in that order. Otherwise columns are taken
                     ' by position.
@@ -722,7 +722,7 @@ Friend Module DatabaseObjectTable
                     Dim oColumn As Column
                     ' The loop runs to oTable.Columns.Count in both modes. MyColumnCollection
                     ' holds exactly one name per column, so the sorted index stays in range.
-                    If CBool(oOption.isRequired(enDetailLevel.dlSortFields)) Then
+                    If oOption.isRequired(enDetailLevel.dlSortFields) Then
                         oColumn = oTable.Columns(MyColumnCollection.Item(i))
                     Else
                         oColumn = oTable.Columns(i)
@@ -918,7 +918,7 @@ Friend Module DatabaseObjectTable
 
                 ' This block has no cancellation test because OutputProperties returns early
                 ' itself when g_OperationCancelled is set.
-                If CBool(oOption.isRequired(enDetailLevel.dlPrintProperties)) Then
+                If oOption.isRequired(enDetailLevel.dlPrintProperties) Then
                     OutputProperties(oTable)
                 End If
 
@@ -1141,7 +1141,7 @@ Friend Module DatabaseObjectTable
                 'load the property collection into a sorted array object
 
                 For Each oProperty In oTable.Properties
-                    If CBool(oOption.isPropertyToOutput(oProperty.Name)) Then
+                    If oOption.isPropertyToOutput(oProperty.Name) Then
                         ' Keying the SortedList by property name gives alphabetical output.
                         oSortedList.Add(oProperty.Name, oProperty)
                     End If

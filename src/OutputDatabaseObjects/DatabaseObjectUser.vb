@@ -220,7 +220,7 @@ Module DatabaseObjectUser
 
                 For Each oProp In oUser.Properties
                     ' Only properties enabled in the options for this object type are listed.
-                    If CBool(objOption.isPropertyToOutput(oProp.Name)) Then
+                    If objOption.isPropertyToOutput(oProp.Name) Then
                         oSortedList.Add(oProp.Name, oProp)
                     End If
                 Next
@@ -287,7 +287,7 @@ Module DatabaseObjectUser
 			If m_FirstTime Then
 				PrepareNewPage() 'Always start new page if this is first object to print
 				m_FirstTime = False
-			ElseIf CBool(objOption.isRequired(enDetailLevel.dlPrintOnNewPage)) Then
+			ElseIf objOption.isRequired(enDetailLevel.dlPrintOnNewPage) Then
 				PrepareNewPage()
 			End If
 
@@ -300,7 +300,7 @@ Module DatabaseObjectUser
 			OutputRoles(oUser)
 			OutputOwnedSchemas(oUser)
 
-			If CBool(objOption.isRequired(enDetailLevel.dlPrintProperties)) Then
+			If objOption.isRequired(enDetailLevel.dlPrintProperties) Then
 				Call OutputProperties(oUser)
 			End If
 

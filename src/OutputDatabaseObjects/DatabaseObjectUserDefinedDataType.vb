@@ -126,7 +126,7 @@ Friend Module DatabaseObjectUserDefinedDataType
                 .SetHeaderUsingString(getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                 .OutputHeader()
                 For Each oProperty In oType.Properties
-                    If CBool(stOptions.isPropertyToOutput(oProperty.Name)) Then
+                    If stOptions.isPropertyToOutput(oProperty.Name) Then
                         oSortedList.Add(oProperty.Name, oProperty)
                     End If
                 Next
@@ -179,12 +179,12 @@ Friend Module DatabaseObjectUserDefinedDataType
                 PrepareNewPage()
                 m_FirstTime = False
             Else
-                If CBool(stOptions.isRequired(enDetailLevel.dlPrintOnNewPage)) Then PrepareNewPage()
+                If stOptions.isRequired(enDetailLevel.dlPrintOnNewPage) Then PrepareNewPage()
             End If
             OutputMainHeading(oType, True, TextAlignSettings.taJustBottom, sProperty)
             DisplayStatus(getCommonMessageText("Processing", New Object() {oType.Name}))
 
-            If CBool(stOptions.isRequired(enDetailLevel.dlPrintProperties)) Then
+            If stOptions.isRequired(enDetailLevel.dlPrintProperties) Then
                 OutputProperties(oType)
             End If
             If oType.ExtendedProperties.Count > 0 Then
@@ -195,15 +195,15 @@ Friend Module DatabaseObjectUserDefinedDataType
                 And oType.ExtendedProperties(0).Name = "MS_Description" Then
                     'OK - bypass
                 Else
-                    If CBool(stOptions.isRequired(enDetailLevel.dlPrintExtendedProperties) And Not g_OperationCancelled) Then
+                    If stOptions.isRequired(enDetailLevel.dlPrintExtendedProperties) And Not g_OperationCancelled Then
                         OutputExtendedProperties(oType)
                     End If
                 End If
             End If
-            If CBool(stOptions.isRequired(enDetailLevel.dlPrintBoundColumns) And Not g_OperationCancelled) Then
+            If stOptions.isRequired(enDetailLevel.dlPrintBoundColumns) And Not g_OperationCancelled Then
                 OutputBoundColumns(oType)
             End If
-            If CBool(stOptions.isRequired(enDetailLevel.dlPrintPermissions) And Not g_OperationCancelled) Then
+            If stOptions.isRequired(enDetailLevel.dlPrintPermissions) And Not g_OperationCancelled Then
                 OutputPermissions(oType.EnumObjectPermissions())
             End If
             DoEvents()
