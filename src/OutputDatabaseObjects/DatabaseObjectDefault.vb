@@ -55,7 +55,7 @@ Module DatabaseObjectDefault
     Private Sub OutputExtendedProperties(ByVal oDefault As Microsoft.SqlServer.Management.Smo.Default)
         Const THIS_PROC As String = "OutputExtendedProperties"
         Dim ep As ExtendedProperty
-        Dim sAns As String = ""
+        Dim sMessage As String = ""
 
         Try
 
@@ -92,7 +92,7 @@ Module DatabaseObjectDefault
 
         Catch Ex As Exception
 
-            ShowError(Ex, sAns)
+            ShowError(Ex, sMessage)
 
         End Try
     End Sub
@@ -101,7 +101,7 @@ Module DatabaseObjectDefault
         Const THIS_PROC As String = "OutputProperties"
         Dim lPropertyCount As Integer
         Dim sValue As String
-        Dim sAns As String = ""
+        Dim sMessage As String = ""
         Dim p As Microsoft.SqlServer.Management.Smo.Property
 
         m_CurrentIndent = 1
@@ -165,14 +165,14 @@ Module DatabaseObjectDefault
 
         Catch Ex As Exception
 
-            ShowError(Ex, sAns)
+            ShowError(Ex, sMessage)
 
         End Try
     End Sub
 
     Friend Sub OutputDefault(ByVal oDefault As Microsoft.SqlServer.Management.Smo.Default, ByVal Node As System.Windows.Forms.TreeNode)
         Const THIS_PROC As String = "OutputDefault"
-        Dim sAns As String = ""
+        Dim sMessage As String = ""
         Dim oFont As clsFont
         Dim oGrid As clsGrid
         Dim objOptions As stObjectOption
@@ -267,7 +267,7 @@ Module DatabaseObjectDefault
 
         Catch Ex As Exception
 
-            ShowError(Ex, sAns)
+            ShowError(Ex, sMessage)
 
         End Try
     End Sub
@@ -275,7 +275,7 @@ Module DatabaseObjectDefault
 
     Friend Sub OutputBoundColumns(ByVal oDefault As Microsoft.SqlServer.Management.Smo.Default)
         Const THIS_PROC As String = "OutputBoundColumns"
-        Dim sAns As String = ""
+        Dim sMessage As String = ""
         Dim items As Microsoft.VisualBasic.Collection
         Dim l As Integer
         Dim oFont As clsFont
@@ -354,14 +354,14 @@ Module DatabaseObjectDefault
 
         Catch Ex As Exception
 
-            ShowError(Ex, sAns)
+            ShowError(Ex, sMessage)
 
         End Try
     End Sub
 
     Private Sub OutputBoundDataTypes(ByVal oDefault As Microsoft.SqlServer.Management.Smo.Default)
         Const THIS_PROC As String = "OutputBoundDataTypes"
-        Dim sAns As String = ""
+        Dim sMessage As String = ""
         Dim items As Microsoft.VisualBasic.Collection
         Dim l As Integer
         Dim oFont As clsFont
@@ -442,14 +442,14 @@ Module DatabaseObjectDefault
 
         Catch Ex As Exception
 
-            ShowError(Ex, sAns)
+            ShowError(Ex, sMessage)
 
         End Try
     End Sub
 
     Private Sub OutputScript(ByVal SQL As String)
         Const THIS_PROC As String = "OutputScript"
-        Dim sAns As String = ""
+        Dim sMessage As String = ""
 
         Try
             g_objTrace.SetContext(COMPONENT_NAME, THIS_PROC, "")
@@ -469,7 +469,7 @@ Module DatabaseObjectDefault
 
         Catch Ex As Exception
 
-            ShowError(Ex, sAns)
+            ShowError(Ex, sMessage)
 
         End Try
     End Sub

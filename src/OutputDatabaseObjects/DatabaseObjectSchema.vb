@@ -50,7 +50,7 @@ Namespace OutputDatabaseObjects
 		End Sub
 		Private Sub OutputExtendedProperties(ByVal oSchema As Schema)
 
-			Dim S As String = ""
+			Dim sMessage As String = ""
 			Dim oExtendedProperty As ExtendedProperty
 			Dim Font As clsFont
 
@@ -89,13 +89,13 @@ Namespace OutputDatabaseObjects
 
 			Catch ex As Exception
 
-				ShowError(ex, S)
+				ShowError(ex, sMessage)
 
 			End Try
 		End Sub
 		Private Sub OutputOwnedObjects(ByVal oSchema As Schema)
 
-			Dim S As String = ""
+			Dim sMessage As String = ""
 			Dim Font As clsFont
 			Dim oUrn As Urn
 			Dim intLoop As Integer
@@ -164,13 +164,13 @@ Namespace OutputDatabaseObjects
 
 			Catch ex As Exception
 
-				ShowError(ex, S)
+				ShowError(ex, sMessage)
 
 			End Try
 		End Sub
 		Friend Sub OutputProperties(ByVal oSchema As Schema)
 
-			Dim S As String = ""
+			Dim sMessage As String = ""
 			Dim i As Integer
 			Dim Font As clsFont
 			Dim Grid As clsGrid
@@ -226,13 +226,13 @@ Namespace OutputDatabaseObjects
 
 			Catch ex As Exception
 
-				ShowError(ex, S)
+				ShowError(ex, sMessage)
 
 			End Try
 		End Sub
 		Friend Sub OutputSchema(ByVal oSchema As Schema, ByVal Node As TreeNode)
 
-			Dim S As String = ""
+			Dim sMessage As String = ""
 			Dim Font As clsFont
 			Dim objectOption As stObjectOption
 			Dim iChabi As Integer
@@ -309,13 +309,13 @@ Namespace OutputDatabaseObjects
 
 			Catch ex As Exception
 
-				ShowError(ex, S)
+				ShowError(ex, sMessage)
 
 			End Try
 		End Sub
 		Private Sub OutputScript(ByVal SQL As String)
 
-			Dim S As String = ""
+			Dim sMessage As String = ""
 
 			Try
 				g_objTrace.SetContext(COMPONENT_NAME, "OutputScript", "")
@@ -333,7 +333,7 @@ Namespace OutputDatabaseObjects
 
 			Catch ex As Exception
 
-				ShowError(ex, S)
+				ShowError(ex, sMessage)
 
 			End Try
 		End Sub
