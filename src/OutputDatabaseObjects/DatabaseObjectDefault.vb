@@ -173,10 +173,7 @@ Module DatabaseObjectDefault
     Friend Sub OutputDefault(ByVal oDefault As Microsoft.SqlServer.Management.Smo.Default, ByVal Node As System.Windows.Forms.TreeNode)
         Const THIS_PROC As String = "OutputDefault"
         Dim sMessage As String = ""
-        Dim oFont As clsFont
-        Dim oGrid As clsGrid
         Dim objOptions As stObjectOption
-        Dim l As ArrayList
         Dim lAnswer As Integer
         Dim sDescription As String
         Dim sScript() As String
@@ -184,9 +181,6 @@ Module DatabaseObjectDefault
         Try
             g_objTrace.SetContext(COMPONENT_NAME, THIS_PROC, "")
 
-            oGrid = New clsGrid
-            Dim g As New clsGrid
-            l = New ArrayList
             sDescription = ""
 
 
@@ -260,8 +254,6 @@ Module DatabaseObjectDefault
 
             DoEvents()
 
-            oGrid = Nothing
-            oFont = Nothing
 
             DisplayStatus("")
 
