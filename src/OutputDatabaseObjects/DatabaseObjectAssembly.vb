@@ -179,19 +179,12 @@ Namespace OutputDatabaseObjects
         Friend Sub OutputDatabaseAssembly(ByVal oAssembly As SqlAssembly, ByVal Node As System.Windows.Forms.TreeNode)
             Const ThisMethod As String = "OutputDatabaseAssembly"
             Dim strMessage As String = ""
-            Dim objFont As clsFont
-            Dim objGrid As clsGrid
-            Dim objList As clsGrid
             Dim ObjectOption As basMain.stObjectOption
-            Dim StoredProcedures As ArrayList
             Dim strText As String
             Dim Tag As Int32
             Try
                 basMain.g_objTrace.SetContext(COMPONENT_NAME, ThisMethod)
 
-                objGrid = New clsGrid
-                objList = New clsGrid
-                StoredProcedures = New ArrayList
                 strText = ""
 
                 If basMain.g_OperationCancelled Then Exit Sub
@@ -240,8 +233,6 @@ Namespace OutputDatabaseObjects
 
                 basMain.DoEvents()
 
-                objList = Nothing
-                objFont = Nothing
                 basOutputCommon.DisplayStatus("")
             Catch ex As Exception
                 ShowError(ex, strMessage)
