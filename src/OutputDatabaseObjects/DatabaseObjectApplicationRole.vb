@@ -70,11 +70,7 @@ Friend Module DatabaseObjectApplicationRole
 
         Const ThisMethod As String = "OutputApplicationRole"
         Dim sErrorText As String = ""
-        Dim oFont As clsFont
-        Dim oHeaderGrid As clsGrid
-        Dim oGrid As clsGrid
         Dim oObjectOption As stObjectOption
-        Dim oPropertyCollection As ArrayList
         Dim iRegistrationResult As Integer
         Dim sDescription As String
 
@@ -82,9 +78,6 @@ Friend Module DatabaseObjectApplicationRole
 
             ' Initialise Error Trapping
             g_objTrace.SetContext(COMPONENT_NAME, ThisMethod, "")
-            oHeaderGrid = New clsGrid
-            oGrid = New clsGrid
-            oPropertyCollection = New ArrayList
             sDescription = ""
 
             If g_OperationCancelled = True Then Exit Sub
@@ -153,8 +146,6 @@ Friend Module DatabaseObjectApplicationRole
             ' Lets the form repaint and handle a cancel request before the next object.
             DoEvents()
 
-            oGrid = Nothing
-            oFont = Nothing
 
             DisplayStatus("")
 

@@ -405,26 +405,9 @@ Module DatabaseObjectDatabase
 
             g_objTrace.SetContext(COMPONENT_NAME, PROCEDURE_NAME, "")
 
-            Dim oFont As clsFont
             Dim oGrid As clsGrid = New clsGrid
             Dim oGrid2 As clsGrid = New clsGrid
-            Dim oObject As Object
             Dim oOptions As stObjectOption
-            Dim oTable As DataTable
-            Dim sField As String
-            Dim sHTML As String
-            Dim sID As String
-            Dim sName As String
-            Dim sParameter As String
-            Dim sSQL As String
-            Dim sType As String
-            Dim sValue As String
-            Dim sViewName As String
-            Dim lRowIndex As Integer
-            Dim lColumnIndex As Integer
-            Dim lCounter As Integer
-            Dim aryList As New ArrayList
-            Dim oTemp As Object
             Dim lRegistration As Integer
             Dim sDescription As String = ""
 
@@ -486,7 +469,6 @@ Module DatabaseObjectDatabase
             OutputDatabasePermissions(oDatabase.EnumDatabasePermissions)
             OutputMirroringProperties(oDatabase)
             oGrid2 = Nothing
-            oFont = Nothing
             DisplayStatus("")
 
         Catch ex As Exception
@@ -1002,8 +984,6 @@ Module DatabaseObjectDatabase
 
             g_objTrace.SetContext(COMPONENT_NAME, PROCEDURE_NAME, "")
 
-            Dim l_lRowIndex As Integer
-            Dim lRowCount As Integer
             Dim oFont As clsFont
             Dim oGrid2 As clsGrid = New clsGrid
             Dim oGrid As clsGrid = New clsGrid
@@ -1070,8 +1050,6 @@ Module DatabaseObjectDatabase
 
             g_objTrace.SetContext(COMPONENT_NAME, PROCEDURE_NAME, "")
 
-            Dim l_lRowIndex As Integer
-            Dim lRowCount As Integer
             Dim oFont As clsFont
             Dim oGrid2 As clsGrid = New clsGrid
             Dim oGrid As clsGrid = New clsGrid
@@ -1154,8 +1132,6 @@ Module DatabaseObjectDatabase
 
             g_objTrace.SetContext(COMPONENT_NAME, PROCEDURE_NAME, "")
 
-            Dim l_lRowIndex As Integer
-            Dim lRowCount As Integer
             Dim oFont As clsFont
             Dim oGrid2 As clsGrid = New clsGrid
             Dim oGrid As clsGrid = New clsGrid

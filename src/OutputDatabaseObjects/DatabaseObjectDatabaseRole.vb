@@ -92,7 +92,6 @@ Namespace OutputDatabaseObjects
             Dim lStat As Integer
             Dim oObjectOptions As stObjectOption
 
-            Dim ProtectedProperties As ArrayList
 
             Dim strData As String
 
@@ -103,7 +102,6 @@ Namespace OutputDatabaseObjects
                 GRID_HEADING = New clsGrid
                 GRID_DETAIL = New clsGrid
 
-                ProtectedProperties = New ArrayList
 
                 strData = ""
 
@@ -477,8 +475,6 @@ Namespace OutputDatabaseObjects
                 g_objTrace.SetContext(COMPONENT_NAME, PROCEDURE_NAME)
 
                 Dim GRID_DETAIL As New clsGrid
-                Dim strWarnings As String = ""
-                Dim strErrors As String = ""
 
                 If g_OperationCancelled Then
                     Return

@@ -111,7 +111,6 @@ Module DatabaseObjectDefault
             g_objTrace.SetContext(COMPONENT_NAME, THIS_PROC, "")
 
             Dim oFont As clsFont
-            Dim lngIndex As Long
             Dim objOptions As stObjectOption
             Dim oGrid As New clsGrid
             Dim propertyList As New SortedList
@@ -272,20 +271,16 @@ Module DatabaseObjectDefault
         Dim l As Integer
         Dim oFont As clsFont
         Dim oColumn As Column
-        Dim oGrid1 As clsGrid
         Dim oGrid2 As clsGrid
         Dim objOptions As stObjectOption
         Dim objCol As SqlSmoObject()
         Dim obj As SqlSmoObject
-        Dim sName As String
 
         Try
             g_objTrace.SetContext(COMPONENT_NAME, THIS_PROC, "")
 
-            oGrid1 = New clsGrid
             oGrid2 = New clsGrid
             items = New Microsoft.VisualBasic.Collection
-            sName = ""
 
             If g_OperationCancelled Then Exit Sub
 
@@ -357,21 +352,17 @@ Module DatabaseObjectDefault
         Dim items As Microsoft.VisualBasic.Collection
         Dim l As Integer
         Dim oFont As clsFont
-        Dim oGrid1 As clsGrid
         Dim oGrid2 As clsGrid
         Dim objOptions As stObjectOption
         Dim objCol As SqlSmoObject()
         Dim udt As UserDefinedDataType
         Dim obj As SqlSmoObject
-        Dim sName As String
 
         Try
             g_objTrace.SetContext(COMPONENT_NAME, THIS_PROC, "")
 
-            oGrid1 = New clsGrid
             oGrid2 = New clsGrid
             items = New Microsoft.VisualBasic.Collection
-            sName = ""
 
             If g_OperationCancelled Then Exit Sub
 
@@ -446,9 +437,6 @@ Module DatabaseObjectDefault
         Try
             g_objTrace.SetContext(COMPONENT_NAME, THIS_PROC, "")
 
-            Dim oGrid As New clsGrid
-            Dim sLeadingSpaces As String = ""
-            Dim sTest As String = ""
 
             If g_OperationCancelled Then Exit Sub
 

@@ -69,7 +69,6 @@ Module DatabaseObjectFunction
         Dim oFont As clsFont
         Dim oEP As Microsoft.SqlServer.Management.Smo.ExtendedProperty
         Dim oEPGrid As clsGrid
-        Dim oGrid As clsGrid
 
         Try
             g_objTrace.SetContext(COMPONENT_NAME, cProcedure, "")
@@ -203,11 +202,7 @@ Module DatabaseObjectFunction
        Const cProcedure As String ="OutputFunction"
         Dim strTemp As String =""
 
-        Dim oFont As clsFont
-        Dim oGrid As clsGrid
-        Dim oGridDefn As clsGrid
         Dim oOption As stObjectOption
-        Dim aryLines As New ArrayList
         Dim intReturn As Integer
         Dim strHeading As String = ""
         Dim strTextBlocks() As String
@@ -215,8 +210,6 @@ Module DatabaseObjectFunction
         Try
             g_objTrace.SetContext(COMPONENT_NAME, cProcedure, "")
 
-            oGrid = New clsGrid
-            oGridDefn = New clsGrid
 
             'Output details of a Function
 
@@ -303,8 +296,6 @@ Module DatabaseObjectFunction
             'Yield to the message pump, in case the 'Cancel' button is pressed
             DoEvents()
 
-            oGridDefn = Nothing
-            oFont = Nothing
 
             DisplayStatus("")
 
@@ -325,12 +316,8 @@ Module DatabaseObjectFunction
 
         Dim oFont As clsFont
         Dim oGrid As clsGrid
-        Dim oPropertyList As New SortedList
-        Dim strData As String
         Dim Parameter As Microsoft.SqlServer.Management.Smo.Parameter
 
-        Dim oOption As stObjectOption
-        Dim strPrefix As String = ""
         Dim strDefv As String
         Dim strFields() As String
         Dim strType As String
@@ -419,8 +406,6 @@ Module DatabaseObjectFunction
             g_objTrace.SetContext(COMPONENT_NAME, cProcedure, "")
 
             Dim oGridDefn = New clsGrid
-            Dim strLastCellContent As String = ""
-            Dim strLastRowContent As String = ""
 
             'Output the SQL for this item
             If g_OperationCancelled Then Exit Sub

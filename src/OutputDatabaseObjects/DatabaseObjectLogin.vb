@@ -75,7 +75,6 @@ Friend Module DatabaseObjectLogin
             Dim oProperty As Smo.Property
             Dim htProperties As SortedList
             Dim sPropertyValue As String
-            Dim iRows As Integer
 
             g_objTrace.SetContext(COMPONENT_NAME, "OutputProperties", "")
 
@@ -235,9 +234,6 @@ Friend Module DatabaseObjectLogin
 
             g_objTrace.SetContext(COMPONENT_NAME, "OutputScript", "")
 
-            Dim vsGrid As New clsGrid
-            Dim sServerVersion As String = ""
-            Dim sDatabaseCompatibility As String = ""
 
 
             If g_OperationCancelled = True Then
@@ -266,30 +262,17 @@ Friend Module DatabaseObjectLogin
 
             g_objTrace.SetContext(COMPONENT_NAME, "OutputLogin", "")
 
-            Dim vsGrid As New clsGrid
-            Dim vsText As New clsGrid
-            Dim l As Integer
 
-            Dim oFont As clsFont
             Dim oOptions As stObjectOption
 
-            Dim oDt As DataTable
             Dim oDR() As DataRow
-            Dim iParent As Integer
-            Dim sSQl As String
-            Dim Active As New ArrayList
-            Dim o As Smo.Database
             Dim sFileDir() As String
             Dim Roles() As String
-            Dim y As String
 
             Dim lChabi As Integer
 
             sFileDir = Nothing
             Dim cond As Boolean = False
-            Dim fixLen As Byte()
-            Dim sTrimVal As String = ""
-            Dim nL As Integer
             Dim sMainHeading As String = ""
             If g_OperationCancelled = True Then
                 Return
@@ -348,8 +331,6 @@ Friend Module DatabaseObjectLogin
 
             DoEvents()
 
-            vsText = Nothing
-            oFont = Nothing
 
             DisplayStatus("")
 

@@ -55,7 +55,6 @@ Namespace OutputDatabaseObjects
             Dim oExtendedProperty As ExtendedProperty
             Dim oGrid As clsGrid
 
-            Dim blnAnyExtendedProperties As Boolean
 
             Try
 
@@ -120,7 +119,6 @@ Namespace OutputDatabaseObjects
             Const ThisMethod As String = "OutputProperties"
 
             Dim iLoop As Integer
-            Dim oFont As clsFont
             Dim oGrid As clsGrid
             Dim objectOptions As stObjectOption
             Dim oProperty As [Property]
@@ -202,22 +200,12 @@ Namespace OutputDatabaseObjects
 
             Const ThisMethod As String = "OutputRules"
 
-            Dim oFont As clsFont
-            Dim oGrid As clsGrid
-            Dim oDependencyGrid As clsGrid
             Dim objectOptions As stObjectOption
-            Dim oProperties As ArrayList
-            Dim RefID As Integer
-            Dim sTitle As String
             Dim sName As String
-            Dim sValue As String
             Dim intReturnValue As Integer
 
             Try
                 g_objTrace.SetContext(COMPONENT_NAME, ThisMethod, "")
-                oGrid = New clsGrid
-                oDependencyGrid = New clsGrid
-                oProperties = New ArrayList
                 sName = ""
 
                 If g_OperationCancelled Then
@@ -291,8 +279,6 @@ Namespace OutputDatabaseObjects
                 ' Clearing the ByVal parameter only drops this local reference; the caller's Rule
                 ' is untouched.
                 oRule = Nothing
-                oDependencyGrid = Nothing
-                oFont = Nothing
 
                 DisplayStatus("")
 
@@ -313,9 +299,6 @@ Namespace OutputDatabaseObjects
 
                 g_objTrace.SetContext(COMPONENT_NAME, ThisMethod, "")
 
-                Dim oGrid As New clsGrid
-                Dim sSchema As String = ""
-                Dim sName As String = ""
 
                 If g_OperationCancelled Then
                     Exit Sub

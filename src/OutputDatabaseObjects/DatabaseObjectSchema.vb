@@ -233,16 +233,12 @@ Namespace OutputDatabaseObjects
 		Friend Sub OutputSchema(ByVal oSchema As Schema, ByVal Node As TreeNode)
 
 			Dim sMessage As String = ""
-			Dim Font As clsFont
 			Dim objectOption As stObjectOption
 			Dim iChabi As Integer
 
 			Try
 				g_objTrace.SetContext(COMPONENT_NAME, "OutputSchema", "")
 
-				Dim Grid As New clsGrid
-				Dim oGrid As New clsGrid
-				Dim SortedList As New ArrayList
 				Dim Header As String = ""
 
 				If g_OperationCancelled Then Exit Try
@@ -302,8 +298,6 @@ Namespace OutputDatabaseObjects
 				End If
 
 				DoEvents()
-				oGrid = Nothing
-				Font = Nothing
 
 				DisplayStatus("")
 
@@ -320,9 +314,6 @@ Namespace OutputDatabaseObjects
 			Try
 				g_objTrace.SetContext(COMPONENT_NAME, "OutputScript", "")
 
-				Dim Grid As New clsGrid
-				Dim Prefix As String = ""
-				Dim Suffix As String = ""
 
 				If g_OperationCancelled Then Exit Try
 

@@ -568,11 +568,9 @@ Friend Module DatabaseObjectServer
 
         Dim szErrorText As String = ""
         Dim oFont As clsFont
-        Dim oGrid As New clsGrid
 
         Dim oOptions As stObjectOption
         Dim oDataRow As DataRow
-        Dim oSortedList As New SortedList
         Dim oDataTable As DataTable
         Dim oDataColumn As DataColumn
 
@@ -629,11 +627,9 @@ Friend Module DatabaseObjectServer
         Const ME_NAME As String = "OutputServer"
 
         Dim szErrorText As String = ""
-        Dim oFont As clsFont
         Dim oGrid As New clsGrid, oGrid2 As New clsGrid
         Dim oOptions As stObjectOption
 
-        Dim oServerPermissions As New ArrayList
         Dim nRC As Integer, mainHeading As String
 
         Try
@@ -725,7 +721,6 @@ Friend Module DatabaseObjectServer
             '   Destroy grid objects
             '
             oGrid2 = Nothing
-            oFont = Nothing
             '
             '   Update the status
             '

@@ -71,11 +71,9 @@ Module DatabaseObjectServerRole
     '===========================================================================
     Friend Sub OutputServerRole(ByVal oServerRole As Microsoft.SqlServer.Management.Smo.ServerRole, ByVal Node As TreeNode)
         Const THIS_SUB As String = "OutputServerRole"
-        Dim mvarCurrentFont As clsFont
         Dim oTableLayout As clsGrid
         Dim oGrid As clsGrid
         Dim oDetails As stObjectOption
-        Dim alObjects As ArrayList
         Dim lChabiWalaRetValue As Integer
         Dim sDescription As String
 
@@ -85,7 +83,6 @@ Module DatabaseObjectServerRole
 
             oTableLayout = New clsGrid()
             oGrid = New clsGrid()
-            alObjects = New ArrayList
             sDescription = ""
 
             If g_OperationCancelled Then Exit Sub
@@ -132,7 +129,6 @@ Module DatabaseObjectServerRole
             DoEvents()
 
             oGrid = Nothing
-            mvarCurrentFont = Nothing
 
             DisplayStatus("")
 

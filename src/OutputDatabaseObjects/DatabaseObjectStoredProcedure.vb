@@ -206,12 +206,8 @@ Module DatabaseObjectStoredProcedure
     '===========================================================================
     Friend Sub OutputStoredProcedure(ByVal oStoredProcedure As Microsoft.SqlServer.Management.Smo.StoredProcedure, ByVal Node As TreeNode)
         Const THIS_SUB As String = "OutputStoredProcedures"
-        Dim mvarCurrentFont As clsFont
-        Dim oTableLayout As clsGrid
-        Dim oGrid As clsGrid
         Dim oDetails As stObjectOption
 
-        Dim alObjects As ArrayList
         Dim lChabiWalaRetValue As Integer
         Dim sDescription As String
 
@@ -219,9 +215,6 @@ Module DatabaseObjectStoredProcedure
 
 
             g_objTrace.SetContext(COMPONENT_NAME, THIS_SUB)
-            oTableLayout = New clsGrid
-            oGrid = New clsGrid
-            alObjects = New ArrayList
             sDescription = ""
             If g_OperationCancelled Then Exit Sub
             ' The registration check runs again for every procedure, so a changed user name or
@@ -281,8 +274,6 @@ Module DatabaseObjectStoredProcedure
             DoEvents()
 
             oStoredProcedure = Nothing
-            oGrid = Nothing
-            mvarCurrentFont = Nothing
 
             DisplayStatus("")
 
@@ -302,19 +293,14 @@ Module DatabaseObjectStoredProcedure
     Private Sub OutputScript(ByVal SQL As String)
         Const THIS_SUB As String = "OutputScript"
 
-        Dim sIn As String
-        Dim sOut As String
 
         Try
 
 
             g_objTrace.SetContext(COMPONENT_NAME, THIS_SUB)
 
-            Dim oGrid As New clsGrid
 
 
-            sIn = ""
-            sOut = ""
 
             If g_OperationCancelled Then Exit Sub
             OutputHeading(0, getControlMessageText("OutputLayout", "Script"))

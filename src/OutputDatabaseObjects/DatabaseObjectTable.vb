@@ -628,7 +628,6 @@ Friend Module DatabaseObjectTable
 
             g_objTrace.SetContext(COMPONENT_NAME, "OutputTable")
 
-            Dim g_objTableGrid As clsGrid
             Dim g_ColumnGrid As clsGrid
             Dim objExtendedPropertyGrid As clsGrid
             Dim MyColumnCollection As ArrayList
@@ -639,7 +638,6 @@ Friend Module DatabaseObjectTable
             Dim oDataSet As DataSet
             Dim oDataTable As DataTable
 
-            g_objTableGrid = New clsGrid
             g_ColumnGrid = New clsGrid
             objExtendedPropertyGrid = New clsGrid
 
@@ -961,7 +959,6 @@ Friend Module DatabaseObjectTable
         Dim oProperty As [Property]
         Dim g_objTableGrid As clsGrid
         Dim pstrProperties As String
-        Dim strLookupValue As String
 
         Dim oTrigger As Trigger
         Try
@@ -970,7 +967,6 @@ Friend Module DatabaseObjectTable
 
             g_objTableGrid = New clsGrid
             pstrProperties = ""
-            strLookupValue = ""
             If g_OperationCancelled Then
                 Exit Try
             End If

@@ -226,7 +226,6 @@ Friend Module DatabaseObjectTrigger
         Const ThisMethod As String = "OutputTrigger"
         Dim ErrorText As String = ""
 
-        Dim CurrentFont As clsFont
         Dim iChabi As Integer
         Dim oObjectOptions As stObjectOption
 
@@ -234,9 +233,6 @@ Friend Module DatabaseObjectTrigger
         Try
             'Set the error handling Context
             g_objTrace.SetContext(COMPONENT_NAME, ThisMethod, "")
-            Dim oGrid As New clsGrid
-            Dim oMainGrid As New clsGrid
-            Dim arrayList As New ArrayList
             Dim sDescription As String = ""
 
             'Check the operation has not been cancelled by the user
@@ -318,8 +314,6 @@ Friend Module DatabaseObjectTrigger
             'Allow other processed to execute
             DoEvents()
 
-            oMainGrid = Nothing
-            CurrentFont = Nothing
             DisplayStatus("")
 
         Catch Ex As Exception
@@ -337,10 +331,7 @@ Friend Module DatabaseObjectTrigger
         Try
             g_objTrace.SetContext(COMPONENT_NAME, ThisMethod, "")
 
-            Dim oGrid As New clsGrid
 
-            Dim oldText As String = ""
-            Dim newText As String = ""
 
             'Check the operation has not been cancelled by the user
             If g_OperationCancelled Then

@@ -253,13 +253,9 @@ Module DatabaseObjectUser
 		Try
 			g_objTrace.SetContext(COMPONENT_NAME, ThisProc, "")
 
-			Dim objGrid As New clsGrid
 
-			Dim objFont As clsFont
 			Dim objOption As stObjectOption
-			Dim arrString As New ArrayList
 
-			Dim objResultGrid As New clsGrid
 			Dim ProductLevel As Integer
 			Dim sDescription As String = ""
 
@@ -317,8 +313,6 @@ Module DatabaseObjectUser
             End If
 
             Call DoEvents()
-            objResultGrid = Nothing
-			objFont = Nothing
 			
 			DisplayStatus("")
 

@@ -150,14 +150,7 @@ Friend Module DatabaseObjectUserDefinedDataType
         Dim Command As String = ""
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "OutputUserDefinedDataType")
-            Dim oNewFont As clsFont
-            Dim oGrid As New clsGrid
-            Dim oGridBoundColumns As New clsGrid
-            Dim oExtendedProperty As ExtendedProperty
-            Dim oExtendedPropertyNames As New ArrayList
             Dim sProperty As String = ""
-            Dim lCurrentPage As Integer
-            Dim lBottom As Integer
             Dim Result As Integer
             If g_OperationCancelled Then Exit Sub
             ' The registration flag is recomputed for every type printed. Product codes 7000, 7001
@@ -207,8 +200,6 @@ Friend Module DatabaseObjectUserDefinedDataType
                 OutputPermissions(oType.EnumObjectPermissions())
             End If
             DoEvents()
-            oGridBoundColumns = Nothing
-            oNewFont = Nothing
             DisplayStatus()
         Catch ex As Exception
             ShowError(ex, Command)
@@ -224,11 +215,9 @@ Friend Module DatabaseObjectUserDefinedDataType
             Dim oNewFont As clsFont
             Dim oBoundColumn As Column
             Dim iLoop As Integer
-            Dim oGrid As New clsGrid
             Dim oGridBoundColumns As New clsGrid
             Dim oBoundColumns As New Collection
             Dim oItem As SqlSmoObject
-            Dim sProperty As String = ""
             If g_OperationCancelled Then Exit Sub
             g_CurrentPrintingMode = enPrinting.PRINTING_OBJECT_DETAILS
             Dim stOptions As stObjectOption = g_objOptions.ObjectOptions(TypeName(oType))
@@ -293,9 +282,6 @@ Friend Module DatabaseObjectUserDefinedDataType
         Dim Command As String = ""
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "OutputScript")
-            Dim oGrid As New clsGrid
-            Dim sOutput As String = ""
-            Dim sTag As String = ""
 
             If g_OperationCancelled Then Exit Sub
             OutputHeading(enFONTS.FONT_HEADING, getControlMessageText("OutputLayout", "Script"))

@@ -235,7 +235,6 @@ Namespace OutputDatabaseObjects
       '---------------------------------------------------------------
       Const THIS_PROC As String = "OutputView"
       Dim sMessage As String = ""
-      Dim sBody As String = ""
       Dim oRow() As DataRow
       Dim Row As DataRow
       Dim dsInfo As DataSet
@@ -247,11 +246,8 @@ Namespace OutputDatabaseObjects
       Dim Grid As New clsGrid
       Dim oObjectOption As stObjectOption
       Dim oSortedFieldsCollection As New ArrayList
-      Dim lIndex As Integer
-      Dim oActiveGrid As clsGrid
       Dim sTopicComment As String = ""
       Dim sExtendedProperties As String = ""
-      Dim GridExtendedProperties As New clsGrid
       Dim lCount As Integer
 
       Try
@@ -494,9 +490,6 @@ Namespace OutputDatabaseObjects
 
       Try
         g_objTrace.SetContext(COMPONENT_NAME, THIS_PROC, "")
-        Dim Grid As New clsGrid
-        Dim SourceType As String = ""
-        Dim sTopicComment As String = ""
         If g_OperationCancelled Then
           Exit Sub
         End If
@@ -517,7 +510,6 @@ Namespace OutputDatabaseObjects
       Dim oProperty As [Property]
       Dim GridTrigger As New clsGrid
       Dim sTopicComment As String = ""
-      Dim sExtendedProperties As String = ""
 
       Try
         g_objTrace.SetContext(COMPONENT_NAME, THIS_PROC, "")
