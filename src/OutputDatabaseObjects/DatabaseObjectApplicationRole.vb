@@ -70,22 +70,15 @@ Friend Module DatabaseObjectApplicationRole
 
         Const ThisMethod As String = "OutputApplicationRole"
         Dim sErrorText As String = ""
-        Dim oFont As clsFont
-        Dim oHeaderGrid As clsGrid
-        Dim oGrid As clsGrid
         Dim oObjectOption As stObjectOption
-        Dim oPropertyCollection As ArrayList
         Dim iRegistrationResult As Integer
-        Dim sPre2008Heading As String
+        Dim sDescription As String
 
         Try
 
             ' Initialise Error Trapping
             g_objTrace.SetContext(COMPONENT_NAME, ThisMethod, "")
-            oHeaderGrid = New clsGrid
-            oGrid = New clsGrid
-            oPropertyCollection = New ArrayList
-            sPre2008Heading = ""
+            sDescription = ""
 
             If g_OperationCancelled = True Then Exit Sub
 
@@ -117,7 +110,7 @@ Friend Module DatabaseObjectApplicationRole
 			End If
 
             ' Output Heading
-            basOutputCommon.OutputMainHeading(oRole, True, (TextAlignSettings.taJustBottom), sPre2008Heading)
+            basOutputCommon.OutputMainHeading(oRole, True, TextAlignSettings.taJustBottom, sDescription)
             DisplayStatus(getCommonMessageText("Processing", oRole.Name))
 
             ' Output the properties
@@ -153,8 +146,6 @@ Friend Module DatabaseObjectApplicationRole
             ' Lets the form repaint and handle a cancel request before the next object.
             DoEvents()
 
-            oGrid = Nothing
-            oFont = Nothing
 
             DisplayStatus("")
 

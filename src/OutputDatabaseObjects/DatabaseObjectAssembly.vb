@@ -85,7 +85,7 @@ Namespace OutputDatabaseObjects
                 ' Checked before the heading so a cancelled run leaves no empty section.
                 If basMain.g_OperationCancelled Then Exit Sub
                 If oAssembly.ExtendedProperties.Count > 0 Then
-                    basOutputCommon.OutputHeading(0, CType(basMain.getControlMessageText("OutputLayout", "ExtendedProperties"), String))
+                    basOutputCommon.OutputHeading(0, basMain.getControlMessageText("OutputLayout", "ExtendedProperties"))
                     With objGrid
                         .Initialise(basMain.g_vsPrinter)
                         .ColumnSeparator = vbTab
@@ -93,8 +93,8 @@ Namespace OutputDatabaseObjects
                         .TableBorder = TableBorder
                         objFont = basMain.g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                         SetFont(objFont.Name, objFont.Size, objFont.Foreground, False, objFont.Italic, False)
-                        .SetFormatUsingString(True, CType(basMain.getControlMessageText("OutputLayout", "PropertyValueColumnFormat"), String))
-                        Call .SetHeaderUsingString(CType(basMain.getControlMessageText("OutputLayout", "PropertyValueColumnHeading"), String))
+                        .SetFormatUsingString(True, basMain.getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
+                        Call .SetHeaderUsingString(basMain.getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                         .OutputHeader(8)
                         ' Each extended property becomes one row: name in the first column, value
                         ' in the second.
@@ -136,7 +136,7 @@ Namespace OutputDatabaseObjects
 
                 If basMain.g_OperationCancelled Then Exit Sub
 
-                basOutputCommon.OutputHeading(0, CType(basMain.getControlMessageText("OutputLayout", "Properties"), String))
+                basOutputCommon.OutputHeading(0, basMain.getControlMessageText("OutputLayout", "Properties"))
                 ObjectOption = basMain.g_objOptions.ObjectOptions(TypeName(oAssembly))
                 With Grid
                     .Initialise(basMain.g_vsPrinter)
@@ -145,8 +145,8 @@ Namespace OutputDatabaseObjects
                     .TableBorder = TableBorder
                     objFont = basMain.g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                     SetFont(objFont.Name, objFont.Size, objFont.Foreground, False, objFont.Italic, False)
-                    .SetFormatUsingString(True, CType(basMain.getControlMessageText("OutputLayout", "PropertyValueColumnFormat"), String))
-                    Call .SetHeaderUsingString(CType(basMain.getControlMessageText("OutputLayout", "PropertyValueColumnHeading"), String))
+                    .SetFormatUsingString(True, basMain.getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
+                    Call .SetHeaderUsingString(basMain.getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                     .OutputHeader(8)
                     ' The SortedList keys on property name, so rows print in name order, not in
                     ' SMO order. A repeated name would make Add throw, which the Catch reports.
@@ -158,7 +158,7 @@ Namespace OutputDatabaseObjects
                     For Count = 0 To Properties.Count - 1
                         Property1 = CType(Properties.GetByIndex(Count), Microsoft.SqlServer.Management.Smo.Property)
                         strPermission = CType(Property1.Value, String)
-                        Call .AddColumns(toReadable(Property1.Name), CType(Property1.Value, Object))
+                        Call .AddColumns(toReadable(Property1.Name), Property1.Value)
                         ' Cancelling here exits before OutputBody, so rows already added are never
                         ' printed.
                         If basMain.g_OperationCancelled Then Exit Sub
@@ -179,19 +179,12 @@ Namespace OutputDatabaseObjects
         Friend Sub OutputDatabaseAssembly(ByVal oAssembly As SqlAssembly, ByVal Node As System.Windows.Forms.TreeNode)
             Const ThisMethod As String = "OutputDatabaseAssembly"
             Dim strMessage As String = ""
-            Dim objFont As clsFont
-            Dim objGrid As clsGrid
-            Dim objList As clsGrid
             Dim ObjectOption As basMain.stObjectOption
-            Dim StoredProcedures As ArrayList
             Dim strText As String
             Dim Tag As Int32
             Try
                 basMain.g_objTrace.SetContext(COMPONENT_NAME, ThisMethod)
 
-                objGrid = New clsGrid
-                objList = New clsGrid
-                StoredProcedures = New ArrayList
                 strText = ""
 
                 If basMain.g_OperationCancelled Then Exit Sub
@@ -218,7 +211,7 @@ Namespace OutputDatabaseObjects
                 End If
 
 
-                basOutputCommon.OutputMainHeading(oAssembly, True, CType(7, VSPrinter7Lib.TextAlignSettings), strText)
+                basOutputCommon.OutputMainHeading(oAssembly, True, VSPrinter7Lib.TextAlignSettings.taJustMiddle, strText)
                 basOutputCommon.DisplayStatus(basMain.getCommonMessageText("Processing", oAssembly.Name))
                 If ObjectOption.isRequired(basMain.enDetailLevel.dlPrintProperties) Then OutputProperties(oAssembly)
 
@@ -235,13 +228,11 @@ Namespace OutputDatabaseObjects
 
                 If ObjectOption.isRequired(basMain.enDetailLevel.dlPrintPermissions) And basMain.g_OperationCancelled = False Then basOutputCommon.OutputPermissions(oAssembly.EnumObjectPermissions())
 
-                If ObjectOption.isRequired(basMain.enDetailLevel.dlPrintDependencies) And basMain.g_OperationCancelled = False Then basOutputCommon.OutputDependencies(CType(oAssembly, SqlAssembly))
+                If ObjectOption.isRequired(basMain.enDetailLevel.dlPrintDependencies) And basMain.g_OperationCancelled = False Then basOutputCommon.OutputDependencies(oAssembly)
 
 
                 basMain.DoEvents()
 
-                objList = Nothing
-                objFont = Nothing
                 basOutputCommon.DisplayStatus("")
             Catch ex As Exception
                 ShowError(ex, strMessage)

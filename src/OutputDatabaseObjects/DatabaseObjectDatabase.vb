@@ -93,8 +93,8 @@ Module DatabaseObjectDatabase
 
             With oGrid
                 .Initialise(g_vsPrinter)
-                .ColumnSeparator = Chr(9)
-                .RowSeparator = Chr(13)
+                .ColumnSeparator = vbTab
+                .RowSeparator = vbCr
                 .TableBorder = TableBorder
 
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
@@ -202,8 +202,8 @@ Module DatabaseObjectDatabase
 
             With oGrid
                 .Initialise(g_vsPrinter)
-                .ColumnSeparator = Chr(9)
-                .RowSeparator = Chr(13)
+                .ColumnSeparator = vbTab
+                .RowSeparator = vbCr
                 .TableBorder = TableBorder
 
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
@@ -331,8 +331,8 @@ Module DatabaseObjectDatabase
 
             With oGrid
                 .Initialise(g_vsPrinter)
-                .ColumnSeparator = Chr(9)
-                .RowSeparator = Chr(13)
+                .ColumnSeparator = vbTab
+                .RowSeparator = vbCr
                 .TableBorder = TableBorder
 
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
@@ -405,29 +405,11 @@ Module DatabaseObjectDatabase
 
             g_objTrace.SetContext(COMPONENT_NAME, PROCEDURE_NAME, "")
 
-            Dim oFont As clsFont
             Dim oGrid As clsGrid = New clsGrid
             Dim oGrid2 As clsGrid = New clsGrid
-            Dim oObject As Object
             Dim oOptions As stObjectOption
-            Dim oTable As DataTable
-            Dim sDescription As String
-            Dim sField As String
-            Dim sHTML As String
-            Dim sID As String
-            Dim sName As String
-            Dim sParameter As String
-            Dim sSQL As String
-            Dim sType As String
-            Dim sValue As String
-            Dim sViewName As String
-            Dim lRowIndex As Integer
-            Dim lColumnIndex As Integer
-            Dim lCounter As Integer
-            Dim aryList As New ArrayList
-            Dim oTemp As Object
             Dim lRegistration As Integer
-            Dim slanguage As String = ""
+            Dim sDescription As String = ""
 
             If g_OperationCancelled Then Exit Sub
 
@@ -464,7 +446,7 @@ Module DatabaseObjectDatabase
             End If
 
 
-            OutputMainHeading(oDatabase, True, TextAlignSettings.taJustBottom, slanguage)
+            OutputMainHeading(oDatabase, True, TextAlignSettings.taJustBottom, sDescription)
 
             DisplayStatus(getCommonMessageText("Processing", oDatabase.Name))
 
@@ -487,7 +469,6 @@ Module DatabaseObjectDatabase
             OutputDatabasePermissions(oDatabase.EnumDatabasePermissions)
             OutputMirroringProperties(oDatabase)
             oGrid2 = Nothing
-            oFont = Nothing
             DisplayStatus("")
 
         Catch ex As Exception
@@ -832,8 +813,8 @@ Module DatabaseObjectDatabase
                     ' The same oGrid serves every grantee, and each pass starts again with
                     ' Initialise before its header is written.
                     .Initialise(g_vsPrinter)
-                    .ColumnSeparator = Chr(9)
-                    .RowSeparator = Chr(13)
+                    .ColumnSeparator = vbTab
+                    .RowSeparator = vbCr
                     .TableBorder = TableBorder
 
                     oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
@@ -898,8 +879,8 @@ Module DatabaseObjectDatabase
 
             With oGrid
                 .Initialise(g_vsPrinter)
-                .ColumnSeparator = Chr(9)
-                .RowSeparator = Chr(13)
+                .ColumnSeparator = vbTab
+                .RowSeparator = vbCr
                 .TableBorder = TableBorder
 
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
@@ -1003,8 +984,6 @@ Module DatabaseObjectDatabase
 
             g_objTrace.SetContext(COMPONENT_NAME, PROCEDURE_NAME, "")
 
-            Dim l_lRowIndex As Integer
-            Dim lRowCount As Integer
             Dim oFont As clsFont
             Dim oGrid2 As clsGrid = New clsGrid
             Dim oGrid As clsGrid = New clsGrid
@@ -1023,8 +1002,8 @@ Module DatabaseObjectDatabase
 
             With oGrid
                 .Initialise(g_vsPrinter)
-                .ColumnSeparator = Chr(9)
-                .RowSeparator = Chr(13)
+                .ColumnSeparator = vbTab
+                .RowSeparator = vbCr
                 .TableBorder = TableBorder
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont( _
@@ -1071,8 +1050,6 @@ Module DatabaseObjectDatabase
 
             g_objTrace.SetContext(COMPONENT_NAME, PROCEDURE_NAME, "")
 
-            Dim l_lRowIndex As Integer
-            Dim lRowCount As Integer
             Dim oFont As clsFont
             Dim oGrid2 As clsGrid = New clsGrid
             Dim oGrid As clsGrid = New clsGrid
@@ -1093,8 +1070,8 @@ Module DatabaseObjectDatabase
 
             With oGrid
                 .Initialise(g_vsPrinter)
-                .ColumnSeparator = Chr(9)
-                .RowSeparator = Chr(13)
+                .ColumnSeparator = vbTab
+                .RowSeparator = vbCr
                 .TableBorder = TableBorder
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont( _
@@ -1155,8 +1132,6 @@ Module DatabaseObjectDatabase
 
             g_objTrace.SetContext(COMPONENT_NAME, PROCEDURE_NAME, "")
 
-            Dim l_lRowIndex As Integer
-            Dim lRowCount As Integer
             Dim oFont As clsFont
             Dim oGrid2 As clsGrid = New clsGrid
             Dim oGrid As clsGrid = New clsGrid
@@ -1175,8 +1150,8 @@ Module DatabaseObjectDatabase
 
             With oGrid
                 .Initialise(g_vsPrinter)
-                .ColumnSeparator = Chr(9)
-                .RowSeparator = Chr(13)
+                .ColumnSeparator = vbTab
+                .RowSeparator = vbCr
                 .TableBorder = TableBorder
                 oFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont( _

@@ -55,7 +55,7 @@ Module DatabaseObjectDefault
     Private Sub OutputExtendedProperties(ByVal oDefault As Microsoft.SqlServer.Management.Smo.Default)
         Const THIS_PROC As String = "OutputExtendedProperties"
         Dim ep As ExtendedProperty
-        Dim sAns As String = ""
+        Dim sMessage As String = ""
 
         Try
 
@@ -92,7 +92,7 @@ Module DatabaseObjectDefault
 
         Catch Ex As Exception
 
-            ShowError(Ex, sAns)
+            ShowError(Ex, sMessage)
 
         End Try
     End Sub
@@ -101,7 +101,7 @@ Module DatabaseObjectDefault
         Const THIS_PROC As String = "OutputProperties"
         Dim lPropertyCount As Integer
         Dim sValue As String
-        Dim sAns As String = ""
+        Dim sMessage As String = ""
         Dim p As Microsoft.SqlServer.Management.Smo.Property
 
         m_CurrentIndent = 1
@@ -111,7 +111,6 @@ Module DatabaseObjectDefault
             g_objTrace.SetContext(COMPONENT_NAME, THIS_PROC, "")
 
             Dim oFont As clsFont
-            Dim lngIndex As Long
             Dim objOptions As stObjectOption
             Dim oGrid As New clsGrid
             Dim propertyList As New SortedList
@@ -138,7 +137,7 @@ Module DatabaseObjectDefault
                 ' SortedList puts them in name order, and a duplicate name would throw and end the
                 ' section through the Catch.
                 For Each p In oDefault.Properties
-                    If CBool(objOptions.isPropertyToOutput(p.Name)) Then
+                    If objOptions.isPropertyToOutput(p.Name) Then
                         propertyList.Add(p.Name, p)
                     End If
                 Next
@@ -165,29 +164,23 @@ Module DatabaseObjectDefault
 
         Catch Ex As Exception
 
-            ShowError(Ex, sAns)
+            ShowError(Ex, sMessage)
 
         End Try
     End Sub
 
     Friend Sub OutputDefault(ByVal oDefault As Microsoft.SqlServer.Management.Smo.Default, ByVal Node As System.Windows.Forms.TreeNode)
         Const THIS_PROC As String = "OutputDefault"
-        Dim sAns As String = ""
-        Dim oFont As clsFont
-        Dim oGrid As clsGrid
+        Dim sMessage As String = ""
         Dim objOptions As stObjectOption
-        Dim l As ArrayList
         Dim lAnswer As Integer
-        Dim CopyrightWarning As String
+        Dim sDescription As String
         Dim sScript() As String
 
         Try
             g_objTrace.SetContext(COMPONENT_NAME, THIS_PROC, "")
 
-            oGrid = New clsGrid
-            Dim g As New clsGrid
-            l = New ArrayList
-            CopyrightWarning = ""
+            sDescription = ""
 
 
             If g_OperationCancelled Then Exit Sub
@@ -215,16 +208,16 @@ Module DatabaseObjectDefault
                 PrepareNewPage()
                 m_FirstTime = False
             Else
-                If CBool(objOptions.isRequired(enDetailLevel.dlPrintOnNewPage)) Then PrepareNewPage()
+                If objOptions.isRequired(enDetailLevel.dlPrintOnNewPage) Then PrepareNewPage()
             End If
 
             ' Output the base information about the default itself
             '#####################################################
-            OutputMainHeading(oDefault, True, TextAlignSettings.taRightMiddle, CopyrightWarning)
+            OutputMainHeading(oDefault, True, TextAlignSettings.taRightMiddle, sDescription)
 
             DisplayStatus(getCommonMessageText("Processing", oDefault.Name))
 
-            If CBool(objOptions.isRequired(enDetailLevel.dlPrintProperties)) Then
+            If objOptions.isRequired(enDetailLevel.dlPrintProperties) Then
                 OutputProperties(oDefault)
             End If
 
@@ -260,14 +253,12 @@ Module DatabaseObjectDefault
 
             DoEvents()
 
-            oGrid = Nothing
-            oFont = Nothing
 
             DisplayStatus("")
 
         Catch Ex As Exception
 
-            ShowError(Ex, sAns)
+            ShowError(Ex, sMessage)
 
         End Try
     End Sub
@@ -275,25 +266,21 @@ Module DatabaseObjectDefault
 
     Friend Sub OutputBoundColumns(ByVal oDefault As Microsoft.SqlServer.Management.Smo.Default)
         Const THIS_PROC As String = "OutputBoundColumns"
-        Dim sAns As String = ""
+        Dim sMessage As String = ""
         Dim items As Microsoft.VisualBasic.Collection
         Dim l As Integer
         Dim oFont As clsFont
         Dim oColumn As Column
-        Dim oGrid1 As clsGrid
         Dim oGrid2 As clsGrid
         Dim objOptions As stObjectOption
         Dim objCol As SqlSmoObject()
         Dim obj As SqlSmoObject
-        Dim sName As String
 
         Try
             g_objTrace.SetContext(COMPONENT_NAME, THIS_PROC, "")
 
-            oGrid1 = New clsGrid
             oGrid2 = New clsGrid
             items = New Microsoft.VisualBasic.Collection
-            sName = ""
 
             If g_OperationCancelled Then Exit Sub
 
@@ -354,32 +341,28 @@ Module DatabaseObjectDefault
 
         Catch Ex As Exception
 
-            ShowError(Ex, sAns)
+            ShowError(Ex, sMessage)
 
         End Try
     End Sub
 
     Private Sub OutputBoundDataTypes(ByVal oDefault As Microsoft.SqlServer.Management.Smo.Default)
         Const THIS_PROC As String = "OutputBoundDataTypes"
-        Dim sAns As String = ""
+        Dim sMessage As String = ""
         Dim items As Microsoft.VisualBasic.Collection
         Dim l As Integer
         Dim oFont As clsFont
-        Dim oGrid1 As clsGrid
         Dim oGrid2 As clsGrid
         Dim objOptions As stObjectOption
         Dim objCol As SqlSmoObject()
         Dim udt As UserDefinedDataType
         Dim obj As SqlSmoObject
-        Dim sName As String
 
         Try
             g_objTrace.SetContext(COMPONENT_NAME, THIS_PROC, "")
 
-            oGrid1 = New clsGrid
             oGrid2 = New clsGrid
             items = New Microsoft.VisualBasic.Collection
-            sName = ""
 
             If g_OperationCancelled Then Exit Sub
 
@@ -442,21 +425,18 @@ Module DatabaseObjectDefault
 
         Catch Ex As Exception
 
-            ShowError(Ex, sAns)
+            ShowError(Ex, sMessage)
 
         End Try
     End Sub
 
     Private Sub OutputScript(ByVal SQL As String)
         Const THIS_PROC As String = "OutputScript"
-        Dim sAns As String = ""
+        Dim sMessage As String = ""
 
         Try
             g_objTrace.SetContext(COMPONENT_NAME, THIS_PROC, "")
 
-            Dim oGrid As New clsGrid
-            Dim sLeadingSpaces As String = ""
-            Dim sTest As String = ""
 
             If g_OperationCancelled Then Exit Sub
 
@@ -469,7 +449,7 @@ Module DatabaseObjectDefault
 
         Catch Ex As Exception
 
-            ShowError(Ex, sAns)
+            ShowError(Ex, sMessage)
 
         End Try
     End Sub

@@ -14,7 +14,7 @@ Namespace OutputDatabaseObjects
 
 		Private Const COMPONENT_NAME As String = "DatabaseObjectSchema"
 		Private Const EOT As String = Chr(3)
-		Private Const TableBorder As VSPrinter7Lib.TableBorderSettings = CType(7, VSPrinter7Lib.TableBorderSettings)
+		Private Const TableBorder As VSPrinter7Lib.TableBorderSettings = VSPrinter7Lib.TableBorderSettings.tbAll
 
 		Private WithEvents oChabiWala As clsChabiWala
 
@@ -50,7 +50,7 @@ Namespace OutputDatabaseObjects
 		End Sub
 		Private Sub OutputExtendedProperties(ByVal oSchema As Schema)
 
-			Dim S As String = ""
+			Dim sMessage As String = ""
 			Dim oExtendedProperty As ExtendedProperty
 			Dim Font As clsFont
 
@@ -64,7 +64,7 @@ Namespace OutputDatabaseObjects
 				' OutputSchema also checks the count before calling here. This check keeps the
 				' method from printing an empty section when called directly.
 				If oSchema.ExtendedProperties.Count > 0 Then
-					OutputHeading(0, CStr(getControlMessageText("OutputLayout", "ExtendedProperties")))
+					OutputHeading(0, getControlMessageText("OutputLayout", "ExtendedProperties"))
 					With oGridFields
 						.Initialise(g_vsPrinter)
 
@@ -73,8 +73,8 @@ Namespace OutputDatabaseObjects
 						.TableBorder = TableBorder
 						Font = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
 						SetFont(Font.Name, Font.Size, Font.Foreground, False, Font.Italic, False)
-						.SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "PropertyValueColumnFormat")))
-						.SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "PropertyValueColumnHeading")))
+						.SetFormatUsingString(True, getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
+						.SetHeaderUsingString(getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
 						.OutputHeader(8)
 
 						For Each oExtendedProperty In oSchema.ExtendedProperties
@@ -89,13 +89,13 @@ Namespace OutputDatabaseObjects
 
 			Catch ex As Exception
 
-				ShowError(ex, S)
+				ShowError(ex, sMessage)
 
 			End Try
 		End Sub
 		Private Sub OutputOwnedObjects(ByVal oSchema As Schema)
 
-			Dim S As String = ""
+			Dim sMessage As String = ""
 			Dim Font As clsFont
 			Dim oUrn As Urn
 			Dim intLoop As Integer
@@ -108,7 +108,7 @@ Namespace OutputDatabaseObjects
 
 				If g_OperationCancelled Then Exit Try
 
-				OutputHeading(0, CStr(getControlMessageText("OutputLayout", "OwnedObjects")))
+				OutputHeading(0, getControlMessageText("OutputLayout", "OwnedObjects"))
 
 				Dim aryUrns() As Urn
 
@@ -135,8 +135,8 @@ Namespace OutputDatabaseObjects
 						.TableBorder = TableBorder
 						Font = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
 						SetFont(Font.Name, Font.Size, Font.Foreground, False, Font.Italic, False)
-						.SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "OwnedObjectsFormat")))
-						.SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "OwnedObjectsHeading")))
+						.SetFormatUsingString(True, getControlMessageText("OutputLayout", "OwnedObjectsFormat"))
+						.SetHeaderUsingString(getControlMessageText("OutputLayout", "OwnedObjectsHeading"))
 						.OutputHeader(8)
 
 						For intLoop = 0 To aryUrns.Length - 1
@@ -164,13 +164,13 @@ Namespace OutputDatabaseObjects
 
 			Catch ex As Exception
 
-				ShowError(ex, S)
+				ShowError(ex, sMessage)
 
 			End Try
 		End Sub
 		Friend Sub OutputProperties(ByVal oSchema As Schema)
 
-			Dim S As String = ""
+			Dim sMessage As String = ""
 			Dim i As Integer
 			Dim Font As clsFont
 			Dim Grid As clsGrid
@@ -186,7 +186,7 @@ Namespace OutputDatabaseObjects
 
 				If g_OperationCancelled Then Exit Try
 
-				OutputHeading(0, CStr(getControlMessageText("OutputLayout", "Properties")))
+				OutputHeading(0, getControlMessageText("OutputLayout", "Properties"))
 
 				' Output options are looked up by the SMO type name of the object.
 				oObjectOption = g_objOptions.ObjectOptions.Item(TypeName(oSchema))
@@ -198,8 +198,8 @@ Namespace OutputDatabaseObjects
 					.TableBorder = TableBorder
 					Font = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
 					SetFont(Font.Name, Font.Size, Font.Foreground, False, Font.Italic, False)
-					.SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "PropertyValueColumnFormat")))
-					.SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "PropertyValueColumnHeading")))
+					.SetFormatUsingString(True, getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
+					.SetHeaderUsingString(getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
 					.OutputHeader(8)
 
 					For Each oProperty In oSchema.Properties
@@ -226,23 +226,19 @@ Namespace OutputDatabaseObjects
 
 			Catch ex As Exception
 
-				ShowError(ex, S)
+				ShowError(ex, sMessage)
 
 			End Try
 		End Sub
 		Friend Sub OutputSchema(ByVal oSchema As Schema, ByVal Node As TreeNode)
 
-			Dim S As String = ""
-			Dim Font As clsFont
+			Dim sMessage As String = ""
 			Dim objectOption As stObjectOption
 			Dim iChabi As Integer
 
 			Try
 				g_objTrace.SetContext(COMPONENT_NAME, "OutputSchema", "")
 
-				Dim Grid As New clsGrid
-				Dim oGrid As New clsGrid
-				Dim SortedList As New ArrayList
 				Dim Header As String = ""
 
 				If g_OperationCancelled Then Exit Try
@@ -268,12 +264,12 @@ Namespace OutputDatabaseObjects
 					PrepareNewPage()
 					m_FirstTime = False
 				Else
-					If CBool(objectOption.isRequired(enDetailLevel.dlPrintOnNewPage)) Then
+					If objectOption.isRequired(enDetailLevel.dlPrintOnNewPage) Then
 						PrepareNewPage()
 					End If
 				End If
 
-				OutputMainHeading(oSchema, True, CType(7, VSPrinter7Lib.TextAlignSettings), Header)
+				OutputMainHeading(oSchema, True, VSPrinter7Lib.TextAlignSettings.taJustMiddle, Header)
 
 				DisplayStatus(getCommonMessageText("Processing", oSchema.Name))
 
@@ -287,7 +283,7 @@ Namespace OutputDatabaseObjects
 
 				' Unlike the other sections, this check does not test g_OperationCancelled;
 				' OutputProperties tests it itself.
-				If CBool(objectOption.isRequired(enDetailLevel.dlPrintProperties)) Then
+				If objectOption.isRequired(enDetailLevel.dlPrintProperties) Then
 					OutputProperties(oSchema)
 				End If
 				If oSchema.ExtendedProperties.Count > 0 Then
@@ -302,38 +298,33 @@ Namespace OutputDatabaseObjects
 				End If
 
 				DoEvents()
-				oGrid = Nothing
-				Font = Nothing
 
 				DisplayStatus("")
 
 			Catch ex As Exception
 
-				ShowError(ex, S)
+				ShowError(ex, sMessage)
 
 			End Try
 		End Sub
 		Private Sub OutputScript(ByVal SQL As String)
 
-			Dim S As String = ""
+			Dim sMessage As String = ""
 
 			Try
 				g_objTrace.SetContext(COMPONENT_NAME, "OutputScript", "")
 
-				Dim Grid As New clsGrid
-				Dim Prefix As String = ""
-				Dim Suffix As String = ""
 
 				If g_OperationCancelled Then Exit Try
 
-				OutputHeading(0, CStr(getControlMessageText("OutputLayout", "Script")))
+				OutputHeading(0, getControlMessageText("OutputLayout", "Script"))
 				OutputSQL(SQL, True)
 
 				DoEvents()
 
 			Catch ex As Exception
 
-				ShowError(ex, S)
+				ShowError(ex, sMessage)
 
 			End Try
 		End Sub

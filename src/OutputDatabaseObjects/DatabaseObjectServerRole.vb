@@ -71,13 +71,11 @@ Module DatabaseObjectServerRole
     '===========================================================================
     Friend Sub OutputServerRole(ByVal oServerRole As Microsoft.SqlServer.Management.Smo.ServerRole, ByVal Node As TreeNode)
         Const THIS_SUB As String = "OutputServerRole"
-        Dim mvarCurrentFont As clsFont
         Dim oTableLayout As clsGrid
         Dim oGrid As clsGrid
         Dim oDetails As stObjectOption
-        Dim alObjects As ArrayList
         Dim lChabiWalaRetValue As Integer
-        Dim sSide As String
+        Dim sDescription As String
 
         Try
 
@@ -85,8 +83,7 @@ Module DatabaseObjectServerRole
 
             oTableLayout = New clsGrid()
             oGrid = New clsGrid()
-            alObjects = New ArrayList
-            sSide = ""
+            sDescription = ""
 
             If g_OperationCancelled Then Exit Sub
             ' The registration check runs again for every role, so a changed user name or code
@@ -114,11 +111,11 @@ Module DatabaseObjectServerRole
             If m_FirstTime Then
                 PrepareNewPage()
                 m_FirstTime = False
-            ElseIf CBool(oDetails.isRequired(enDetailLevel.dlPrintOnNewPage)) Then
+            ElseIf oDetails.isRequired(enDetailLevel.dlPrintOnNewPage) Then
                 PrepareNewPage()
             End If
 
-            OutputMainHeading(oServerRole, True, TextAlignSettings.taLeftJustify, sSide)
+            OutputMainHeading(oServerRole, True, TextAlignSettings.taLeftJustify, sDescription)
 
             DisplayStatus(getCommonMessageText("Processing", oServerRole.Name))
 
@@ -132,7 +129,6 @@ Module DatabaseObjectServerRole
             DoEvents()
 
             oGrid = Nothing
-            mvarCurrentFont = Nothing
 
             DisplayStatus("")
 
@@ -160,7 +156,7 @@ Module DatabaseObjectServerRole
             g_objTrace.SetContext(COMPONENT_NAME, THIS_SUB)
 
             If g_OperationCancelled Then Exit Sub
-            OutputHeading(0, CStr(getControlMessageText("OutputLayout", "Members")))
+            OutputHeading(0, getControlMessageText("OutputLayout", "Members"))
             ' One entry per member login; the list may be empty.
             sMemberList = oServerRole.EnumServerRoleMembers()
             ' An empty role still gets its Members heading, followed by the none marker instead of
@@ -206,7 +202,7 @@ Module DatabaseObjectServerRole
             g_objTrace.SetContext(COMPONENT_NAME, THIS_SUB)
 
             If g_OperationCancelled Then Exit Sub
-            OutputHeading(0, CStr(getControlMessageText("OutputLayout", "Properties")))
+            OutputHeading(0, getControlMessageText("OutputLayout", "Properties"))
             oDetails = g_objOptions.ObjectOptions(TypeName(oServerRole))
 
             With oTableLayout
@@ -220,8 +216,8 @@ Module DatabaseObjectServerRole
                 mvarCurrentFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont(mvarCurrentFont.Name, mvarCurrentFont.Size, mvarCurrentFont.Foreground, False, mvarCurrentFont.Italic, False)
 
-                .SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "PropertyValueColumnFormat")))
-                .SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "PropertyValueColumnHeading")))
+                .SetFormatUsingString(True, getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
+                .SetHeaderUsingString(getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                 .OutputHeader(8)
 
                 'load up the properties to be output into a sorted list	
@@ -238,7 +234,7 @@ Module DatabaseObjectServerRole
                 For iCounter = 0 To slProperties.Count - 1
                     oProperty = slProperties.GetByIndex(iCounter)
                     sValue = CStr(oProperty.Value)
-                    .AddColumns(toReadable(oProperty.Name), CStr(sValue))
+                    .AddColumns(toReadable(oProperty.Name), sValue)
                 Next
 
                 .OutputBody(enFONTS.FONT_TEXT, -1)

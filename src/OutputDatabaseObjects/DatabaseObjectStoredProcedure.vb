@@ -87,7 +87,7 @@ Module DatabaseObjectStoredProcedure
             ' Without this check an object with no extended properties would still print an empty
             ' heading.
             If oStoredProcedure.ExtendedProperties.Count > 0 Then
-                OutputHeading(0, CStr(getControlMessageText("OutputLayout", "ExtendedProperties")))
+                OutputHeading(0, getControlMessageText("OutputLayout", "ExtendedProperties"))
                 With oGrid
                     .Initialise(g_vsPrinter)
 
@@ -101,8 +101,8 @@ Module DatabaseObjectStoredProcedure
                     SetFont(mvarCurrentFont.Name, mvarCurrentFont.Size, mvarCurrentFont.Foreground, False, mvarCurrentFont.Italic, False)
 
 
-                    .SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "PropertyValueColumnFormat")))
-                    .SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "PropertyValueColumnHeading")))
+                    .SetFormatUsingString(True, getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
+                    .SetHeaderUsingString(getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                     .OutputHeader(8)
 
                     For Each oExtendedPro In oStoredProcedure.ExtendedProperties
@@ -146,7 +146,7 @@ Module DatabaseObjectStoredProcedure
             g_objTrace.SetContext(COMPONENT_NAME, THIS_SUB)
 
             If g_OperationCancelled Then Exit Sub
-            OutputHeading(0, CStr(getControlMessageText("OutputLayout", "Properties")))
+            OutputHeading(0, getControlMessageText("OutputLayout", "Properties"))
             oDetails = g_objOptions.ObjectOptions(TypeName(oStoredProcedure))
 
             With oTableLayout
@@ -160,8 +160,8 @@ Module DatabaseObjectStoredProcedure
                 mvarCurrentFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont(mvarCurrentFont.Name, mvarCurrentFont.Size, mvarCurrentFont.Foreground, False, mvarCurrentFont.Italic, False)
 
-                .SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "PropertyValueColumnFormat")))
-                .SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "PropertyValueColumnHeading")))
+                .SetFormatUsingString(True, getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
+                .SetHeaderUsingString(getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                 .OutputHeader(8)
 
                 'load up the properties to be output into a sorted list	
@@ -206,23 +206,16 @@ Module DatabaseObjectStoredProcedure
     '===========================================================================
     Friend Sub OutputStoredProcedure(ByVal oStoredProcedure As Microsoft.SqlServer.Management.Smo.StoredProcedure, ByVal Node As TreeNode)
         Const THIS_SUB As String = "OutputStoredProcedures"
-        Dim mvarCurrentFont As clsFont
-        Dim oTableLayout As clsGrid
-        Dim oGrid As clsGrid
         Dim oDetails As stObjectOption
 
-        Dim alObjects As ArrayList
         Dim lChabiWalaRetValue As Integer
-        Dim sSide As String
+        Dim sDescription As String
 
         Try
 
 
             g_objTrace.SetContext(COMPONENT_NAME, THIS_SUB)
-            oTableLayout = New clsGrid
-            oGrid = New clsGrid
-            alObjects = New ArrayList
-            sSide = ""
+            sDescription = ""
             If g_OperationCancelled Then Exit Sub
             ' The registration check runs again for every procedure, so a changed user name or
             ' code takes effect on the next one.
@@ -244,7 +237,7 @@ Module DatabaseObjectStoredProcedure
                 ' each procedure on its own page.
                 PrepareNewPage()
                 m_FirstTime = False
-            ElseIf CBool(oDetails.isRequired(enDetailLevel.dlPrintOnNewPage)) Then
+            ElseIf oDetails.isRequired(enDetailLevel.dlPrintOnNewPage) Then
                 PrepareNewPage()
             End If
 
@@ -255,7 +248,7 @@ Module DatabaseObjectStoredProcedure
             g_CurrentPrintingMode = enPrinting.PRINTING_OBJECT_DETAILS
 
             ' Output the main heading
-            OutputMainHeading(oStoredProcedure, True, TextAlignSettings.taLeftJustify, sSide)
+            OutputMainHeading(oStoredProcedure, True, TextAlignSettings.taLeftJustify, sDescription)
 
             DisplayStatus(getCommonMessageText("Processing", oStoredProcedure.Name))
 
@@ -281,8 +274,6 @@ Module DatabaseObjectStoredProcedure
             DoEvents()
 
             oStoredProcedure = Nothing
-            oGrid = Nothing
-            mvarCurrentFont = Nothing
 
             DisplayStatus("")
 
@@ -302,22 +293,17 @@ Module DatabaseObjectStoredProcedure
     Private Sub OutputScript(ByVal SQL As String)
         Const THIS_SUB As String = "OutputScript"
 
-        Dim sIn As String
-        Dim sOut As String
 
         Try
 
 
             g_objTrace.SetContext(COMPONENT_NAME, THIS_SUB)
 
-            Dim oGrid As New clsGrid
 
 
-            sIn = ""
-            sOut = ""
 
             If g_OperationCancelled Then Exit Sub
-            OutputHeading(0, CStr(getControlMessageText("OutputLayout", "Script")))
+            OutputHeading(0, getControlMessageText("OutputLayout", "Script"))
 
             ' The heading comes first, so the script prints under its own Script heading.
             OutputSQL(SQL, True)

@@ -215,7 +215,7 @@ Friend Module DatabaseObjectTable
                         SetFont(oFont.Name, oFont.Size, oFont.Foreground, False, oFont.Italic, False)
 
                         .Indent = 0
-                        .Alignment = CType(6, VSPrinter7Lib.TextAlignSettings)
+                        .Alignment = VSPrinter7Lib.TextAlignSettings.taCenterMiddle
                         .SetFormatUsingString(True, getControlMessageText("OutputLayout", "NameValueColumnFormat"))
                         .SetHeaderUsingString(getControlMessageText("OutputLayout", "NameValueColumnHeading"))
 
@@ -235,7 +235,7 @@ Friend Module DatabaseObjectTable
 
                         .OutputBody(enFONTS.FONT_TEXT)
                         .StartTable()
-                        .Alignment = CType(8, VSPrinter7Lib.TextAlignSettings)
+                        .Alignment = VSPrinter7Lib.TextAlignSettings.taLeftBottom
                         .SetFormatUsingString(True, getControlMessageText("OutputLayout", "ChecksColumnFormat"))
                         .SetHeaderUsingString(getControlMessageText("OutputLayout", "ChecksColumnHeading"))
 
@@ -628,23 +628,21 @@ Friend Module DatabaseObjectTable
 
             g_objTrace.SetContext(COMPONENT_NAME, "OutputTable")
 
-            Dim g_objTableGrid As clsGrid
             Dim g_ColumnGrid As clsGrid
-            Dim objCavernGrid As clsGrid
+            Dim objExtendedPropertyGrid As clsGrid
             Dim MyColumnCollection As ArrayList
             Dim strDefault As String
             Dim objDefault As DefaultConstraint
             Dim oFont As clsFont
-            Dim obtain As String 'stores the value of extended property
+            Dim sDescription As String 'stores the value of extended property
             Dim oDataSet As DataSet
             Dim oDataTable As DataTable
 
-            g_objTableGrid = New clsGrid
             g_ColumnGrid = New clsGrid
-            objCavernGrid = New clsGrid
+            objExtendedPropertyGrid = New clsGrid
 
             MyColumnCollection = New ArrayList
-            obtain = ""
+            sDescription = ""
             strDefault = ""
             oDataTable = Nothing
 
@@ -672,14 +670,14 @@ Friend Module DatabaseObjectTable
             If m_FirstTime Then
                 PrepareNewPage()
             Else
-                If CBool(oOption.isRequired(enDetailLevel.dlPrintOnNewPage)) Then
+                If oOption.isRequired(enDetailLevel.dlPrintOnNewPage) Then
                     PrepareNewPage()
                 End If
             End If
-            OutputMainHeading(oTable, True, CType(7, VSPrinter7Lib.TextAlignSettings), obtain)
+            OutputMainHeading(oTable, True, VSPrinter7Lib.TextAlignSettings.taJustMiddle, sDescription)
             ' The help paragraph is printed once per run, under the first table's heading.
             If m_FirstTime Then
-                DrawPara(CStr(getControlMessageText("OutputLayout", "TableColumnHelp")))
+                DrawPara(getControlMessageText("OutputLayout", "TableColumnHelp"))
                 m_FirstTime = False
             End If
 
@@ -701,7 +699,7 @@ Friend Module DatabaseObjectTable
                 .OutputHeader()
 
                 'loop through the columns using the settings as in the program options
-                If CBool(oOption.isRequired(enDetailLevel.dlSortFields)) Then
+                If oOption.isRequired(enDetailLevel.dlSortFields) Then
                     ' With dlSortFields set, the column names are collected and sorted so the loop
                     ' below can look columns up by name in that order. Otherwise columns are taken
                     ' by position.
@@ -718,11 +716,11 @@ Friend Module DatabaseObjectTable
 
                 'BOOKMARK: printing column definitions for the table
                 For i As Integer = 0 To oTable.Columns.Count - 1
-                    obtain = ""
+                    sDescription = ""
                     Dim oColumn As Column
                     ' The loop runs to oTable.Columns.Count in both modes. MyColumnCollection
                     ' holds exactly one name per column, so the sorted index stays in range.
-                    If CBool(oOption.isRequired(enDetailLevel.dlSortFields)) Then
+                    If oOption.isRequired(enDetailLevel.dlSortFields) Then
                         oColumn = oTable.Columns(MyColumnCollection.Item(i))
                     Else
                         oColumn = oTable.Columns(i)
@@ -789,23 +787,23 @@ Friend Module DatabaseObjectTable
                         oDataTable.Select("objname='" & Replace(oColumn.Name, "'", "''") & "' and Name = 'MS_Description'")
 
                     ' A description is taken only when exactly one MS_Description row exists.
-                    ' Item(3) is the value column of the query. With no such row, obtain stays
+                    ' Item(3) is the value column of the query. With no such row, sDescription stays
                     ' empty and no description table is drawn.
                     If oRows.Length = 1 Then
                         oDataRow = oRows(0)
 
-                        obtain = CStr(oDataRow.Item(3))
+                        sDescription = CStr(oDataRow.Item(3))
                     End If
 
                     ' The description goes into its own one-column grid in the comment font. It is
                     ' indented with getIndent of the column grid, the same indent the property
                     ' table below uses.
-                    If Not obtain = "" Then
+                    If Not sDescription = "" Then
 
-                        objCavernGrid = New clsGrid
+                        objExtendedPropertyGrid = New clsGrid
                         Dim ColumnFormat As String = ""
 
-                        With objCavernGrid
+                        With objExtendedPropertyGrid
                             .Initialise(g_vsPrinter)
                             .Indent = getIndent(g_ColumnGrid, 1)
                             .ColumnSeparator = vbTab
@@ -817,7 +815,7 @@ Friend Module DatabaseObjectTable
 
                             'Output the extended property column
                             .SetFormatUsingString(True, getControlMessageText("OutputLayout", "SingleColumnFormat"))
-                            .AddColumns(obtain, "")
+                            .AddColumns(sDescription, "")
                             .StartTable()
                             .OutputHeader()
                             .SetTableCells()
@@ -838,9 +836,9 @@ Friend Module DatabaseObjectTable
 
                         If oRows.Length > 0 Then
 
-                            objCavernGrid = New clsGrid
+                            objExtendedPropertyGrid = New clsGrid
 
-                            With objCavernGrid
+                            With objExtendedPropertyGrid
                                 .Initialise(g_vsPrinter)
                                 .Indent = getIndent(g_ColumnGrid, 1)
                                 .ColumnSeparator = vbTab
@@ -918,7 +916,7 @@ Friend Module DatabaseObjectTable
 
                 ' This block has no cancellation test because OutputProperties returns early
                 ' itself when g_OperationCancelled is set.
-                If CBool(oOption.isRequired(enDetailLevel.dlPrintProperties)) Then
+                If oOption.isRequired(enDetailLevel.dlPrintProperties) Then
                     OutputProperties(oTable)
                 End If
 
@@ -961,7 +959,6 @@ Friend Module DatabaseObjectTable
         Dim oProperty As [Property]
         Dim g_objTableGrid As clsGrid
         Dim pstrProperties As String
-        Dim strLookupValue As String
 
         Dim oTrigger As Trigger
         Try
@@ -970,7 +967,6 @@ Friend Module DatabaseObjectTable
 
             g_objTableGrid = New clsGrid
             pstrProperties = ""
-            strLookupValue = ""
             If g_OperationCancelled Then
                 Exit Try
             End If
@@ -1141,7 +1137,7 @@ Friend Module DatabaseObjectTable
                 'load the property collection into a sorted array object
 
                 For Each oProperty In oTable.Properties
-                    If CBool(oOption.isPropertyToOutput(oProperty.Name)) Then
+                    If oOption.isPropertyToOutput(oProperty.Name) Then
                         ' Keying the SortedList by property name gives alphabetical output.
                         oSortedList.Add(oProperty.Name, oProperty)
                     End If

@@ -9,7 +9,7 @@ Friend Module DatabaseObjectTrigger
 
     Private Const EOT As String = Chr(3)
 
-    Private Const TableBorder As VSPrinter7Lib.TableBorderSettings = CType(7, VSPrinter7Lib.TableBorderSettings)
+    Private Const TableBorder As VSPrinter7Lib.TableBorderSettings = VSPrinter7Lib.TableBorderSettings.tbAll
     'The VSPrinter settings changed to display the table in a better manner.
 
     Private WithEvents oChabiWala As clsChabiWala
@@ -133,7 +133,7 @@ Friend Module DatabaseObjectTrigger
         Dim ErrorText As String = ""
         Dim i As Integer
         Dim CurrentFont As clsFont
-        Dim g_objCurrentObjectOptions As stObjectOption
+        Dim oObjectOptions As stObjectOption
         Dim oProperty As Microsoft.SqlServer.Management.Smo.Property
         Dim sVal As String
 
@@ -151,7 +151,7 @@ Friend Module DatabaseObjectTrigger
             OutputHeading(0, getControlMessageText("OutputLayout", "Properties"))
 
             'Extract the settings specific for field
-            g_objCurrentObjectOptions = g_objOptions.ObjectOptions(TypeName(oTrigger))
+            oObjectOptions = g_objOptions.ObjectOptions(TypeName(oTrigger))
 
             With oGrid
                 'Initialise with The VSPrinter object
@@ -177,7 +177,7 @@ Friend Module DatabaseObjectTrigger
 
                 'Work through each of the available properties
                 For Each oProperty In oTrigger.Properties
-                    If g_objCurrentObjectOptions.isPropertyToOutput(oProperty.Name) Then
+                    If oObjectOptions.isPropertyToOutput(oProperty.Name) Then
                         'Added To order list, we need to have the available properties
                         'in alphabtic order and some odd places do not contain all entries
                         OrderedProperties.Add(oProperty.Name, oProperty)
@@ -226,18 +226,14 @@ Friend Module DatabaseObjectTrigger
         Const ThisMethod As String = "OutputTrigger"
         Dim ErrorText As String = ""
 
-        Dim CurrentFont As clsFont
         Dim iChabi As Integer
-        Dim g_objCurrentObjectOptions As stObjectOption
+        Dim oObjectOptions As stObjectOption
 
 
         Try
             'Set the error handling Context
             g_objTrace.SetContext(COMPONENT_NAME, ThisMethod, "")
-            Dim oGrid As New clsGrid
-            Dim oMainGrid As New clsGrid
-            Dim arrayList As New ArrayList
-            Dim Style As String = ""
+            Dim sDescription As String = ""
 
             'Check the operation has not been cancelled by the user
             If g_OperationCancelled Then
@@ -257,7 +253,7 @@ Friend Module DatabaseObjectTrigger
             g_CurrentPrintingMode = enPrinting.PRINTING_OBJECT_DETAILS
 
             'Extract the settings specific for the trigger
-            g_objCurrentObjectOptions = g_objOptions.ObjectOptions(TypeName(oTrigger))
+            oObjectOptions = g_objOptions.ObjectOptions(TypeName(oTrigger))
 
 
             g_CurrentDatabase = oTrigger.Parent
@@ -271,18 +267,18 @@ Friend Module DatabaseObjectTrigger
                 m_FirstTime = False
             Else
                 'Always a new line for new objects when the option is set
-                If g_objCurrentObjectOptions.isRequired(enDetailLevel.dlPrintOnNewPage) Then
+                If oObjectOptions.isRequired(enDetailLevel.dlPrintOnNewPage) Then
                     PrepareNewPage()
                 End If
             End If
 
             'Mark trigger name Heading on new Page
-            OutputMainHeading(oTrigger, True, CType(7, VSPrinter7Lib.TextAlignSettings), Style)
+            OutputMainHeading(oTrigger, True, VSPrinter7Lib.TextAlignSettings.taJustMiddle, sDescription)
 
             DisplayStatus(getCommonMessageText("Processing", oTrigger.Name))
 
             ' The script is skipped once the user has cancelled, even when the option asks for it.
-            If g_objCurrentObjectOptions.isRequired(enDetailLevel.dlPrintScript) And (Not g_OperationCancelled) Then
+            If oObjectOptions.isRequired(enDetailLevel.dlPrintScript) And (Not g_OperationCancelled) Then
                 If oTrigger.Properties("Text").ToString <> "" Then
                     ' The script is taken from the Text property's string: it is split at its first
                     ' three '/' and the fourth piece, the whole script, is used from "Value=" on.
@@ -295,12 +291,12 @@ Friend Module DatabaseObjectTrigger
             End If
 
             'check if object properties need to be outputed
-            If g_objCurrentObjectOptions.isRequired(enDetailLevel.dlPrintProperties) Then
+            If oObjectOptions.isRequired(enDetailLevel.dlPrintProperties) Then
                 OutputProperties(oTrigger)
             End If
 
             'check if object extended properties need to be outputed
-            If g_objCurrentObjectOptions.isRequired(enDetailLevel.dlPrintExtendedProperties) And Not g_OperationCancelled Then
+            If oObjectOptions.isRequired(enDetailLevel.dlPrintExtendedProperties) And Not g_OperationCancelled Then
                 If oTrigger.ExtendedProperties.Count > 0 Then
                     ' A lone MS_Description extended property is not printed. The table appears
                     ' only for two or more entries, or for a single entry with another name.
@@ -318,8 +314,6 @@ Friend Module DatabaseObjectTrigger
             'Allow other processed to execute
             DoEvents()
 
-            oMainGrid = Nothing
-            CurrentFont = Nothing
             DisplayStatus("")
 
         Catch Ex As Exception
@@ -337,10 +331,7 @@ Friend Module DatabaseObjectTrigger
         Try
             g_objTrace.SetContext(COMPONENT_NAME, ThisMethod, "")
 
-            Dim oGrid As New clsGrid
 
-            Dim oldText As String = ""
-            Dim newText As String = ""
 
             'Check the operation has not been cancelled by the user
             If g_OperationCancelled Then

@@ -220,7 +220,7 @@ Module DatabaseObjectUser
 
                 For Each oProp In oUser.Properties
                     ' Only properties enabled in the options for this object type are listed.
-                    If CBool(objOption.isPropertyToOutput(oProp.Name)) Then
+                    If objOption.isPropertyToOutput(oProp.Name) Then
                         oSortedList.Add(oProp.Name, oProp)
                     End If
                 Next
@@ -253,15 +253,11 @@ Module DatabaseObjectUser
 		Try
 			g_objTrace.SetContext(COMPONENT_NAME, ThisProc, "")
 
-			Dim objGrid As New clsGrid
 
-			Dim objFont As clsFont
 			Dim objOption As stObjectOption
-			Dim arrString As New ArrayList
 
-			Dim objResultGrid As New clsGrid
 			Dim ProductLevel As Integer
-			Dim UserType As String = ""
+			Dim sDescription As String = ""
 
 			If g_OperationCancelled Then
 				Exit Sub
@@ -287,11 +283,11 @@ Module DatabaseObjectUser
 			If m_FirstTime Then
 				PrepareNewPage() 'Always start new page if this is first object to print
 				m_FirstTime = False
-			ElseIf CBool(objOption.isRequired(enDetailLevel.dlPrintOnNewPage)) Then
+			ElseIf objOption.isRequired(enDetailLevel.dlPrintOnNewPage) Then
 				PrepareNewPage()
 			End If
 
-			OutputMainHeading(oUser, True, VSPrinter7Lib.TextAlignSettings.taJustBottom, UserType)
+			OutputMainHeading(oUser, True, VSPrinter7Lib.TextAlignSettings.taJustBottom, sDescription)
 
 			DisplayStatus(getCommonMessageText("Processing", oUser.Name))
 
@@ -300,7 +296,7 @@ Module DatabaseObjectUser
 			OutputRoles(oUser)
 			OutputOwnedSchemas(oUser)
 
-			If CBool(objOption.isRequired(enDetailLevel.dlPrintProperties)) Then
+			If objOption.isRequired(enDetailLevel.dlPrintProperties) Then
 				Call OutputProperties(oUser)
 			End If
 
@@ -317,8 +313,6 @@ Module DatabaseObjectUser
             End If
 
             Call DoEvents()
-            objResultGrid = Nothing
-			objFont = Nothing
 			
 			DisplayStatus("")
 

@@ -68,7 +68,7 @@ Friend Module DatabaseObjectUserDefinedDataType
             If g_OperationCancelled Then Exit Sub
             If oType.ExtendedProperties.Count > 0 Then
                 OutputHeading(enFONTS.FONT_HEADING, _
-                    CStr(getControlMessageText("OutputLayout", "ExtendedProperties")))
+                    getControlMessageText("OutputLayout", "ExtendedProperties"))
                 With oGrid
                     .Initialise(g_vsPrinter)
                     .ColumnSeparator = vbTab
@@ -77,9 +77,9 @@ Friend Module DatabaseObjectUserDefinedDataType
                     oNewFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                     SetFont(oNewFont.Name, oNewFont.Size, oNewFont.Foreground, , oNewFont.Italic)
                     .SetFormatUsingString(True, _
-                        CStr(getControlMessageText("OutputLayout", "PropertyValueColumnFormat")))
+                        getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
                     .SetHeaderUsingString( _
-                        CStr(getControlMessageText("OutputLayout", "PropertyValueColumnHeading")))
+                        getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                     .OutputHeader()
                     For Each oProperty In oType.ExtendedProperties
                         .AddColumns(New Object() {oProperty.Name})
@@ -112,7 +112,7 @@ Friend Module DatabaseObjectUserDefinedDataType
 
             If g_OperationCancelled Then Exit Sub
 
-            OutputHeading(enFONTS.FONT_HEADING, CStr(getControlMessageText("OutputLayout", "Properties")))
+            OutputHeading(enFONTS.FONT_HEADING, getControlMessageText("OutputLayout", "Properties"))
             Dim stOptions As stObjectOption = g_objOptions.ObjectOptions(TypeName(oType))
             With oGrid
                 .Initialise(g_vsPrinter)
@@ -122,11 +122,11 @@ Friend Module DatabaseObjectUserDefinedDataType
                 oNewFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                 SetFont(oNewFont.Name, oNewFont.Size, oNewFont.Foreground, , oNewFont.Italic)
                 .SetFormatUsingString(True, _
-                    CStr(getControlMessageText("OutputLayout", "PropertyValueColumnFormat")))
-                .SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "PropertyValueColumnHeading")))
+                    getControlMessageText("OutputLayout", "PropertyValueColumnFormat"))
+                .SetHeaderUsingString(getControlMessageText("OutputLayout", "PropertyValueColumnHeading"))
                 .OutputHeader()
                 For Each oProperty In oType.Properties
-                    If CBool(stOptions.isPropertyToOutput(oProperty.Name)) Then
+                    If stOptions.isPropertyToOutput(oProperty.Name) Then
                         oSortedList.Add(oProperty.Name, oProperty)
                     End If
                 Next
@@ -150,14 +150,7 @@ Friend Module DatabaseObjectUserDefinedDataType
         Dim Command As String = ""
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "OutputUserDefinedDataType")
-            Dim oNewFont As clsFont
-            Dim oGrid As New clsGrid
-            Dim oGridBoundColumns As New clsGrid
-            Dim oExtendedProperty As ExtendedProperty
-            Dim oExtendedPropertyNames As New ArrayList
             Dim sProperty As String = ""
-            Dim lCurrentPage As Integer
-            Dim lBottom As Integer
             Dim Result As Integer
             If g_OperationCancelled Then Exit Sub
             ' The registration flag is recomputed for every type printed. Product codes 7000, 7001
@@ -179,12 +172,12 @@ Friend Module DatabaseObjectUserDefinedDataType
                 PrepareNewPage()
                 m_FirstTime = False
             Else
-                If CBool(stOptions.isRequired(enDetailLevel.dlPrintOnNewPage)) Then PrepareNewPage()
+                If stOptions.isRequired(enDetailLevel.dlPrintOnNewPage) Then PrepareNewPage()
             End If
             OutputMainHeading(oType, True, TextAlignSettings.taJustBottom, sProperty)
             DisplayStatus(getCommonMessageText("Processing", New Object() {oType.Name}))
 
-            If CBool(stOptions.isRequired(enDetailLevel.dlPrintProperties)) Then
+            If stOptions.isRequired(enDetailLevel.dlPrintProperties) Then
                 OutputProperties(oType)
             End If
             If oType.ExtendedProperties.Count > 0 Then
@@ -195,20 +188,18 @@ Friend Module DatabaseObjectUserDefinedDataType
                 And oType.ExtendedProperties(0).Name = "MS_Description" Then
                     'OK - bypass
                 Else
-                    If CBool(stOptions.isRequired(enDetailLevel.dlPrintExtendedProperties) And Not g_OperationCancelled) Then
+                    If stOptions.isRequired(enDetailLevel.dlPrintExtendedProperties) And Not g_OperationCancelled Then
                         OutputExtendedProperties(oType)
                     End If
                 End If
             End If
-            If CBool(stOptions.isRequired(enDetailLevel.dlPrintBoundColumns) And Not g_OperationCancelled) Then
+            If stOptions.isRequired(enDetailLevel.dlPrintBoundColumns) And Not g_OperationCancelled Then
                 OutputBoundColumns(oType)
             End If
-            If CBool(stOptions.isRequired(enDetailLevel.dlPrintPermissions) And Not g_OperationCancelled) Then
+            If stOptions.isRequired(enDetailLevel.dlPrintPermissions) And Not g_OperationCancelled Then
                 OutputPermissions(oType.EnumObjectPermissions())
             End If
             DoEvents()
-            oGridBoundColumns = Nothing
-            oNewFont = Nothing
             DisplayStatus()
         Catch ex As Exception
             ShowError(ex, Command)
@@ -224,17 +215,15 @@ Friend Module DatabaseObjectUserDefinedDataType
             Dim oNewFont As clsFont
             Dim oBoundColumn As Column
             Dim iLoop As Integer
-            Dim oGrid As New clsGrid
             Dim oGridBoundColumns As New clsGrid
             Dim oBoundColumns As New Collection
             Dim oItem As SqlSmoObject
-            Dim sProperty As String = ""
             If g_OperationCancelled Then Exit Sub
             g_CurrentPrintingMode = enPrinting.PRINTING_OBJECT_DETAILS
             Dim stOptions As stObjectOption = g_objOptions.ObjectOptions(TypeName(oType))
             g_CurrentDatabase = DirectCast(oType.Parent, Database)
             g_CurrentObject = oType
-            OutputHeading(enFONTS.FONT_HEADING, CStr(getControlMessageText("OutputLayout", "BoundColumns")))
+            OutputHeading(enFONTS.FONT_HEADING, getControlMessageText("OutputLayout", "BoundColumns"))
             stOptions = g_objOptions.ObjectOptions(TypeName(oType))
             Dim oCol As SqlSmoObject()
             oCol = oType.EnumBoundColumns()
@@ -250,8 +239,8 @@ Friend Module DatabaseObjectUserDefinedDataType
                     oNewFont = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
                     SetFont(oNewFont.Name, _
                         oNewFont.Size, oNewFont.Foreground, , oNewFont.Italic)
-                    .SetFormatUsingString(True, CStr(getControlMessageText("OutputLayout", "BoundColumnFormat")))
-                    .SetHeaderUsingString(CStr(getControlMessageText("OutputLayout", "BoundColumnHeading")))
+                    .SetFormatUsingString(True, getControlMessageText("OutputLayout", "BoundColumnFormat"))
+                    .SetHeaderUsingString(getControlMessageText("OutputLayout", "BoundColumnHeading"))
                     .OutputHeader()
                     For Each oItem In oCol
                         oBoundColumn = CType(oItem, Column)
@@ -293,12 +282,9 @@ Friend Module DatabaseObjectUserDefinedDataType
         Dim Command As String = ""
         Try
             g_objTrace.SetContext(COMPONENT_NAME, "OutputScript")
-            Dim oGrid As New clsGrid
-            Dim sOutput As String = ""
-            Dim sTag As String = ""
 
             If g_OperationCancelled Then Exit Sub
-            OutputHeading(enFONTS.FONT_HEADING, CStr(getControlMessageText("OutputLayout", "Script")))
+            OutputHeading(enFONTS.FONT_HEADING, getControlMessageText("OutputLayout", "Script"))
 
             OutputSQL(SQL, True)
             DoEvents()
