@@ -2,7 +2,6 @@ Option Compare Text
 Option Explicit On
 
 Imports Microsoft.SqlServer.Management.Smo
-Imports SQLServerPrint2005.Utility
 Imports Microsoft.SqlServer.Management.Common
 
 Namespace OutputDatabaseObjects
@@ -68,8 +67,8 @@ Namespace OutputDatabaseObjects
 					With oGridFields
 						.Initialise(g_vsPrinter)
 
-						.ColumnSeparator = cTAB
-						.RowSeparator = cCR
+						.ColumnSeparator = vbTab
+						.RowSeparator = vbCr
 						.TableBorder = TableBorder
 						Font = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
 						SetFont(Font.Name, Font.Size, Font.Foreground, False, Font.Italic, False)
@@ -130,8 +129,8 @@ Namespace OutputDatabaseObjects
 					With oGridFields
 						.Initialise(g_vsPrinter)
 
-						.ColumnSeparator = cTAB
-						.RowSeparator = cCR
+						.ColumnSeparator = vbTab
+						.RowSeparator = vbCr
 						.TableBorder = TableBorder
 						Font = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
 						SetFont(Font.Name, Font.Size, Font.Foreground, False, Font.Italic, False)
@@ -193,8 +192,8 @@ Namespace OutputDatabaseObjects
 				With Grid
 					.Initialise(g_vsPrinter)
 
-					.ColumnSeparator = cTAB
-					.RowSeparator = cCR
+					.ColumnSeparator = vbTab
+					.RowSeparator = vbCr
 					.TableBorder = TableBorder
 					Font = g_objOptions.Fonts.Font(enFONTS.FONT_TEXT)
 					SetFont(Font.Name, Font.Size, Font.Foreground, False, Font.Italic, False)
