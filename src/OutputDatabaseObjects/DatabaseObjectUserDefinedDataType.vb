@@ -67,7 +67,7 @@ Friend Module DatabaseObjectUserDefinedDataType
 
             If g_OperationCancelled Then Exit Sub
             If oType.ExtendedProperties.Count > 0 Then
-                OutputHeading(enFONTS.FONT_HEADING, _
+                OutputHeading(enFONTS.FONT_HEADER, _
                     getControlMessageText("OutputLayout", "ExtendedProperties"))
                 With oGrid
                     .Initialise(g_vsPrinter)
@@ -112,7 +112,7 @@ Friend Module DatabaseObjectUserDefinedDataType
 
             If g_OperationCancelled Then Exit Sub
 
-            OutputHeading(enFONTS.FONT_HEADING, getControlMessageText("OutputLayout", "Properties"))
+            OutputHeading(enFONTS.FONT_HEADER, getControlMessageText("OutputLayout", "Properties"))
             Dim stOptions As stObjectOption = g_objOptions.ObjectOptions(TypeName(oType))
             With oGrid
                 .Initialise(g_vsPrinter)
@@ -223,7 +223,7 @@ Friend Module DatabaseObjectUserDefinedDataType
             Dim stOptions As stObjectOption = g_objOptions.ObjectOptions(TypeName(oType))
             g_CurrentDatabase = DirectCast(oType.Parent, Database)
             g_CurrentObject = oType
-            OutputHeading(enFONTS.FONT_HEADING, getControlMessageText("OutputLayout", "BoundColumns"))
+            OutputHeading(enFONTS.FONT_HEADER, getControlMessageText("OutputLayout", "BoundColumns"))
             stOptions = g_objOptions.ObjectOptions(TypeName(oType))
             Dim oCol As SqlSmoObject()
             oCol = oType.EnumBoundColumns()
@@ -284,7 +284,7 @@ Friend Module DatabaseObjectUserDefinedDataType
             g_objTrace.SetContext(COMPONENT_NAME, "OutputScript")
 
             If g_OperationCancelled Then Exit Sub
-            OutputHeading(enFONTS.FONT_HEADING, getControlMessageText("OutputLayout", "Script"))
+            OutputHeading(enFONTS.FONT_HEADER, getControlMessageText("OutputLayout", "Script"))
 
             OutputSQL(SQL, True)
             DoEvents()
