@@ -119,6 +119,8 @@ Partial Public Class frmOptions
 
         If g_LoadingOptions = True Then Exit Sub
         objMV = CType(cboMeasuringSystem.SelectedItem, clsMultipleValues)
+        ' Mono raises this again, with the unit unchanged, when the list is reopened.
+        If objMV.getID = g_objOptions.PageLayout.Margins.MeasuringSystem Then Exit Sub
         ' The new system is stored before the margins are recalculated.
         g_objOptions.PageLayout.Margins.MeasuringSystem = objMV.getID
 

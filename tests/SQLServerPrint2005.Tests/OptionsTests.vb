@@ -125,6 +125,9 @@ Public Class OptionsTests
         f.txtTopMargin.Value = 1.5D
         f.cboMeasuringSystem.SelectedIndex = f.cboMeasuringSystem.FindStringExact("Centimetres")
         Assert.Equal(3.81D, f.txtTopMargin.Value)
+        ' Mono raises SelectedIndexChanged again, with the unit unchanged, when the list is reopened.
+        GetType(ComboBox).GetMethod("OnSelectedIndexChanged", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f.cboMeasuringSystem, {EventArgs.Empty})
+        Assert.Equal(3.81D, f.txtTopMargin.Value)
         f.txtBottomMargin.Value = 2D
         ClickNode(f, enOptionsTabs.TBMAIN_PAGE_SETUP)
         f.txtColumns.Value = 2
